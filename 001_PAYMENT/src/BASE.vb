@@ -1,0 +1,366 @@
+Imports COMMONPAY.TOOLS
+Imports System.Xml.XPath
+Imports ADODB
+Imports System.Threading
+Public Class BASE
+    Inherits COMMONPAY.TOOLS
+
+#Region "DECLARATIONS"
+    'Name of the Virtual Plan  
+    Private m_strVpName As String = Nothing
+    'Name of the Virtual user
+    Private m_strVuName As String = Nothing
+
+    'The connection string used to connecte to the applicative database 
+    Private m_strDSNApp As String = Nothing
+    'The connection string used to connecte to the financial database 
+    Private m_strDSNFi As String = Nothing
+    'This property used to set the type of the financial database server 
+    Private m_iDsnFiType As Short
+
+    'This property used to set the type of the component (paymentdatascrud.imp, paymentdataworkflow.imp, paymenttmpimp.imp)
+    Private m_iCPType As Short
+    'this property used to set the name of the component (paymentdatascrud, paymentdataworkflow, paymenttmpimp)
+    Private m_strCPName As String = Nothing
+
+    'The entity is the concatenation of the Virtual user and the virtual plan 
+    Private m_strFullVuName As String = Nothing
+
+    'Vp name with type E01_SYS_VP_TEST or E01_APP_VP_TEST
+    Private m_strFullVpName As String = Nothing
+
+    Private m_iVpNameType As Short
+
+    'Type of the current  import ( M : Manual , A : Automatic )
+    Private m_strTypeImp As String = Nothing
+    'Name of the current configuration file
+    Private m_strImpConfigFile As String = Nothing
+    'Name of the current service
+    Private m_strServiceName As String = Nothing
+
+    'this property used to know if the validating tab of the filename dialog box is activated or not
+    Private m_blnAdministratingPrivilege As Boolean = False
+    Private m_blnValidatingPrivilege As Boolean = False
+
+    'DOC and NAVIGATOR XML for the configuration file
+    Private m_objDocXmlImpConfigFile As XPathDocument = Nothing
+    Private m_objNavXmlImpConfigFile As XPathNavigator = Nothing
+
+    'Write message error in log file
+    Private m_blnWriteStackTrace As Boolean = False
+
+    'Name of the current function
+    Private m_strFuncName As String = Nothing
+
+    ' This property is used in the function ImplGenerateRb to set the expression of the Modifiable Expression field
+    Private m_strExpModExpField As String = Nothing
+
+    Private m_iDbTo As Integer = 600
+    Private m_strDbSessionInstructions As String = Nothing
+    Private m_blnGenRpt As Boolean = False
+
+    'Declaration of the timeout 
+    Public TIMEOUT As Integer = Me.m_iDbTo * 1000
+
+    Public Shared g_Semaphore As Semaphore = Nothing
+#End Region
+
+#Region "CONSTRUCTOR"
+    Public Sub New()
+        If g_Semaphore Is Nothing Then
+            g_Semaphore = New Semaphore(1, 1)
+        End If
+
+    End Sub
+#End Region
+
+#Region "METHODES"
+    Public Sub RaiseComException(ByVal p_strErrDesc As String)
+        Throw New ApplicationException(p_strErrDesc)
+    End Sub
+#End Region
+
+#Region "PROPERTIES"
+
+    ''' <summary>
+    ''' The name of the current function name
+    ''' </summary>
+    Public Property Function_Name() As String
+        Get
+            Return Me.m_strFuncName
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strFuncName = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The name of the Virtual plan
+    ''' </summary>
+    Public Property Entity_Name() As String
+        Get
+            Return Me.m_strVpName
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strVpName = Value
+        End Set
+    End Property
+
+    Public Property Entity_Type() As Short
+        Get
+            Return Me.m_iVpNameType
+        End Get
+        Set(ByVal Value As Short)
+            Me.m_iVpNameType = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The name of the Virtual user
+    ''' </summary>
+    Public Property User_Name() As String
+        Get
+            Return Me.m_strVuName
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strVuName = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The connection string of the financial database
+    ''' </summary>
+    Public Property Dsn_Fi() As String
+        Get
+            Return Me.m_strDSNFi
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strDSNFi = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The connection string of the applicative database
+    ''' </summary>
+    Public Property Dsn_App() As String
+        Get
+            Return Me.m_strDSNApp
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strDSNApp = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The type of the financial database server
+    ''' </summary>
+    Public Property Dsn_FiType() As Short
+        Get
+            Return Me.m_iDsnFiType
+        End Get
+        Set(ByVal Value As Short)
+            Me.m_iDsnFiType = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Name of the current Entity ( concatenation of the virtual user and the virtual plan )
+    ''' </summary>
+    Public Property FullUser_Name() As String
+        Get
+            Return Me.m_strFullVuName
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strFullVuName = Value
+        End Set
+    End Property
+
+    Public Property FullEntity_Name() As String
+        Get
+            Return Me.m_strFullVpName
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strFullVpName = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Name of the service
+    ''' </summary>
+    Public Property Service_Name() As String
+        Get
+            Return Me.m_strServiceName
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strServiceName = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' test if the validating button is present
+    ''' </summary>
+    Public Property Validating_Privilege() As Boolean
+        Get
+            Return Me.m_blnValidatingPrivilege
+        End Get
+        Set(ByVal Value As Boolean)
+            Me.m_blnValidatingPrivilege = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' test if the modifying button is present
+    ''' </summary>
+    Public Property Administrating_Privilege() As Boolean
+        Get
+            Return Me.m_blnAdministratingPrivilege
+        End Get
+        Set(ByVal Value As Boolean)
+            Me.m_blnAdministratingPrivilege = Value
+        End Set
+    End Property
+
+    Public Property Type_Imp() As String
+        Get
+            Return Me.m_strTypeImp
+        End Get
+        Set(ByVal Value As String)
+            If String.Compare(Value.ToString(), "M") = 0 Or _
+               String.Compare(Value.ToString(), "A") = 0 Then
+                Me.m_strTypeImp = Value
+            Else
+                Me.RaiseComException(" [ 0001 ] This property admit only two values M : Manual Or A : Automatic ")
+            End If
+        End Set
+    End Property
+
+
+    Public Property Imp_ConfigFile() As String
+        Get
+            Return Me.m_strImpConfigFile
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strImpConfigFile = Value
+            If Not String.IsNullOrEmpty(Me.m_strImpConfigFile) Then
+                Me.m_objDocXmlImpConfigFile = New XPathDocument(Me.m_strImpConfigFile)
+                Me.m_objNavXmlImpConfigFile = Me.m_objDocXmlImpConfigFile.CreateNavigator()
+            End If
+        End Set
+    End Property
+
+    Public Property Exp_ModExpField() As String
+        Get
+            Return Me.m_strExpModExpField
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strExpModExpField = Value
+        End Set
+    End Property
+
+    Public ReadOnly Property NavXmlImpConfigFile() As XPathNavigator
+        Get
+            Return Me.m_objNavXmlImpConfigFile
+        End Get
+    End Property
+
+    Public Property WriteStackTrace() As Boolean
+        Get
+            Return Me.m_blnWriteStackTrace
+        End Get
+        Set(ByVal Value As Boolean)
+            Me.m_blnWriteStackTrace = Value
+        End Set
+    End Property
+
+    Public WriteOnly Property Db_To() As Integer
+        Set(ByVal Value As Integer)
+
+            Me.m_iDbTo = Value
+            Me.TIMEOUT = Me.m_iDbTo * 1000
+
+        End Set
+    End Property
+
+    Public WriteOnly Property DbSession_Instructions() As String
+        Set(ByVal Value As String)
+
+            Me.m_strDbSessionInstructions = Value
+
+        End Set
+    End Property
+
+
+    Public Property CP_Type() As Short
+        Get
+            Return Me.m_iCPType
+        End Get
+        Set(ByVal Value As Short)
+            Me.m_iCPType = Value
+        End Set
+    End Property
+
+    Public Property CP_Name() As String
+        Get
+            Return Me.m_strCPName
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strCPName = Value
+        End Set
+    End Property
+
+    Public Property Gen_Rpt() As Boolean
+        Get
+            Return Me.m_blnGenRpt
+        End Get
+        Set(ByVal Value As Boolean)
+            Me.m_blnGenRpt = Value
+        End Set
+    End Property
+
+    Public Sub InitConnection(ByRef p_oConn As ADODB.Connection)
+
+        Dim strInstructions() As String
+        Dim i As Integer
+
+        If Not String.IsNullOrEmpty(Me.m_strDbSessionInstructions) Then
+
+            strInstructions = Me.m_strDbSessionInstructions.Split(Convert.ToChar(10))
+
+            For i = 0 To strInstructions.Length - 1
+                If Not String.IsNullOrEmpty(strInstructions(i).Trim()) Then p_oConn.Execute(strInstructions(i).Trim())
+            Next
+        End If
+    End Sub
+
+    Public Sub InitCommand(ByRef p_oCmd As ADODB.Command, Optional ByVal p_blnPrepared As Boolean = True)
+        p_oCmd.CommandTimeout = Me.m_iDbTo
+        p_oCmd.Prepared = p_blnPrepared
+    End Sub
+
+    Public Sub FreeDbContext(ByRef p_oRs As ADODB.Recordset, _
+                             ByRef p_oCmd As ADODB.Command, _
+                             ByRef p_oConn As ADODB.Connection, _
+                             Optional ByVal p_iTrans As Integer = 0)
+
+        If Not p_oRs Is Nothing Then
+            If p_oRs.State = 1 Then p_oRs.Close()
+            p_oRs = Nothing
+        End If
+
+        If Not p_oCmd Is Nothing Then p_oCmd = Nothing
+
+        If Not p_oConn Is Nothing Then
+            If p_oConn.State = 1 Then
+                If p_iTrans <> 0 Then
+                    p_oConn.RollbackTrans()
+                End If
+                p_oConn.Close()
+            End If
+            p_oConn = Nothing
+        End If
+
+    End Sub
+
+#End Region
+
+End Class

@@ -1,0 +1,20 @@
+using Raldevio.Universe.Cash.RT.Custom.Services.Constants;
+using Raldevio.Universe.Kernel.Entities;
+using Raldevio.Universe.Kernel.Services;
+using Raldevio.Universe.Payment.Core.Services;
+using Raldevio.Universe.Payment.Internal.Services;
+using Raldevio.Universe.Payment.Services.MetaData.PaymentElements;
+using Raldevio.Universe.Payment.Services.WorkFlow.GroupSetManagement;
+
+namespace Raldevio.Universe.Payment.Services.PaymentElements
+{
+    /// <summary>
+    /// None = 0 is the default for an unset value. The two maintain options are stored as 1 and 2.
+    /// </summary>
+    public enum ConstitutionCCD : short
+    {
+        None = 0,
+        MaintainMaturityDate = 1,
+        MaintainAnticipation = 2
+    }
+}

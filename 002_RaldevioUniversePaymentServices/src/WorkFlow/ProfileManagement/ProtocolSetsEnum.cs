@@ -1,0 +1,14 @@
+using Meta = Raldevio.Universe.Payment.Services.MetaData.WorkFlow.ProfileManagement.ProfileConsts;
+
+namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
+{
+    /// <summary>
+    /// The numbering is implicit (VCOM_EXT = 0, GLOBAL = 1), the reverse of FormatProtocolSets.
+    /// Convert by name, not by number.
+    /// </summary>
+    public enum ProtocolSetsEnum
+    {
+        VCOM_EXT,
+        GLOBAL
+    }
+}

@@ -1,0 +1,10 @@
+namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
+{
+  /// <summary>
+  /// The filter for international treasury transfer
+  /// </summary>
+  public class InternationalTreasuryTransferFilter : PaymentFilter
+  {
+
+  }
+}

@@ -1,0 +1,49 @@
+namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import
+{
+    using System.Text;
+    using Raldevio.Universe.Core.Common.Exceptions;
+    using Raldevio.Universe.Core.Common.Utilities.Xml;
+    using Raldevio.Universe.Core.DbInteraction;
+    using Raldevio.Universe.Core.Integration;
+    using Raldevio.Universe.Core.Integration.OutsiderCommon;
+    using Raldevio.Universe.Core.Integration.OutsiderCommon.Security;
+    using Raldevio.Universe.Core.Security.SecurityManagement;
+    using Raldevio.Universe.Core.TaskManagment.Logging;
+    using Raldevio.Universe.Core.TaskManagment.Logging.Model;
+    using Raldevio.Universe.Kernel.Data;
+    using Raldevio.Universe.Kernel.Entities.Exchange.Data;
+    using Raldevio.Universe.Kernel.Infrastructure.Exchange.Formatter;
+    using Raldevio.Universe.Kernel.Infrastructure.Exchange.Formatter.Adapters;
+    using Raldevio.Universe.Payment.Core.Services.TransferManagement;
+    using Raldevio.Universe.Payment.Core.Services.TransferManagement.Specifications;
+    using Raldevio.Universe.Payment.Services.Properties;
+    using Raldevio.Universe.Payment.Services.WorkFlow.ExchangeControl;
+    using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+    using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications;
+    using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Rejections;
+    using Raldevio.Universe.Setup.Services.CashFlowModel;
+    using Raldevio.Universe.Setup.Services.CompanyManagement;
+    using Raldevio.Universe.Setup.Services.CountryManagement;
+    using Raldevio.Universe.Setup.Services.CurrencyManagement;
+    using Raldevio.Universe.Setup.Services.Parties;
+
+    /// <summary>
+    /// Import rule for domestic treasury transfers. It uses the internal checks in place of the
+    /// external ones and adds no code check of its own, so it does not override Initialize.
+    /// </summary>
+    public class DomesticTreasuryImportValidationSpecification : Specification<IDomesticTreasuryTransfer>
+    {
+        protected override bool IsSatisfiedByCompound(IDomesticTreasuryTransfer obj, StringBuilder warnings)
+        {
+            // Each check runs whatever the earlier results were, so warnings gather all failures;
+            // the result is true only when all three pass.
+            bool result = new BaseImportValidationSpecification().IsSatisfiedBy(obj, warnings);
+
+            result &= new InternalImportValidationSpecification().IsSatisfiedBy(obj, warnings);
+
+            result &= new TypedImportValidationSpecification().IsSatisfiedBy(obj, warnings);
+
+            return result;
+        }
+    }
+}
