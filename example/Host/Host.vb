@@ -1,0 +1,37 @@
+' The web front end's part, and no more: creates a component by its ProgId, sets its settings,
+' walks its accessors and calls one method late-bound, then prints the result and every argument.
+' Usage: Host ProgId [Name=Value ...] [Accessor. ...]Method [argument ...]
+Imports Microsoft.VisualBasic.CompilerServices
+
+Module Host
+
+    Function Main(ByVal args As String()) As Integer
+        If args.Length < 2 Then
+            Console.Error.WriteLine("usage: Host ProgId [Name=Value ...] [Accessor.]Method [argument ...]")
+            Return 2
+        End If
+        Dim target As Object = CreateObject(args(0))
+        Dim i As Integer = 1
+        Do While i < args.Length AndAlso args(i).Contains("=")
+            Dim setting As String() = args(i).Split(New Char() {"="c}, 2)
+            NewLateBinding.LateSet(target, Nothing, setting(0), New Object() {setting(1)}, Nothing, Nothing)
+            i += 1
+        Loop
+        Dim path As String() = args(i).Split("."c)
+        For Each accessor As String In path.Take(path.Length - 1)
+            target = NewLateBinding.LateGet(target, Nothing, accessor, New Object() {}, Nothing, Nothing, Nothing)
+        Next
+        Dim callArgs As Object() = args.Skip(i + 1).Cast(Of Object)().ToArray()
+        Dim copyBack(callArgs.Length - 1) As Boolean
+        For k As Integer = 0 To copyBack.Length - 1
+            copyBack(k) = True
+        Next
+        Dim result As Object = NewLateBinding.LateGet(target, Nothing, path(path.Length - 1), callArgs, Nothing, Nothing, copyBack)
+        Console.WriteLine("return: " & Convert.ToString(result))
+        For k As Integer = 0 To callArgs.Length - 1
+            Console.WriteLine("arg" & (k + 1) & ": " & Convert.ToString(callArgs(k)))
+        Next
+        Return 0
+    End Function
+
+End Module
