@@ -4,7 +4,7 @@ Imports VB = Microsoft.VisualBasic
 Imports System.Runtime.InteropServices
 
 Partial Public Class ImplAPRUN
-	Inherits PAYMENT.BASE
+	Inherits BASE
 
 
     ''' <summary>

@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic
 Imports System
 
 Partial Public Class ImplAPRUN
-    Inherits PAYMENT.BASE
+    Inherits BASE
 
 #Region "Private constants declarations"
     Private Const ERROR1 As String = "Xml file is not well formed."

@@ -2,7 +2,7 @@ Imports System.Text
 Imports COMMONPAY
 
 Public Class ImplBeneficiary
-    Inherits PAYMENT.BASE
+    Inherits BASE
 
 
 #Region " m_GetCreaBenefOpt "

@@ -1,7 +1,7 @@
 Imports PAYMENT.COMMONPAY.B002
 Imports Sage.Eb.Sync.Data
 Imports System.Data.OleDb
-Imports Interop.TranscodageLib
+Imports TranscodageLib
 Partial Public Class ImplIMP
     Inherits BASE
 

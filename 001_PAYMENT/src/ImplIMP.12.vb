@@ -9,7 +9,7 @@ Imports System.Math
 Imports Sage.Eb.COMMONPAY
 Imports Sage.Eb.Sync.Data
 Imports System.Reflection
-Imports Interop.TranscodageLib
+Imports TranscodageLib
 
 
 Partial Public Class ImplIMP

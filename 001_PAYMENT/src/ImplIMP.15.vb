@@ -3,7 +3,7 @@
 #End Region
 
 Partial Public Class ImplIMP
-    Inherits PAYMENT.BASE
+    Inherits BASE
 
 
 #Region "Private Methodes"

@@ -6,7 +6,7 @@ Imports System.Globalization
 Imports System.Text
 
 Partial Public Class ImplIMP
-	Inherits PAYMENT.BASE
+	Inherits BASE
 
 #Region "Implémentation de l'interface"
 

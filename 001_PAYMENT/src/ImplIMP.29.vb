@@ -17,7 +17,7 @@ Imports Sage.Eb.Paymentagency.SortableSepaItems
 Imports System.Globalization.CultureInfo
 
 Partial Public Class ImplIMP
-    Inherits PAYMENT.BASE
+    Inherits BASE
 
     ''' <summary>
     ''' Removes this entity's rows for one batch from the named temporary table, or from VIR_TMP

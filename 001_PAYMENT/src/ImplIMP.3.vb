@@ -14,7 +14,7 @@ Imports CommonTools
 #End Region
 
 Partial Public Class ImplIMP
-    Inherits PAYMENT.BASE
+    Inherits BASE
 
 #Region "Voids into ctrlListTrx1"
 

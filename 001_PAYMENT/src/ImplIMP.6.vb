@@ -8,7 +8,7 @@ Imports System.IO
 Imports ADODB
 
 Partial Public Class ImplIMP
-    Inherits PAYMENT.BASE
+    Inherits BASE
     '-----------------------------------------------------------------------
     'Implémentation des bénéficiaires / Traitement à partir d'un fichier xml
     '-----------------------------------------------------------------------

@@ -11,7 +11,7 @@ Imports System.Xml.XPath
 
 
 Public Class ImplMANDATS
-    Inherits PAYMENT.BASE
+    Inherits BASE
 
 #Region "DLL Import"
 

@@ -4,7 +4,7 @@ Imports System.Runtime.InteropServices
 Imports System.Text
 
 Partial Public Class ImplORDERPAY
-    Inherits PAYMENT.BASE
+    Inherits BASE
 
 #Region "Translation"
     ''' <summary>

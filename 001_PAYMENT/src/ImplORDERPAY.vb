@@ -10,7 +10,7 @@ Imports System.Data.OleDb
 Imports System.Globalization
 Imports System.Text
 Partial Public Class ImplORDERPAY
-    Inherits PAYMENT.BASE
+    Inherits BASE
 
     <System.Runtime.InteropServices.DllImport("kernel32.dll", CharSet:=System.Runtime.InteropServices.CharSet.Auto)> _
     Private Shared Function GetThreadLocale() As Integer
