@@ -337,9 +337,9 @@ Public Class BASE
         p_oCmd.Prepared = p_blnPrepared
     End Sub
 
-    Public Sub FreeDbContext(ByRef p_oRs As ADODB.Recordset, _
-                             ByRef p_oCmd As ADODB.Command, _
-                             ByRef p_oConn As ADODB.Connection, _
+    Public Sub FreeDbContext(Optional ByRef p_oRs As ADODB.Recordset = Nothing, _
+                             Optional ByRef p_oCmd As ADODB.Command = Nothing, _
+                             Optional ByRef p_oConn As ADODB.Connection = Nothing, _
                              Optional ByVal p_iTrans As Integer = 0)
 
         If Not p_oRs Is Nothing Then

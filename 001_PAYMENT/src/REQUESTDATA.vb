@@ -39,7 +39,7 @@ Public Class REQUESTDATA
     ''' <summary>
     ''' Get returns Nothing for a missing key. Set adds the key or overwrites its value.
     ''' </summary>
-    Public Overloads Property Item(ByVal p_Key As Object) As Object Implements _REQUESTDATA.Item
+    Default Public Overloads Property Item(ByVal p_Key As Object) As Object Implements _REQUESTDATA.Item
         Get
             Return m_hashTable(p_Key)
         End Get
