@@ -13,7 +13,7 @@ namespace ADODB
 
     public enum IsolationLevelEnum
     {
-        adXactUnspecified = -1, adXactBrowse = 256, adXactReadUncommitted = 256, adXactCursorStability = 4096,
+        adXactBrowse = 256, adXactReadUncommitted = 256, adXactCursorStability = 4096,
         adXactReadCommitted = 4096, adXactRepeatableRead = 65536, adXactSerializable = 1048576,
     }
 
@@ -36,9 +36,9 @@ namespace ADODB
     {
         adEmpty = 0, adSmallInt = 2, adInteger = 3, adSingle = 4, adDouble = 5, adBSTR = 8, adBoolean = 11,
         adVariant = 12, adTinyInt = 16, adUnsignedTinyInt = 17, adUnsignedSmallInt = 18, adUnsignedInt = 19,
-        adBigInt = 20, adUnsignedBigInt = 21, adGUID = 72, adBinary = 128, adChar = 129, adWChar = 130,
+        adBigInt = 20, adUnsignedBigInt = 21, adBinary = 128, adChar = 129, adWChar = 130,
         adNumeric = 131, adDBTime = 134, adDBTimeStamp = 135, adVarChar = 200, adLongVarChar = 201,
-        adVarWChar = 202, adLongVarWChar = 203, adVarBinary = 204,
+        adVarWChar = 202, adVarBinary = 204,
     }
 
     public class Connection
@@ -338,8 +338,7 @@ namespace ADODB
 
         internal static DataTypeEnum TypeOf(Type t, string db)
         {
-            db = (db ?? "").ToUpperInvariant();
-            if (t == typeof(string)) return db == "CHAR" ? DataTypeEnum.adWChar : db == "VARCHAR" ? DataTypeEnum.adVarWChar : DataTypeEnum.adLongVarWChar;
+            if (t == typeof(string)) return (db ?? "").StartsWith("CHAR") ? DataTypeEnum.adWChar : DataTypeEnum.adVarWChar;
             if (t == typeof(DateTime)) return DataTypeEnum.adDBTimeStamp;
             if (t == typeof(TimeSpan)) return DataTypeEnum.adDBTime;
             if (t == typeof(bool)) return DataTypeEnum.adBoolean;
@@ -355,7 +354,6 @@ namespace ADODB
             if (t == typeof(double)) return DataTypeEnum.adDouble;
             if (t == typeof(decimal)) return DataTypeEnum.adNumeric;
             if (t == typeof(byte[])) return DataTypeEnum.adVarBinary;
-            if (t == typeof(Guid)) return DataTypeEnum.adGUID;
             return DataTypeEnum.adVariant;
         }
     }
