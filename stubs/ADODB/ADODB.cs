@@ -236,9 +236,12 @@ namespace ADODB
         }
 
         /// <summary>Opens a recordset with no source, made of the appended fields.</summary>
-        public void Open() { Check2(); open = true; pos = 0; }
-
-        void Check2() { if (open) throw new COMException("Operation is not allowed when the object is open.", Ado.E_FAIL); }
+        public void Open()
+        {
+            if (open) throw new COMException("Operation is not allowed when the object is open.", Ado.E_FAIL);
+            open = true;
+            pos = 0;
+        }
 
         public void Close() { open = false; Rows.Clear(); pos = 0; }
 
