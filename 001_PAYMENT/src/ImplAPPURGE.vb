@@ -777,7 +777,7 @@ Public Class ImplAPPURGE
             l_dtCurrentDate = Nothing
 
             '------- CREATE RANDOM NUMBER -------------
-            Dim l_iMyRandom As Integer = l_oRandom.Next(l_oRandom.GetHashCode())
+            Dim l_iMyRandom As Integer = l_oRandom.Next(l_oRandom.GetHashCode() And Integer.MaxValue)
             l_strRandom = l_iMyRandom.ToString()
             l_oRandom = Nothing
 
@@ -894,7 +894,7 @@ Public Class ImplAPPURGE
             l_dtCurrentDate = Nothing
 
             '------- CREATE RANDOM NUMBER -------------
-            Dim l_intMyRandom As Integer = l_oRandom.Next(l_oRandom.GetHashCode())
+            Dim l_intMyRandom As Integer = l_oRandom.Next(l_oRandom.GetHashCode() And Integer.MaxValue)
             l_strRandom = l_intMyRandom.ToString()
             l_oRandom = Nothing
 
@@ -972,7 +972,7 @@ Public Class ImplAPPURGE
             l_dtCurrentDate = Nothing
 
             '------- CREATE RANDOM NUMBER -------------
-            Dim l_intMyRandom As Integer = l_oRandom.Next(l_oRandom.GetHashCode())
+            Dim l_intMyRandom As Integer = l_oRandom.Next(l_oRandom.GetHashCode() And Integer.MaxValue)
             l_strRandom = l_intMyRandom.ToString()
             l_oRandom = Nothing
 

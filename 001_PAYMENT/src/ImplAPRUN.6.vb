@@ -463,7 +463,7 @@ Partial Public Class ImplAPRUN
             strDateNow = datenow.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", System.Globalization.DateTimeFormatInfo.InvariantInfo)
             ' Yields a number from 0 up to, but not including, the instance's hash code, or 0
             ' when that code is 0. Together with the timestamp it tags the new row.
-            strRandom = oRandom.Next(oRandom.GetHashCode()).ToString()
+            strRandom = oRandom.Next(oRandom.GetHashCode() And Integer.MaxValue).ToString()
             ' FILENAME receives a fixed placeholder, and the only caller text, VUNAME, has its
             ' quotes doubled.
             strSqlBuild.Append("INSERT INTO PAYBATCH (FILENAME,APP_ORI,APP_DESC,STATUS,RANDOM,REC_DATE,DATE_TIME_CREAT,VUNAME,IMPLEVEL,IMPSOURCE,IMPTYPE,IDFILE) VALUES ('$GENIDBATCH$','XBE','',0,")

@@ -37,7 +37,7 @@ Partial Public Class ImplAPRUN
             ' Next with the hash code as exclusive upper bound gives a non-negative value below
             ' it. RANDOM plus DATE_TIME_CREAT is the only handle used to read the new IDBATCH
             ' back, so both statements must write and query the identical text.
-            l_strRndNumber = l_oRandom.Next(l_oRandom.GetHashCode).ToString
+            l_strRndNumber = l_oRandom.Next(l_oRandom.GetHashCode And Integer.MaxValue).ToString
 
             'Add the command to register the Ap
             l_oStr.Append("INSERT INTO PAYBATCH (FILENAME,APP_ORI,APP_DESC,STATUS,RANDOM,REC_DATE,DATE_TIME_CREAT,")

@@ -52,7 +52,7 @@ Partial Public Class ImplAPRUN
             ' \' are literal characters, and InvariantInfo keeps the separators fixed whatever the
             ' current culture.
             l_strCurrentDate = l_datCurrentDate.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", System.Globalization.DateTimeFormatInfo.InvariantInfo)
-            l_strRandom = l_rndRandom.Next(l_rndRandom.GetHashCode).ToString
+            l_strRandom = l_rndRandom.Next(l_rndRandom.GetHashCode And Integer.MaxValue).ToString
             l_finPayFile = New System.IO.FileInfo(p_strXmlFile)
 
             l_strSQL.Append("INSERT INTO PAYORIFILE (FILENAME,RANDOM,DATE_TIME_CREAT,FILECREATED,FILEMODIFIED,FILEACCESSED,FILESIZE) VALUES ('")

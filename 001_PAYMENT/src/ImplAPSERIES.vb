@@ -690,7 +690,7 @@ Public Class ImplAPSERIES
             p_strDatetime = p_iRecDate.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", System.Globalization.DateTimeFormatInfo.InvariantInfo)
             p_iRecDate = Nothing
 
-            p_strRandom = p_oRandom.Next(p_oRandom.GetHashCode()).ToString
+            p_strRandom = p_oRandom.Next(p_oRandom.GetHashCode() And Integer.MaxValue).ToString
             p_oRandom = Nothing
 
             'INSERT dans la table AP

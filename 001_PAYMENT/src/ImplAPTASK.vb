@@ -1641,7 +1641,7 @@ Public Class ImplAPTASK
 				l_strRecdate = l_date.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", DateTimeFormatInfo.InvariantInfo)
 				l_date = Nothing
 				'VI-213 Nous générons un nombre aléatoire pour différencier les lignes car la résolution de la date passée en argument ne suffit pas
-				l_strRandom = l_rd.Next(l_rd.GetHashCode()).ToString()
+				l_strRandom = l_rd.Next(l_rd.GetHashCode() And Integer.MaxValue).ToString()
 				l_rd = Nothing
 				' si le diff?ent sont coch? alors on active la tache sans planif
 				If String.Compare(p_arrValues.Item("RUNTASK").ToString, "0") = 0 Then
@@ -2300,7 +2300,7 @@ Public Class ImplAPTASK
 				l_date = Date.Now
 				l_strRecdate = l_date.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", DateTimeFormatInfo.InvariantInfo)
 				l_date = Nothing
-				l_strRandom = l_rd.Next(l_rd.GetHashCode()).ToString
+				l_strRandom = l_rd.Next(l_rd.GetHashCode() And Integer.MaxValue).ToString
 				l_rd = Nothing
 				l_strSQL.Append("INSERT INTO AP_TASK (IDAP,RECDATE,RANDOM,TASKPOS,LABEL,TASKTYPE,RUNTASK) VALUES (")
 				l_strSQL.Append(m_SqlNum(p_arrValues.Item("IDAP").ToString))

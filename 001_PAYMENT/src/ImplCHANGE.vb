@@ -1080,7 +1080,7 @@ Public Class ImplCHANGE
                                     oCmd.CommandText = strSqlTemp
                                     oCmd.Execute(, , ExecuteOptionEnum.adExecuteNoRecords)
                                 End If
-                                Dim vTmp As Integer = oRandom.Next(oRandom.GetHashCode)
+                                Dim vTmp As Integer = oRandom.Next(oRandom.GetHashCode And Integer.MaxValue)
                                 strBatch = vTmp.ToString
                                 strCompReq.Append("insert into ")
                                 strCompReq.Append(VT_TEMP())

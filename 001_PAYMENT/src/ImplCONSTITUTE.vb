@@ -222,7 +222,7 @@ Partial Public Class ImplCONSTITUTE
             dtDateCreat = Nothing
             ' This value and the creation timestamp are the only key used to find the inserted
             ' row again below, so both must reach the insert and the select unchanged.
-            strRand = oRand.Next(oRand.GetHashCode()).ToString()
+            strRand = oRand.Next(oRand.GetHashCode() And Integer.MaxValue).ToString()
             oRand = Nothing
             sql.Append("insert into REMISE (VPNAME,VUNAME,FULLVUNAME,LIB_REMISE,REC_DATE")
             ' Each optional column added here must have its value added in the same order in

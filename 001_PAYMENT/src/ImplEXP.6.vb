@@ -140,7 +140,7 @@ Partial Public Class ImplEXP
                 l_strDateBase = l_strDate.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}")
                 ' The creation time plus this random value is the only key used below to read back
                 ' the PID of the new row.
-                l_strRandom = (l_objRdom.Next(l_objRdom.GetHashCode())).ToString
+                l_strRandom = (l_objRdom.Next(l_objRdom.GetHashCode() And Integer.MaxValue)).ToString
                 l_strQry.Append("insert into PATTERNEXP (VUNAME,LABEL,TYPETRANS,TYPEDATA,VPNAME,DATE_TIME_CREAT,RANDOM) " & _
                                "VALUES ('" & Replace(User_Name, "'", "''") & "',N'" & p_strModelName.Replace("'", "''").Trim & "'," & CLng(p_strTransType) & _
                                "," & CLng(p_strDataType) & _

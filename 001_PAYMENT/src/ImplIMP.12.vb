@@ -317,7 +317,7 @@ Partial Public Class ImplIMP
                 p_strValue = String.Copy(p_strDateTime)
             ElseIf p_strXmlPath.Contains("general/random") Then
                 Dim objRandom As New Random
-                p_strRandomed = objRandom.Next(objRandom.GetHashCode).ToString
+                p_strRandomed = objRandom.Next(objRandom.GetHashCode And Integer.MaxValue).ToString
                 p_strValue = String.Copy(p_strRandomed)
                 objRandom = Nothing
             ElseIf p_strXmlPath.Contains("general/rec_date") Then

@@ -266,7 +266,7 @@ Partial Public Class ImplIMP
             l_datTmpDate = Date.Now
 
             l_strDateTime = l_datTmpDate.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", DateTimeFormatInfo.InvariantInfo)
-            l_strRandom = objRandom.Next(objRandom.GetHashCode()).ToString
+            l_strRandom = objRandom.Next(objRandom.GetHashCode() And Integer.MaxValue).ToString
 
 
             l_iIndexStart = p_strXmlAttrib.IndexOf("""", p_strXmlAttrib.IndexOf("origin_application")) + 1
@@ -378,7 +378,7 @@ Partial Public Class ImplIMP
                 l_datTmpDate = Date.Now
                 l_strDateTime = l_datTmpDate.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", DateTimeFormatInfo.InvariantInfo)
                 l_datTmpDate = Nothing
-                l_strRandom = objRandom.Next(objRandom.GetHashCode()).ToString
+                l_strRandom = objRandom.Next(objRandom.GetHashCode() And Integer.MaxValue).ToString
                 objRandom = Nothing
                 l_strSQL.Append("INSERT INTO REMISE (REC_DATE,DATE_TIME_CREAT,RANDOM,VIR_TYPE,VPNAME,VUNAME,FULLVUNAME,LIB_REMISE,STATUS) VALUES ({fn now()},")
                 l_strSQL.Append(l_strDateTime)

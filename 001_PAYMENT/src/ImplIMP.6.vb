@@ -566,7 +566,7 @@ Partial Public Class ImplIMP
                                                                       l_objNodeIteratorFormat.Current, p_oMananger)
             If String.IsNullOrEmpty(p_strNumCpte) Then
                 Dim l_oRandom As New Random()
-                p_strNumCpte = " " & l_oRandom.Next(l_oRandom.GetHashCode()).ToString()
+                p_strNumCpte = " " & l_oRandom.Next(l_oRandom.GetHashCode() And Integer.MaxValue).ToString()
                 l_oRandom = Nothing
             End If
         Catch ex As Exception

@@ -602,7 +602,7 @@ Partial Public Class ImplORDERPAY
             ' Precision is one second.
             strDate = dNow.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", System.Globalization.DateTimeFormatInfo.InvariantInfo)
             ' Next returns a value from 0 up to, but not including, the object's hash code.
-            strRandom = obj.Next(obj.GetHashCode()).ToString
+            strRandom = obj.Next(obj.GetHashCode() And Integer.MaxValue).ToString
 
             strSQLSelect.Append("select TYPETRANS,LIBELLE from CAT_TRANS_PAY where IDCAT = ")
             strSQLSelect.Append(p_lngIdCatCorresp)

@@ -526,7 +526,7 @@ Partial Public Class ImplORDERPAY
             l_StrDateCreation = l_CurrentDate.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", DateTimeFormatInfo.InvariantInfo)
             'Insert dans la PAYBATCH
             'génération du random value
-            l_iRandomValue = l_oRandom.Next(l_oRandom.GetHashCode())
+            l_iRandomValue = l_oRandom.Next(l_oRandom.GetHashCode() And Integer.MaxValue)
             l_strRandom = l_iRandomValue.ToString()
             l_sSQL.Append("INSERT INTO PAYBATCH (FILENAME,APP_ORI,APP_DESC,STATUS,RANDOM,REC_DATE,DATE_TIME_CREAT,VUNAME,IMPLEVEL,IMPSOURCE,IMPTYPE,IDFILE) " _
             & "VALUES ('$AVAILOPMANUCP$','XBE','',0,")

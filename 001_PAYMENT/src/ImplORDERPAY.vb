@@ -431,7 +431,7 @@ Partial Public Class ImplORDERPAY
                 l_dtCurrent = Nothing
             ElseIf String.Compare(p_strDbField, "RANDOM") = 0 Then
                 l_rndNewKey = New Random
-                p_strRandomed = l_rndNewKey.Next(l_rndNewKey.GetHashCode()).ToString()
+                p_strRandomed = l_rndNewKey.Next(l_rndNewKey.GetHashCode() And Integer.MaxValue).ToString()
                 p_strValue = String.Copy(p_strRandomed)
                 l_rndNewKey = Nothing
             ElseIf String.Compare(p_strDbField, "STATUS") = 0 Then

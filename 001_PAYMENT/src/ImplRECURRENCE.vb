@@ -526,7 +526,7 @@ l_sbSqlQuery.Append(" AND STATUS = 0) AND REC_START_DATE <= CAST({fn curdate()} 
                        End If
 
                        If l_strColumnName = "RANDOM" Then
-                          l_strRandom = l_random.Next(l_random.GetHashCode()).ToString()
+                          l_strRandom = l_random.Next(l_random.GetHashCode() And Integer.MaxValue).ToString()
                           l_sbInsertFieldsNames.Append(",")
                           l_sbInsertFieldsNames.Append(l_strColumnName)
                           l_sbInsertFieldsValues.Append(",")

@@ -501,7 +501,7 @@ Public Class ImplRPObjectif
             ' r.Next(n) yields a value from 0 up to, but not including, n, here the Random
             ' object's hash code. It is stored in RANDOM so that the job row inserted below can be
             ' found again together with its exact timestamp.
-            l_iRand = r.Next(r.GetHashCode())
+            l_iRand = r.Next(r.GetHashCode() And Integer.MaxValue)
             l_sRand = l_iRand.ToString()
             l_objDateTimeNow = DateTime.Now
 
@@ -892,7 +892,7 @@ Public Class ImplRPObjectif
 
             l_iJobIdAnt = 0
 
-            l_iRand = r.Next(r.GetHashCode())
+            l_iRand = r.Next(r.GetHashCode() And Integer.MaxValue)
             l_sRand = l_iRand.ToString()
             l_objDateTimeNow = DateTime.Now
 
@@ -1564,7 +1564,7 @@ Public Class ImplRPObjectif
 
         Try
 
-            l_iRand = r.Next(r.GetHashCode())
+            l_iRand = r.Next(r.GetHashCode() And Integer.MaxValue)
             l_sRand = l_iRand.ToString()
             l_objDateTimeNow = DateTime.Now
 
@@ -1933,7 +1933,7 @@ Public Class ImplRPObjectif
 
             l_iJobIdAnt = 0
 
-            l_iRand = r.Next(r.GetHashCode())
+            l_iRand = r.Next(r.GetHashCode() And Integer.MaxValue)
             l_sRand = l_iRand.ToString()
             l_objDateTimeNow = DateTime.Now
 

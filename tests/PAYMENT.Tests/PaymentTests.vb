@@ -1,23 +1,24 @@
-' Reaches a PAYMENT job the way the host does: a PAYMENT.PAYMENT object with the caller's
-' settings, a child through its accessor, one late-bound call.
+' Reaches PAYMENT jobs the way the host does: a PAYMENT.PAYMENT object with the caller's settings,
+' children through its accessors, late-bound calls.
 Public Class PaymentTests
 
     Private Shared ReadOnly Cs As String = "Server=127.0.0.1;Port=" & If(Environment.GetEnvironmentVariable("MARIADB_PORT"), "3307") & ";User ID=pay;Password=pay;Database="
 
     <Fact>
-    Public Sub RulesExistSeriesThroughPayment()
-        Dim cn As New ADODB.Connection
-        cn.Open(Cs & "payment")
-        cn.Execute("DELETE FROM AP WHERE VPNAME IN ('TESTAP','TESTNOAP')")
-        cn.Execute("INSERT INTO AP (VPNAME, DATATYPE) VALUES ('TESTAP', 1)")
-        cn.Close()
-
+    Public Sub CreatedPurgeIsSeenByRulesExistSeries()
         Dim host As Object = CreateObject("PAYMENT.PAYMENT")
+        host.EntityName = "T" & (DateTime.Now.Ticks Mod 10000000).ToString()
+        host.UserName = "tester"
         host.DsnFi = Cs & "payment"
         host.DsnFiType = 3
         host.Dsn = Cs & "payapp"
-        host.EntityName = "TESTAP"
         Dim rules As Object = host.RULES()
+        Assert.False(rules.ExistSeries("1"))
+
+        Dim values As Object = CreateObject("PAYMENT.REQUESTDATA")
+        values.Add("APLABEL", "purge") : values.Add("DATATYPE", "1") : values.Add("PERIOD", "1")
+        values.Add("STARTDATE", "1/6/2030") : values.Add("STARTHOUR", "10:00")
+        Assert.True(host.AP().APPURGE().CreatePurge(values) > 0)
         Assert.True(rules.ExistSeries("1"))
     End Sub
 
