@@ -367,8 +367,8 @@ namespace ScInterop
     }
 
     /// <summary>
-    /// A zoom Control interface is declared, but no zoom Handler interface is declared alongside
-    /// it.
+    /// A zoom Control interface is declared here; the zoom Handler interface is declared in
+    /// Interop.ScInterop.4.cs.
     /// </summary>
     [ComImport]
     [TypeLibTypeAttribute(0x10d0), GuidAttribute("64947D8B-2076-4518-8A1A-F63E7E508C8A")]

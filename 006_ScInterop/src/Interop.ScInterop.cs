@@ -3,7 +3,6 @@ namespace ScInterop
     using System;
     using System.Runtime.CompilerServices;
     using System.Runtime.InteropServices;
-    using VBA;
 
     /// <summary>
     /// ClassInterfaceType.None means no class interface is generated, so callers reach members only
