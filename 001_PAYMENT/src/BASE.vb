@@ -18,6 +18,9 @@ Public Class BASE
     'This property used to set the type of the financial database server 
     Private m_iDsnFiType As Short
 
+    'The installation folder of the product (certificates for electronic signature lie in its MdteCertif folder)
+    Private m_strInstallPath As String = Nothing
+
     'This property used to set the type of the component (paymentdatascrud.imp, paymentdataworkflow.imp, paymenttmpimp.imp)
     Private m_iCPType As Short
     'this property used to set the name of the component (paymentdatascrud, paymentdataworkflow, paymenttmpimp)
@@ -160,6 +163,18 @@ Public Class BASE
         End Get
         Set(ByVal Value As Short)
             Me.m_iDsnFiType = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The installation folder of the product
+    ''' </summary>
+    Public Property Install_Path() As String
+        Get
+            Return Me.m_strInstallPath
+        End Get
+        Set(ByVal Value As String)
+            Me.m_strInstallPath = Value
         End Set
     End Property
 
