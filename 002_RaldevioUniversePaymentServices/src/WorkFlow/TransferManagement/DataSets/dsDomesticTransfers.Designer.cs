@@ -6,6 +6,12 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
     /// <summary>
     ///Represents a strongly typed in-memory cache of data.
     ///</summary>
+    [global::System.Serializable()]
+    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
+    [global::System.ComponentModel.ToolboxItem(true)]
+    [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedDataSetSchema")]
+    [global::System.Xml.Serialization.XmlRootAttribute("dsDomesticTransfers")]
+    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsDomesticTransfers : global::System.Data.DataSet {
         /// <summary>
         ///Represents the strongly named DataTable class.
@@ -332,6 +338,102 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 xs.Add(dsSchema);
                 return type;
             }
+            private global::System.Data.DataColumn columnDOMESTIC_TRANSFER_ID;
+            private global::System.Data.DataColumn columnPAYMENT_CODE;
+            private global::System.Data.DataColumn columnSITE_NUMBER;
+            private global::System.Data.DataColumn columnBRANCH_CODE;
+            private global::System.Data.DataColumn columnRATE;
+            private global::System.Data.DataColumn columnSELL_BY_DATE;
+            private global::System.Data.DataColumn columnAIM;
+            private global::System.Data.DataColumn columnCHARGE_FLAG;
+            private global::System.Data.DataColumn columnPAYMENT_MODE;
+            private global::System.Data.DataColumn columnPAID_WARN_FLAG;
+            private global::System.Data.DataColumn columnPAID_WARN_MODE;
+            private global::System.Data.DataColumn columnPAID_WARN_CODE;
+            private global::System.Data.DataColumn columnWARN_BANK_FLAG;
+            private global::System.Data.DataColumn columnWARN_BANK_MODE;
+            private global::System.Data.DataColumn columnWARN_BANK_CODE;
+            private global::System.Data.DataColumn columnCONTRACT_PAY;
+            private global::System.Data.DataColumn columnINTRA_GROUP_PAY;
+            private global::System.Data.DataColumn columnIDENT_FLAG;
+            private global::System.Data.DataColumn columnPAY_EXC_FLAG;
+            private global::System.Data.DataColumn columnVARIOUS_LINE3;
+            private global::System.Data.DataColumn columnINVOICE1;
+            private global::System.Data.DataColumn columnINVOICE2;
+            private global::System.Data.DataColumn columnINVOICE3;
+            private global::System.Data.DataColumn columnINVOICE4;
+            private global::System.Data.DataColumn columnINVOICE5;
+            private global::System.Data.DataColumn columnINVOICE6;
+            private global::System.Data.DataColumn columnINVOICE7;
+            private global::System.Data.DataColumn columnTICKET_FLAG;
+            private global::System.Data.DataColumn columnCONFIRM_FLAG;
+            private global::System.Data.DataColumn columnDEPOSIT_FLAG;
+            private global::System.Data.DataColumn columnBENEFICIARY_CMP;
+            private global::System.Data.DataColumn columnZU_01;
+            private global::System.Data.DataColumn columnZU_02;
+            private global::System.Data.DataColumn columnZU_03;
+            private global::System.Data.DataColumn columnZU_04;
+            private global::System.Data.DataColumn columnZU_05;
+            private global::System.Data.DataColumn columnZU_06;
+            private global::System.Data.DataColumn columnZU_07;
+            private global::System.Data.DataColumn columnZU_08;
+            private global::System.Data.DataColumn columnZU_09;
+            private global::System.Data.DataColumn columnZU_10;
+            private global::System.Data.DataColumn columnPRIORITY;
+            private global::System.Data.DataColumn columnDUE_DATE;
+            private global::System.Data.DataColumn columnDIRECT_FLAG;
+            private global::System.Data.DataColumn columnBENEF_REFER;
+            private global::System.Data.DataColumn columnFINOPER_FLAG;
+            private global::System.Data.DataColumn columnNIF;
+            private global::System.Data.DataColumn columnNOF;
+            private global::System.Data.DataColumn columnCMP_SUFF;
+            private global::System.Data.DataColumn columnBENEFICIARY_SUFF;
+            private global::System.Data.DataColumn columnISIN_CODE;
+            private global::System.Data.DataColumn columnRTGS_FLAG;
+            private global::System.Data.DataColumn columnPURPOSE2;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowChanging;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowChanged;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowDeleting;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowDeleted;
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public DOMESTIC_TRANSFERDataTable() {
+                this.TableName = "DOMESTIC_TRANSFER";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataColumn PAYMENT_CODEColumn {
+                get {
+                    return this.columnPAYMENT_CODE;
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public override global::System.Data.DataTable Clone() {
+                DOMESTIC_TRANSFERDataTable cln = ((DOMESTIC_TRANSFERDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new DOMESTIC_TRANSFERDataTable();
+            }
         }
         
         /// <summary>
@@ -557,6 +659,477 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
             public global::System.Data.DataColumn CHARGE_ACCColumn {
                 get {
                     return this.columnCHARGE_ACC;
+                }
+            }
+        }
+        
+        private PAYMENTDataTable tablePAYMENT;
+        
+        private DOMESTIC_TRANSFERDataTable tableDOMESTIC_TRANSFER;
+        
+        private PAYMENT_SEALINGDataTable tablePAYMENT_SEALING;
+        
+        private global::System.Data.DataRelation relationPAYMENT_DOMESTIC_TRANSFER;
+        
+        private global::System.Data.DataRelation relationPAYMENT_PAYMENT_SEALING;
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public dsDomesticTransfers() {
+            this.BeginInit();
+            this.InitClass();
+            this.EndInit();
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public PAYMENTDataTable PAYMENT {
+            get {
+                return this.tablePAYMENT;
+            }
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public DOMESTIC_TRANSFERDataTable DOMESTIC_TRANSFER {
+            get {
+                return this.tableDOMESTIC_TRANSFER;
+            }
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public PAYMENT_SEALINGDataTable PAYMENT_SEALING {
+            get {
+                return this.tablePAYMENT_SEALING;
+            }
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public override global::System.Data.DataSet Clone() {
+            dsDomesticTransfers cln = ((dsDomesticTransfers)(base.Clone()));
+            cln.InitVars();
+            return cln;
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        protected override global::System.Xml.Schema.XmlSchema GetSchemaSerializable() {
+            global::System.IO.MemoryStream stream = new global::System.IO.MemoryStream();
+            this.WriteXmlSchema(new global::System.Xml.XmlTextWriter(stream, null));
+            stream.Position = 0;
+            return global::System.Xml.Schema.XmlSchema.Read(new global::System.Xml.XmlTextReader(stream), null);
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        internal void InitVars() {
+            this.InitVars(true);
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        internal void InitVars(bool initTable) {
+            this.tablePAYMENT = ((PAYMENTDataTable)(base.Tables["PAYMENT"]));
+            if ((initTable == true)) {
+                if ((this.tablePAYMENT != null)) {
+                    this.tablePAYMENT.InitVars();
+                }
+            }
+            this.tableDOMESTIC_TRANSFER = ((DOMESTIC_TRANSFERDataTable)(base.Tables["DOMESTIC_TRANSFER"]));
+            if ((initTable == true)) {
+                if ((this.tableDOMESTIC_TRANSFER != null)) {
+                    this.tableDOMESTIC_TRANSFER.InitVars();
+                }
+            }
+            this.tablePAYMENT_SEALING = ((PAYMENT_SEALINGDataTable)(base.Tables["PAYMENT_SEALING"]));
+            if ((initTable == true)) {
+                if ((this.tablePAYMENT_SEALING != null)) {
+                    this.tablePAYMENT_SEALING.InitVars();
+                }
+            }
+            this.relationPAYMENT_DOMESTIC_TRANSFER = this.Relations["PAYMENT_DOMESTIC_TRANSFER"];
+            this.relationPAYMENT_PAYMENT_SEALING = this.Relations["PAYMENT_PAYMENT_SEALING"];
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        private void InitClass() {
+            this.DataSetName = "dsDomesticTransfers";
+            this.Prefix = "";
+            this.Namespace = "http://tempuri.org/dsDomesticTransfers.xsd";
+            this.EnforceConstraints = true;
+            this.SchemaSerializationMode = global::System.Data.SchemaSerializationMode.IncludeSchema;
+            this.tablePAYMENT = new PAYMENTDataTable();
+            base.Tables.Add(this.tablePAYMENT);
+            this.tableDOMESTIC_TRANSFER = new DOMESTIC_TRANSFERDataTable();
+            base.Tables.Add(this.tableDOMESTIC_TRANSFER);
+            this.tablePAYMENT_SEALING = new PAYMENT_SEALINGDataTable();
+            base.Tables.Add(this.tablePAYMENT_SEALING);
+            this.relationPAYMENT_DOMESTIC_TRANSFER = new global::System.Data.DataRelation("PAYMENT_DOMESTIC_TRANSFER", new global::System.Data.DataColumn[] {
+                        this.tablePAYMENT.PAYMENT_CODEColumn}, new global::System.Data.DataColumn[] {
+                        this.tableDOMESTIC_TRANSFER.PAYMENT_CODEColumn}, false);
+            this.Relations.Add(this.relationPAYMENT_DOMESTIC_TRANSFER);
+            this.relationPAYMENT_PAYMENT_SEALING = new global::System.Data.DataRelation("PAYMENT_PAYMENT_SEALING", new global::System.Data.DataColumn[] {
+                        this.tablePAYMENT.PAYMENT_CODEColumn}, new global::System.Data.DataColumn[] {
+                        this.tablePAYMENT_SEALING.PAYMENT_CODEColumn}, false);
+            this.Relations.Add(this.relationPAYMENT_PAYMENT_SEALING);
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public static global::System.Xml.Schema.XmlSchemaComplexType GetTypedDataSetSchema(global::System.Xml.Schema.XmlSchemaSet xs) {
+            dsDomesticTransfers ds = new dsDomesticTransfers();
+            global::System.Xml.Schema.XmlSchemaComplexType type = new global::System.Xml.Schema.XmlSchemaComplexType();
+            global::System.Xml.Schema.XmlSchemaSequence sequence = new global::System.Xml.Schema.XmlSchemaSequence();
+            global::System.Xml.Schema.XmlSchemaAny any = new global::System.Xml.Schema.XmlSchemaAny();
+            any.Namespace = ds.Namespace;
+            sequence.Items.Add(any);
+            type.Particle = sequence;
+            global::System.Xml.Schema.XmlSchema dsSchema = ds.GetSchemaSerializable();
+            if ((xs.Contains(dsSchema.TargetNamespace) == false)) {
+                xs.Add(dsSchema);
+            }
+            return type;
+        }
+
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public delegate void PAYMENTRowChangeEventHandler(object sender, PAYMENTRowChangeEvent e);
+
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public delegate void DOMESTIC_TRANSFERRowChangeEventHandler(object sender, DOMESTIC_TRANSFERRowChangeEvent e);
+
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public delegate void PAYMENT_SEALINGRowChangeEventHandler(object sender, PAYMENT_SEALINGRowChangeEvent e);
+
+        /// <summary>
+        ///Represents the strongly named DataTable class.
+        ///</summary>
+        [global::System.Serializable()]
+        [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
+        public partial class PAYMENT_SEALINGDataTable : global::System.Data.TypedTableBase<PAYMENT_SEALINGRow> {
+            private global::System.Data.DataColumn columnPAYMENT_SEALING_ID;
+            private global::System.Data.DataColumn columnPAYMENT_CODE;
+            private global::System.Data.DataColumn columnSITE_NUMBER;
+            private global::System.Data.DataColumn columnSEALING_KEY;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENT_SEALINGRowChangeEventHandler PAYMENT_SEALINGRowChanging;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENT_SEALINGRowChangeEventHandler PAYMENT_SEALINGRowChanged;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENT_SEALINGRowChangeEventHandler PAYMENT_SEALINGRowDeleting;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENT_SEALINGRowChangeEventHandler PAYMENT_SEALINGRowDeleted;
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENT_SEALINGDataTable() {
+                this.TableName = "PAYMENT_SEALING";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataColumn PAYMENT_CODEColumn {
+                get {
+                    return this.columnPAYMENT_CODE;
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public override global::System.Data.DataTable Clone() {
+                PAYMENT_SEALINGDataTable cln = ((PAYMENT_SEALINGDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new PAYMENT_SEALINGDataTable();
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            internal void InitVars() {
+                this.columnPAYMENT_SEALING_ID = base.Columns["PAYMENT_SEALING_ID"];
+                this.columnPAYMENT_CODE = base.Columns["PAYMENT_CODE"];
+                this.columnSITE_NUMBER = base.Columns["SITE_NUMBER"];
+                this.columnSEALING_KEY = base.Columns["SEALING_KEY"];
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            private void InitClass() {
+                this.columnPAYMENT_SEALING_ID = new global::System.Data.DataColumn("PAYMENT_SEALING_ID", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPAYMENT_SEALING_ID);
+                this.columnPAYMENT_CODE = new global::System.Data.DataColumn("PAYMENT_CODE", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPAYMENT_CODE);
+                this.columnSITE_NUMBER = new global::System.Data.DataColumn("SITE_NUMBER", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnSITE_NUMBER);
+                this.columnSEALING_KEY = new global::System.Data.DataColumn("SEALING_KEY", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnSEALING_KEY);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnPAYMENT_SEALING_ID}, true));
+                this.columnPAYMENT_SEALING_ID.AutoIncrement = true;
+                this.columnPAYMENT_SEALING_ID.AllowDBNull = false;
+                this.columnPAYMENT_SEALING_ID.Unique = true;
+                this.columnPAYMENT_CODE.AllowDBNull = false;
+                this.columnPAYMENT_CODE.MaxLength = 13;
+                this.columnSITE_NUMBER.AllowDBNull = false;
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENT_SEALINGRow NewPAYMENT_SEALINGRow() {
+                return ((PAYMENT_SEALINGRow)(this.NewRow()));
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
+                return new PAYMENT_SEALINGRow(builder);
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override global::System.Type GetRowType() {
+                return typeof(PAYMENT_SEALINGRow);
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowChanged(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowChanged(e);
+                if ((this.PAYMENT_SEALINGRowChanged != null)) {
+                    this.PAYMENT_SEALINGRowChanged(this, new PAYMENT_SEALINGRowChangeEvent(((PAYMENT_SEALINGRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowChanging(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowChanging(e);
+                if ((this.PAYMENT_SEALINGRowChanging != null)) {
+                    this.PAYMENT_SEALINGRowChanging(this, new PAYMENT_SEALINGRowChangeEvent(((PAYMENT_SEALINGRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowDeleted(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowDeleted(e);
+                if ((this.PAYMENT_SEALINGRowDeleted != null)) {
+                    this.PAYMENT_SEALINGRowDeleted(this, new PAYMENT_SEALINGRowChangeEvent(((PAYMENT_SEALINGRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowDeleting(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowDeleting(e);
+                if ((this.PAYMENT_SEALINGRowDeleting != null)) {
+                    this.PAYMENT_SEALINGRowDeleting(this, new PAYMENT_SEALINGRowChangeEvent(((PAYMENT_SEALINGRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public void RemovePAYMENT_SEALINGRow(PAYMENT_SEALINGRow row) {
+                this.Rows.Remove(row);
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public static global::System.Xml.Schema.XmlSchemaComplexType GetTypedTableSchema(global::System.Xml.Schema.XmlSchemaSet xs) {
+                global::System.Xml.Schema.XmlSchemaComplexType type = new global::System.Xml.Schema.XmlSchemaComplexType();
+                global::System.Xml.Schema.XmlSchemaSequence sequence = new global::System.Xml.Schema.XmlSchemaSequence();
+                dsDomesticTransfers ds = new dsDomesticTransfers();
+                global::System.Xml.Schema.XmlSchemaAny any1 = new global::System.Xml.Schema.XmlSchemaAny();
+                any1.Namespace = "http://www.w3.org/2001/XMLSchema";
+                any1.MinOccurs = new decimal(0);
+                any1.MaxOccurs = decimal.MaxValue;
+                any1.ProcessContents = global::System.Xml.Schema.XmlSchemaContentProcessing.Lax;
+                sequence.Items.Add(any1);
+                global::System.Xml.Schema.XmlSchemaAny any2 = new global::System.Xml.Schema.XmlSchemaAny();
+                any2.Namespace = "urn:schemas-microsoft-com:xml-diffgram-v1";
+                any2.MinOccurs = new decimal(1);
+                any2.ProcessContents = global::System.Xml.Schema.XmlSchemaContentProcessing.Lax;
+                sequence.Items.Add(any2);
+                global::System.Xml.Schema.XmlSchemaAttribute attribute1 = new global::System.Xml.Schema.XmlSchemaAttribute();
+                attribute1.Name = "namespace";
+                attribute1.FixedValue = ds.Namespace;
+                type.Attributes.Add(attribute1);
+                global::System.Xml.Schema.XmlSchemaAttribute attribute2 = new global::System.Xml.Schema.XmlSchemaAttribute();
+                attribute2.Name = "tableTypeName";
+                attribute2.FixedValue = "PAYMENT_SEALINGDataTable";
+                type.Attributes.Add(attribute2);
+                type.Particle = sequence;
+                global::System.Xml.Schema.XmlSchema dsSchema = ds.GetSchemaSerializable();
+                if ((xs.Contains(dsSchema.TargetNamespace) == false)) {
+                    xs.Add(dsSchema);
+                }
+                return type;
+            }
+        }
+
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class PAYMENTRow : global::System.Data.DataRow {
+            
+            private PAYMENTDataTable tablePAYMENT;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            internal PAYMENTRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablePAYMENT = ((PAYMENTDataTable)(this.Table));
+            }
+        }
+
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class DOMESTIC_TRANSFERRow : global::System.Data.DataRow {
+            
+            private DOMESTIC_TRANSFERDataTable tableDOMESTIC_TRANSFER;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            internal DOMESTIC_TRANSFERRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tableDOMESTIC_TRANSFER = ((DOMESTIC_TRANSFERDataTable)(this.Table));
+            }
+        }
+
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class PAYMENT_SEALINGRow : global::System.Data.DataRow {
+            
+            private PAYMENT_SEALINGDataTable tablePAYMENT_SEALING;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            internal PAYMENT_SEALINGRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablePAYMENT_SEALING = ((PAYMENT_SEALINGDataTable)(this.Table));
+            }
+        }
+
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public class PAYMENTRowChangeEvent : global::System.EventArgs {
+            
+            private PAYMENTRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENTRowChangeEvent(PAYMENTRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENTRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
+
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public class DOMESTIC_TRANSFERRowChangeEvent : global::System.EventArgs {
+            
+            private DOMESTIC_TRANSFERRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public DOMESTIC_TRANSFERRowChangeEvent(DOMESTIC_TRANSFERRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public DOMESTIC_TRANSFERRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
+
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public class PAYMENT_SEALINGRowChangeEvent : global::System.EventArgs {
+            
+            private PAYMENT_SEALINGRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENT_SEALINGRowChangeEvent(PAYMENT_SEALINGRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENT_SEALINGRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
                 }
             }
         }

@@ -6,12 +6,6 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
     /// <summary>
     ///Represents a strongly typed in-memory cache of data.
     ///</summary>
-    [global::System.Serializable()]
-    [global::System.ComponentModel.DesignerCategoryAttribute("code")]
-    [global::System.ComponentModel.ToolboxItem(true)]
-    [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedDataSetSchema")]
-    [global::System.Xml.Serialization.XmlRootAttribute("dsInternationalTransfers")]
-    [global::System.ComponentModel.Design.HelpKeywordAttribute("vs.data.DataSet")]
     public partial class dsInternationalTransfers : global::System.Data.DataSet {
         /// <summary>
         ///Represents the strongly named DataTable class.
@@ -424,6 +418,289 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.columnCMP_SUFF = base.Columns["CMP_SUFF"];
                 this.columnINVOICE6 = base.Columns["INVOICE6"];
                 this.columnPURPOSE2 = base.Columns["PURPOSE2"];
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public INTERNAT_TRANSFERDataTable() {
+                this.TableName = "INTERNAT_TRANSFER";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataColumn PAYMENT_CODEColumn {
+                get {
+                    return this.columnPAYMENT_CODE;
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            private void InitClass() {
+                this.columnINTERNAT_TRANSFER_ID = new global::System.Data.DataColumn("INTERNAT_TRANSFER_ID", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnINTERNAT_TRANSFER_ID);
+                this.columnPAYMENT_CODE = new global::System.Data.DataColumn("PAYMENT_CODE", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPAYMENT_CODE);
+                this.columnSITE_NUMBER = new global::System.Data.DataColumn("SITE_NUMBER", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnSITE_NUMBER);
+                this.columnOCC_BRANCH = new global::System.Data.DataColumn("OCC_BRANCH", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnOCC_BRANCH);
+                this.columnCORRESPONDENT = new global::System.Data.DataColumn("CORRESPONDENT", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCORRESPONDENT);
+                this.columnRATE = new global::System.Data.DataColumn("RATE", typeof(decimal), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnRATE);
+                this.columnSELL_BY_DATE = new global::System.Data.DataColumn("SELL_BY_DATE", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnSELL_BY_DATE);
+                this.columnCHARGE_FLAG = new global::System.Data.DataColumn("CHARGE_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCHARGE_FLAG);
+                this.columnPAYMENT_MODE = new global::System.Data.DataColumn("PAYMENT_MODE", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPAYMENT_MODE);
+                this.columnCUR_PURCHASE_FLAG = new global::System.Data.DataColumn("CUR_PURCHASE_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCUR_PURCHASE_FLAG);
+                this.columnCUR_PURCHASE_REF = new global::System.Data.DataColumn("CUR_PURCHASE_REF", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCUR_PURCHASE_REF);
+                this.columnCUR_PURCHASE_DATE = new global::System.Data.DataColumn("CUR_PURCHASE_DATE", typeof(global::System.DateTime), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCUR_PURCHASE_DATE);
+                this.columnPAID_WARN = new global::System.Data.DataColumn("PAID_WARN", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPAID_WARN);
+                this.columnPAID_WARN_MODE = new global::System.Data.DataColumn("PAID_WARN_MODE", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPAID_WARN_MODE);
+                this.columnPAID_WARN_CODE = new global::System.Data.DataColumn("PAID_WARN_CODE", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPAID_WARN_CODE);
+                this.columnWARN_BANK_FLAG = new global::System.Data.DataColumn("WARN_BANK_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnWARN_BANK_FLAG);
+                this.columnWARN_BANK_MODE = new global::System.Data.DataColumn("WARN_BANK_MODE", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnWARN_BANK_MODE);
+                this.columnWARN_BANK_CODE = new global::System.Data.DataColumn("WARN_BANK_CODE", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnWARN_BANK_CODE);
+                this.columnCONTRACT_PAY = new global::System.Data.DataColumn("CONTRACT_PAY", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCONTRACT_PAY);
+                this.columnINTRA_GROUP_PAY = new global::System.Data.DataColumn("INTRA_GROUP_PAY", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnINTRA_GROUP_PAY);
+                this.columnSET_OFF_FLAG = new global::System.Data.DataColumn("SET_OFF_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnSET_OFF_FLAG);
+                this.columnPRIORITY = new global::System.Data.DataColumn("PRIORITY", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPRIORITY);
+                this.columnRTGS_FLAG = new global::System.Data.DataColumn("RTGS_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnRTGS_FLAG);
+                this.columnINSTRUCTION_FLAG = new global::System.Data.DataColumn("INSTRUCTION_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnINSTRUCTION_FLAG);
+                this.columnINSTRUCTION_TEXT = new global::System.Data.DataColumn("INSTRUCTION_TEXT", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnINSTRUCTION_TEXT);
+                this.columnIDENT_FLAG = new global::System.Data.DataColumn("IDENT_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnIDENT_FLAG);
+                this.columnPAYM_EXC_FLAG = new global::System.Data.DataColumn("PAYM_EXC_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPAYM_EXC_FLAG);
+                this.columnTICKET_FLAG = new global::System.Data.DataColumn("TICKET_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnTICKET_FLAG);
+                this.columnCONFIRM_FLAG = new global::System.Data.DataColumn("CONFIRM_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCONFIRM_FLAG);
+                this.columnDEPOSIT_FLAG = new global::System.Data.DataColumn("DEPOSIT_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnDEPOSIT_FLAG);
+                this.columnBENEFICIARY_CMP = new global::System.Data.DataColumn("BENEFICIARY_CMP", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnBENEFICIARY_CMP);
+                this.columnBENEFICIARY_CLIENT = new global::System.Data.DataColumn("BENEFICIARY_CLIENT", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnBENEFICIARY_CLIENT);
+                this.columnCHARGE_ACC = new global::System.Data.DataColumn("CHARGE_ACC", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCHARGE_ACC);
+                this.columnOCC_FLAG = new global::System.Data.DataColumn("OCC_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnOCC_FLAG);
+                this.columnAMOUNT_FLAG = new global::System.Data.DataColumn("AMOUNT_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnAMOUNT_FLAG);
+                this.columnBEN_THP_EXTRA_FLAG = new global::System.Data.DataColumn("BEN_THP_EXTRA_FLAG", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnBEN_THP_EXTRA_FLAG);
+                this.columnBRANCH_CODE = new global::System.Data.DataColumn("BRANCH_CODE", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnBRANCH_CODE);
+                this.columnCLIENT_CODE = new global::System.Data.DataColumn("CLIENT_CODE", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCLIENT_CODE);
+                this.columnZU_01 = new global::System.Data.DataColumn("ZU_01", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnZU_01);
+                this.columnZU_02 = new global::System.Data.DataColumn("ZU_02", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnZU_02);
+                this.columnZU_03 = new global::System.Data.DataColumn("ZU_03", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnZU_03);
+                this.columnZU_04 = new global::System.Data.DataColumn("ZU_04", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnZU_04);
+                this.columnZU_05 = new global::System.Data.DataColumn("ZU_05", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnZU_05);
+                this.columnZU_06 = new global::System.Data.DataColumn("ZU_06", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnZU_06);
+                this.columnZU_07 = new global::System.Data.DataColumn("ZU_07", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnZU_07);
+                this.columnZU_08 = new global::System.Data.DataColumn("ZU_08", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnZU_08);
+                this.columnZU_09 = new global::System.Data.DataColumn("ZU_09", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnZU_09);
+                this.columnZU_10 = new global::System.Data.DataColumn("ZU_10", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnZU_10);
+                this.columnR_CHARGE_ACC_ID = new global::System.Data.DataColumn("R_CHARGE_ACC_ID", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnR_CHARGE_ACC_ID);
+                this.columnROWVERSION = new global::System.Data.DataColumn("ROWVERSION", typeof(byte[]), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnROWVERSION);
+                this.columnAIM = new global::System.Data.DataColumn("AIM", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnAIM);
+                this.columnDIRECT_FLAG = new global::System.Data.DataColumn("DIRECT_FLAG", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnDIRECT_FLAG);
+                this.columnBENEF_REFER = new global::System.Data.DataColumn("BENEF_REFER", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnBENEF_REFER);
+                this.columnFINOPER_FLAG = new global::System.Data.DataColumn("FINOPER_FLAG", typeof(bool), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnFINOPER_FLAG);
+                this.columnNIF = new global::System.Data.DataColumn("NIF", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnNIF);
+                this.columnNOF = new global::System.Data.DataColumn("NOF", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnNOF);
+                this.columnISIN_CODE = new global::System.Data.DataColumn("ISIN_CODE", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnISIN_CODE);
+                this.columnINVOICE1 = new global::System.Data.DataColumn("INVOICE1", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnINVOICE1);
+                this.columnINVOICE2 = new global::System.Data.DataColumn("INVOICE2", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnINVOICE2);
+                this.columnINVOICE3 = new global::System.Data.DataColumn("INVOICE3", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnINVOICE3);
+                this.columnINVOICE4 = new global::System.Data.DataColumn("INVOICE4", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnINVOICE4);
+                this.columnINVOICE5 = new global::System.Data.DataColumn("INVOICE5", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnINVOICE5);
+                this.columnBENEFICIARY_SUFF = new global::System.Data.DataColumn("BENEFICIARY_SUFF", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnBENEFICIARY_SUFF);
+                this.columnCMP_SUFF = new global::System.Data.DataColumn("CMP_SUFF", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnCMP_SUFF);
+                this.columnINVOICE6 = new global::System.Data.DataColumn("INVOICE6", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnINVOICE6);
+                this.columnPURPOSE2 = new global::System.Data.DataColumn("PURPOSE2", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPURPOSE2);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnINTERNAT_TRANSFER_ID}, true));
+                this.columnINTERNAT_TRANSFER_ID.AutoIncrement = true;
+                this.columnINTERNAT_TRANSFER_ID.AllowDBNull = false;
+                this.columnINTERNAT_TRANSFER_ID.Unique = true;
+                this.columnPAYMENT_CODE.AllowDBNull = false;
+                this.columnPAYMENT_CODE.MaxLength = 13;
+                this.columnSITE_NUMBER.AllowDBNull = false;
+                this.columnOCC_BRANCH.MaxLength = 8;
+                this.columnCORRESPONDENT.MaxLength = 11;
+                this.columnCUR_PURCHASE_REF.MaxLength = 16;
+                this.columnPAID_WARN_CODE.MaxLength = 35;
+                this.columnWARN_BANK_CODE.MaxLength = 35;
+                this.columnINSTRUCTION_TEXT.MaxLength = 35;
+                this.columnBENEFICIARY_CMP.MaxLength = 8;
+                this.columnBENEFICIARY_CLIENT.MaxLength = 10;
+                this.columnCHARGE_ACC.MaxLength = 10;
+                this.columnBRANCH_CODE.MaxLength = 8;
+                this.columnCLIENT_CODE.MaxLength = 10;
+                this.columnZU_01.MaxLength = 50;
+                this.columnZU_02.MaxLength = 50;
+                this.columnZU_03.MaxLength = 50;
+                this.columnZU_04.MaxLength = 50;
+                this.columnZU_05.MaxLength = 50;
+                this.columnZU_06.MaxLength = 50;
+                this.columnZU_07.MaxLength = 50;
+                this.columnZU_08.MaxLength = 50;
+                this.columnZU_09.MaxLength = 50;
+                this.columnZU_10.MaxLength = 50;
+                this.columnROWVERSION.ReadOnly = true;
+                this.columnINVOICE1.MaxLength = 27;
+                this.columnINVOICE2.MaxLength = 27;
+                this.columnINVOICE3.MaxLength = 27;
+                this.columnINVOICE4.MaxLength = 27;
+                this.columnINVOICE5.MaxLength = 27;
+                this.columnINVOICE6.MaxLength = 27;
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public INTERNAT_TRANSFERRow NewINTERNAT_TRANSFERRow() {
+                return ((INTERNAT_TRANSFERRow)(this.NewRow()));
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
+                return new INTERNAT_TRANSFERRow(builder);
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override global::System.Type GetRowType() {
+                return typeof(INTERNAT_TRANSFERRow);
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowChanged(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowChanged(e);
+                if ((this.rowChangedHandler != null)) {
+                    this.rowChangedHandler(this, new INTERNAT_TRANSFERRowChangeEvent(((INTERNAT_TRANSFERRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowChanging(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowChanging(e);
+                if ((this.rowChangingHandler != null)) {
+                    this.rowChangingHandler(this, new INTERNAT_TRANSFERRowChangeEvent(((INTERNAT_TRANSFERRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowDeleted(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowDeleted(e);
+                if ((this.rowDeletedHandler != null)) {
+                    this.rowDeletedHandler(this, new INTERNAT_TRANSFERRowChangeEvent(((INTERNAT_TRANSFERRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowDeleting(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowDeleting(e);
+                if ((this.rowDeletingHandler != null)) {
+                    this.rowDeletingHandler(this, new INTERNAT_TRANSFERRowChangeEvent(((INTERNAT_TRANSFERRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public void RemoveINTERNAT_TRANSFERRow(INTERNAT_TRANSFERRow row) {
+                this.Rows.Remove(row);
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public static global::System.Xml.Schema.XmlSchemaComplexType GetTypedTableSchema(global::System.Xml.Schema.XmlSchemaSet xs) {
+                global::System.Xml.Schema.XmlSchemaComplexType type = new global::System.Xml.Schema.XmlSchemaComplexType();
+                global::System.Xml.Schema.XmlSchemaSequence sequence = new global::System.Xml.Schema.XmlSchemaSequence();
+                dsInternationalTransfers ds = new dsInternationalTransfers();
+                global::System.Xml.Schema.XmlSchemaAny any1 = new global::System.Xml.Schema.XmlSchemaAny();
+                any1.Namespace = "http://www.w3.org/2001/XMLSchema";
+                any1.MinOccurs = new decimal(0);
+                any1.MaxOccurs = decimal.MaxValue;
+                any1.ProcessContents = global::System.Xml.Schema.XmlSchemaContentProcessing.Lax;
+                sequence.Items.Add(any1);
+                global::System.Xml.Schema.XmlSchemaAny any2 = new global::System.Xml.Schema.XmlSchemaAny();
+                any2.Namespace = "urn:schemas-microsoft-com:xml-diffgram-v1";
+                any2.MinOccurs = new decimal(1);
+                any2.ProcessContents = global::System.Xml.Schema.XmlSchemaContentProcessing.Lax;
+                sequence.Items.Add(any2);
+                global::System.Xml.Schema.XmlSchemaAttribute attribute1 = new global::System.Xml.Schema.XmlSchemaAttribute();
+                attribute1.Name = "namespace";
+                attribute1.FixedValue = ds.Namespace;
+                type.Attributes.Add(attribute1);
+                global::System.Xml.Schema.XmlSchemaAttribute attribute2 = new global::System.Xml.Schema.XmlSchemaAttribute();
+                attribute2.Name = "tableTypeName";
+                attribute2.FixedValue = "INTERNAT_TRANSFERDataTable";
+                type.Attributes.Add(attribute2);
+                type.Particle = sequence;
+                global::System.Xml.Schema.XmlSchema dsSchema = ds.GetSchemaSerializable();
+                if ((xs.Contains(dsSchema.TargetNamespace) == false)) {
+                    xs.Add(dsSchema);
+                }
+                return type;
             }
         }
     }

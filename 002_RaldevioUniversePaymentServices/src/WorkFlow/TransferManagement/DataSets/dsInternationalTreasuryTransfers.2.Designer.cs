@@ -40,6 +40,151 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.InitClass();
                 this.EndInit();
             }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataColumn PAYMENT_CODEColumn {
+                get {
+                    return this.columnPAYMENT_CODE;
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public override global::System.Data.DataTable Clone() {
+                PAYMENT_SEALINGDataTable cln = ((PAYMENT_SEALINGDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override global::System.Data.DataTable CreateInstance() {
+                return new PAYMENT_SEALINGDataTable();
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            internal void InitVars() {
+                this.columnPAYMENT_SEALING_ID = base.Columns["PAYMENT_SEALING_ID"];
+                this.columnPAYMENT_CODE = base.Columns["PAYMENT_CODE"];
+                this.columnSITE_NUMBER = base.Columns["SITE_NUMBER"];
+                this.columnSEALING_KEY = base.Columns["SEALING_KEY"];
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            private void InitClass() {
+                this.columnPAYMENT_SEALING_ID = new global::System.Data.DataColumn("PAYMENT_SEALING_ID", typeof(int), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPAYMENT_SEALING_ID);
+                this.columnPAYMENT_CODE = new global::System.Data.DataColumn("PAYMENT_CODE", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnPAYMENT_CODE);
+                this.columnSITE_NUMBER = new global::System.Data.DataColumn("SITE_NUMBER", typeof(short), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnSITE_NUMBER);
+                this.columnSEALING_KEY = new global::System.Data.DataColumn("SEALING_KEY", typeof(string), null, global::System.Data.MappingType.Element);
+                base.Columns.Add(this.columnSEALING_KEY);
+                this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
+                                this.columnPAYMENT_SEALING_ID}, true));
+                this.columnPAYMENT_SEALING_ID.AutoIncrement = true;
+                this.columnPAYMENT_SEALING_ID.AllowDBNull = false;
+                this.columnPAYMENT_SEALING_ID.Unique = true;
+                this.columnPAYMENT_CODE.AllowDBNull = false;
+                this.columnPAYMENT_CODE.MaxLength = 13;
+                this.columnSITE_NUMBER.AllowDBNull = false;
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENT_SEALINGRow NewPAYMENT_SEALINGRow() {
+                return ((PAYMENT_SEALINGRow)(this.NewRow()));
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override global::System.Data.DataRow NewRowFromBuilder(global::System.Data.DataRowBuilder builder) {
+                return new PAYMENT_SEALINGRow(builder);
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override global::System.Type GetRowType() {
+                return typeof(PAYMENT_SEALINGRow);
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowChanged(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowChanged(e);
+                if ((this.paymentSealingRowChanged != null)) {
+                    this.paymentSealingRowChanged(this, new PAYMENT_SEALINGRowChangeEvent(((PAYMENT_SEALINGRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowChanging(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowChanging(e);
+                if ((this.paymentSealingRowChanging != null)) {
+                    this.paymentSealingRowChanging(this, new PAYMENT_SEALINGRowChangeEvent(((PAYMENT_SEALINGRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowDeleted(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowDeleted(e);
+                if ((this.paymentSealingRowDeleted != null)) {
+                    this.paymentSealingRowDeleted(this, new PAYMENT_SEALINGRowChangeEvent(((PAYMENT_SEALINGRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            protected override void OnRowDeleting(global::System.Data.DataRowChangeEventArgs e) {
+                base.OnRowDeleting(e);
+                if ((this.paymentSealingRowDeleting != null)) {
+                    this.paymentSealingRowDeleting(this, new PAYMENT_SEALINGRowChangeEvent(((PAYMENT_SEALINGRow)(e.Row)), e.Action));
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public void RemovePAYMENT_SEALINGRow(PAYMENT_SEALINGRow row) {
+                this.Rows.Remove(row);
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public static global::System.Xml.Schema.XmlSchemaComplexType GetTypedTableSchema(global::System.Xml.Schema.XmlSchemaSet xs) {
+                global::System.Xml.Schema.XmlSchemaComplexType type = new global::System.Xml.Schema.XmlSchemaComplexType();
+                global::System.Xml.Schema.XmlSchemaSequence sequence = new global::System.Xml.Schema.XmlSchemaSequence();
+                dsInternationalTreasuryTransfers ds = new dsInternationalTreasuryTransfers();
+                global::System.Xml.Schema.XmlSchemaAny any1 = new global::System.Xml.Schema.XmlSchemaAny();
+                any1.Namespace = "http://www.w3.org/2001/XMLSchema";
+                any1.MinOccurs = new decimal(0);
+                any1.MaxOccurs = decimal.MaxValue;
+                any1.ProcessContents = global::System.Xml.Schema.XmlSchemaContentProcessing.Lax;
+                sequence.Items.Add(any1);
+                global::System.Xml.Schema.XmlSchemaAny any2 = new global::System.Xml.Schema.XmlSchemaAny();
+                any2.Namespace = "urn:schemas-microsoft-com:xml-diffgram-v1";
+                any2.MinOccurs = new decimal(1);
+                any2.ProcessContents = global::System.Xml.Schema.XmlSchemaContentProcessing.Lax;
+                sequence.Items.Add(any2);
+                global::System.Xml.Schema.XmlSchemaAttribute attribute1 = new global::System.Xml.Schema.XmlSchemaAttribute();
+                attribute1.Name = "namespace";
+                attribute1.FixedValue = ds.Namespace;
+                type.Attributes.Add(attribute1);
+                global::System.Xml.Schema.XmlSchemaAttribute attribute2 = new global::System.Xml.Schema.XmlSchemaAttribute();
+                attribute2.Name = "tableTypeName";
+                attribute2.FixedValue = "PAYMENT_SEALINGDataTable";
+                type.Attributes.Add(attribute2);
+                type.Particle = sequence;
+                global::System.Xml.Schema.XmlSchema dsSchema = ds.GetSchemaSerializable();
+                if ((xs.Contains(dsSchema.TargetNamespace) == false)) {
+                    xs.Add(dsSchema);
+                }
+                return type;
+            }
         }
 
         [global::System.Serializable()]
@@ -444,6 +589,86 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 }
                 xs.Add(dsSchema);
                 return type;
+            }
+            private global::System.Data.DataColumn columnINTRAGRP_TRANSFER_ID;
+            private global::System.Data.DataColumn columnPAYMENT_CODE;
+            private global::System.Data.DataColumn columnSITE_NUMBER;
+            private global::System.Data.DataColumn columnBENEFICIARY_CMP;
+            private global::System.Data.DataColumn columnCORRESPONDENT;
+            private global::System.Data.DataColumn columnRATE;
+            private global::System.Data.DataColumn columnSELL_BY_DATE;
+            private global::System.Data.DataColumn columnCHARGE_FLAG;
+            private global::System.Data.DataColumn columnPAYMENT_MODE;
+            private global::System.Data.DataColumn columnCUR_PURCHASE_FLAG;
+            private global::System.Data.DataColumn columnCUR_PURCHASE_REF;
+            private global::System.Data.DataColumn columnCUR_PURCHASE_DATE;
+            private global::System.Data.DataColumn columnPAID_WARN;
+            private global::System.Data.DataColumn columnPAID_WARN_MODE;
+            private global::System.Data.DataColumn columnPAID_WARN_CODE;
+            private global::System.Data.DataColumn columnWARN_BANK_FLAG;
+            private global::System.Data.DataColumn columnWARN_BANK_MODE;
+            private global::System.Data.DataColumn columnWARN_BANK_CODE;
+            private global::System.Data.DataColumn columnCONTRACT_PAY;
+            private global::System.Data.DataColumn columnINTRA_GROUP_PAY;
+            private global::System.Data.DataColumn columnSET_OFF_FLAG;
+            private global::System.Data.DataColumn columnPRIORITY;
+            private global::System.Data.DataColumn columnRTGS_FLAG;
+            private global::System.Data.DataColumn columnINSTRUCTION_FLAG;
+            private global::System.Data.DataColumn columnINSTRUCTION_TEXT;
+            private global::System.Data.DataColumn columnIDENT_FLAG;
+            private global::System.Data.DataColumn columnPAYM_EXC_FLAG;
+            private global::System.Data.DataColumn columnTICKET_FLAG;
+            private global::System.Data.DataColumn columnCONFIRM_FLAG;
+            private global::System.Data.DataColumn columnDEPOSIT_FLAG;
+            private global::System.Data.DataColumn columnCHARGE_ACC;
+            private global::System.Data.DataColumn columnOCC_FLAG;
+            private global::System.Data.DataColumn columnOCC_BRANCH;
+            private global::System.Data.DataColumn columnAMOUNT_FLAG;
+            private global::System.Data.DataColumn columnBRANCH_CODE;
+            private global::System.Data.DataColumn columnBEN_CASH_CMP;
+            private global::System.Data.DataColumn columnZU_01;
+            private global::System.Data.DataColumn columnZU_02;
+            private global::System.Data.DataColumn columnZU_03;
+            private global::System.Data.DataColumn columnZU_04;
+            private global::System.Data.DataColumn columnZU_05;
+            private global::System.Data.DataColumn columnZU_06;
+            private global::System.Data.DataColumn columnZU_07;
+            private global::System.Data.DataColumn columnZU_08;
+            private global::System.Data.DataColumn columnZU_09;
+            private global::System.Data.DataColumn columnZU_10;
+            private global::System.Data.DataColumn columnR_CHARGE_ACC_ID;
+            private global::System.Data.DataColumn columnROWVERSION;
+            private global::System.Data.DataColumn columnCMP_SUFF;
+            private global::System.Data.DataColumn columnBENEFICIARY_SUFF;
+            private global::System.Data.DataColumn columnAIM;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowChanging;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowChanged;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowDeleting;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowDeleted;
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public INTRAGRP_TRANSFERDataTable() {
+                this.TableName = "INTRAGRP_TRANSFER";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataColumn PAYMENT_CODEColumn {
+                get {
+                    return this.columnPAYMENT_CODE;
+                }
             }
         }
     }

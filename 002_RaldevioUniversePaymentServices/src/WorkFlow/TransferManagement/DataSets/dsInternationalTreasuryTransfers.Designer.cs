@@ -396,6 +396,407 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 xs.Add(dsSchema);
                 return type;
             }
+            private global::System.Data.DataColumn columnPAYMENT_ID;
+            private global::System.Data.DataColumn columnPAYMENT_CODE;
+            private global::System.Data.DataColumn columnSITE_NUMBER;
+            private global::System.Data.DataColumn columnCHARGE_ACC;
+            private global::System.Data.DataColumn columnACC_CODE;
+            private global::System.Data.DataColumn columnDEPOSIT_CODE;
+            private global::System.Data.DataColumn columnTYPE;
+            private global::System.Data.DataColumn columnREFERENCE;
+            private global::System.Data.DataColumn columnSTATUS;
+            private global::System.Data.DataColumn columnAMOUNT;
+            private global::System.Data.DataColumn columnBOOK_DATE;
+            private global::System.Data.DataColumn columnBUDGET_CODE;
+            private global::System.Data.DataColumn columnPURPOSE_LINE1;
+            private global::System.Data.DataColumn columnPURPOSE_LINE2;
+            private global::System.Data.DataColumn columnPURPOSE_LINE3;
+            private global::System.Data.DataColumn columnPURPOSE_LINE4;
+            private global::System.Data.DataColumn columnVARIOUS_LINE1;
+            private global::System.Data.DataColumn columnVARIOUS_LINE2;
+            private global::System.Data.DataColumn columnCREATION_DATE;
+            private global::System.Data.DataColumn columnCREATION_TIME;
+            private global::System.Data.DataColumn columnUPDATE_DATE;
+            private global::System.Data.DataColumn columnUPDATE_TIME;
+            private global::System.Data.DataColumn columnVALIDATION_DATE;
+            private global::System.Data.DataColumn columnVALIDATION_TIME;
+            private global::System.Data.DataColumn columnPERMISSION_DATE;
+            private global::System.Data.DataColumn columnPERMISSION_TIME;
+            private global::System.Data.DataColumn columnPREPARATION_DATE;
+            private global::System.Data.DataColumn columnPREPARATION_TIME;
+            private global::System.Data.DataColumn columnDELIVERY_DATE;
+            private global::System.Data.DataColumn columnDELIVERY_TIME;
+            private global::System.Data.DataColumn columnSIGNING_DATE;
+            private global::System.Data.DataColumn columnSENDING_DATE;
+            private global::System.Data.DataColumn columnPAYMENT_DATE;
+            private global::System.Data.DataColumn columnORIGIN;
+            private global::System.Data.DataColumn columnORIGIN_TEXT;
+            private global::System.Data.DataColumn columnTICKET_FLAG;
+            private global::System.Data.DataColumn columnFORMAT_CODE;
+            private global::System.Data.DataColumn columnREGIME_CODE;
+            private global::System.Data.DataColumn columnPROTOCOL_CODE;
+            private global::System.Data.DataColumn columnBENEFICIARY_CMP;
+            private global::System.Data.DataColumn columnCMP_CODE;
+            private global::System.Data.DataColumn columnCUR_CODE;
+            private global::System.Data.DataColumn columnCOUNTRY_CODE;
+            private global::System.Data.DataColumn columnCLIENT_CODE;
+            private global::System.Data.DataColumn columnECO_CODE;
+            private global::System.Data.DataColumn columnTRANSACTION_CODE;
+            private global::System.Data.DataColumn columnRANK;
+            private global::System.Data.DataColumn columnDEP_SITE_NUMBER;
+            private global::System.Data.DataColumn columnCLIENT_BANK_CUR;
+            private global::System.Data.DataColumn columnLINK_NUMBER;
+            private global::System.Data.DataColumn columnCASH_FLAG;
+            private global::System.Data.DataColumn columnCASH_CMP;
+            private global::System.Data.DataColumn columnCASH_ACC;
+            private global::System.Data.DataColumn columnTHP_EXTRA_FLAG;
+            private global::System.Data.DataColumn columnROWVERSION;
+            private global::System.Data.DataColumn columnCORRESPONDENCE;
+            private global::System.Data.DataColumn columnBENEFICIARY_CLIENT;
+            private global::System.Data.DataColumn columnSELL_BY_DATE;
+            private global::System.Data.DataColumn columnAIM;
+            private global::System.Data.DataColumn columnCREATION_USER_ID;
+            private global::System.Data.DataColumn columnUPDATE_USER_ID;
+            private global::System.Data.DataColumn columnVALIDATION_USER_ID;
+            private global::System.Data.DataColumn columnPERMISSION_USER_ID;
+            private global::System.Data.DataColumn columnPREPARATION_USER_ID;
+            private global::System.Data.DataColumn columnDELIVERY_USER_ID;
+            private global::System.Data.DataColumn columnR_ACCOUNT_ID;
+            private global::System.Data.DataColumn columnR_CASH_ACCOUNT_ID;
+            private global::System.Data.DataColumn columnR_CLIENT_BANK_ID;
+            private global::System.Data.DataColumn columnADJUST_FLAG;
+            private global::System.Data.DataColumn columnBEN_CASH_CMP;
+            private global::System.Data.DataColumn columnEXPORTED;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENTRowChangeEventHandler PAYMENTRowChanging;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENTRowChangeEventHandler PAYMENTRowChanged;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENTRowChangeEventHandler PAYMENTRowDeleting;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENTRowChangeEventHandler PAYMENTRowDeleted;
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENTDataTable() {
+                this.TableName = "PAYMENT";
+                this.BeginInit();
+                this.InitClass();
+                this.EndInit();
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataColumn PAYMENT_CODEColumn {
+                get {
+                    return this.columnPAYMENT_CODE;
+                }
+            }
+
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public override global::System.Data.DataTable Clone() {
+                PAYMENTDataTable cln = ((PAYMENTDataTable)(base.Clone()));
+                cln.InitVars();
+                return cln;
+            }
+        }
+        
+        private PAYMENTDataTable tablePAYMENT;
+        
+        private INTRAGRP_TRANSFERDataTable tableINTRAGRP_TRANSFER;
+        
+        private PAYMENT_SEALINGDataTable tablePAYMENT_SEALING;
+        
+        private global::System.Data.DataRelation relationPAYMENT_INTRAGRP_TRANSFER;
+        
+        private global::System.Data.DataRelation relationPAYMENT_PAYMENT_SEALING;
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public dsInternationalTreasuryTransfers() {
+            this.BeginInit();
+            this.InitClass();
+            this.EndInit();
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public PAYMENTDataTable PAYMENT {
+            get {
+                return this.tablePAYMENT;
+            }
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public INTRAGRP_TRANSFERDataTable INTRAGRP_TRANSFER {
+            get {
+                return this.tableINTRAGRP_TRANSFER;
+            }
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        [global::System.ComponentModel.Browsable(false)]
+        [global::System.ComponentModel.DesignerSerializationVisibility(global::System.ComponentModel.DesignerSerializationVisibility.Content)]
+        public PAYMENT_SEALINGDataTable PAYMENT_SEALING {
+            get {
+                return this.tablePAYMENT_SEALING;
+            }
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public override global::System.Data.DataSet Clone() {
+            dsInternationalTreasuryTransfers cln = ((dsInternationalTreasuryTransfers)(base.Clone()));
+            cln.InitVars();
+            return cln;
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        protected override global::System.Xml.Schema.XmlSchema GetSchemaSerializable() {
+            global::System.IO.MemoryStream stream = new global::System.IO.MemoryStream();
+            this.WriteXmlSchema(new global::System.Xml.XmlTextWriter(stream, null));
+            stream.Position = 0;
+            return global::System.Xml.Schema.XmlSchema.Read(new global::System.Xml.XmlTextReader(stream), null);
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        internal void InitVars() {
+            this.InitVars(true);
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        internal void InitVars(bool initTable) {
+            this.tablePAYMENT = ((PAYMENTDataTable)(base.Tables["PAYMENT"]));
+            if ((initTable == true)) {
+                if ((this.tablePAYMENT != null)) {
+                    this.tablePAYMENT.InitVars();
+                }
+            }
+            this.tableINTRAGRP_TRANSFER = ((INTRAGRP_TRANSFERDataTable)(base.Tables["INTRAGRP_TRANSFER"]));
+            if ((initTable == true)) {
+                if ((this.tableINTRAGRP_TRANSFER != null)) {
+                    this.tableINTRAGRP_TRANSFER.InitVars();
+                }
+            }
+            this.tablePAYMENT_SEALING = ((PAYMENT_SEALINGDataTable)(base.Tables["PAYMENT_SEALING"]));
+            if ((initTable == true)) {
+                if ((this.tablePAYMENT_SEALING != null)) {
+                    this.tablePAYMENT_SEALING.InitVars();
+                }
+            }
+            this.relationPAYMENT_INTRAGRP_TRANSFER = this.Relations["PAYMENT_INTRAGRP_TRANSFER"];
+            this.relationPAYMENT_PAYMENT_SEALING = this.Relations["PAYMENT_PAYMENT_SEALING"];
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        private void InitClass() {
+            this.DataSetName = "dsInternationalTreasuryTransfers";
+            this.Prefix = "";
+            this.Namespace = "http://tempuri.org/dsInternationalTreasuryTransfers.xsd";
+            this.EnforceConstraints = true;
+            this.SchemaSerializationMode = global::System.Data.SchemaSerializationMode.IncludeSchema;
+            this.tablePAYMENT = new PAYMENTDataTable();
+            base.Tables.Add(this.tablePAYMENT);
+            this.tableINTRAGRP_TRANSFER = new INTRAGRP_TRANSFERDataTable();
+            base.Tables.Add(this.tableINTRAGRP_TRANSFER);
+            this.tablePAYMENT_SEALING = new PAYMENT_SEALINGDataTable();
+            base.Tables.Add(this.tablePAYMENT_SEALING);
+            this.relationPAYMENT_INTRAGRP_TRANSFER = new global::System.Data.DataRelation("PAYMENT_INTRAGRP_TRANSFER", new global::System.Data.DataColumn[] {
+                        this.tablePAYMENT.PAYMENT_CODEColumn}, new global::System.Data.DataColumn[] {
+                        this.tableINTRAGRP_TRANSFER.PAYMENT_CODEColumn}, false);
+            this.Relations.Add(this.relationPAYMENT_INTRAGRP_TRANSFER);
+            this.relationPAYMENT_PAYMENT_SEALING = new global::System.Data.DataRelation("PAYMENT_PAYMENT_SEALING", new global::System.Data.DataColumn[] {
+                        this.tablePAYMENT.PAYMENT_CODEColumn}, new global::System.Data.DataColumn[] {
+                        this.tablePAYMENT_SEALING.PAYMENT_CODEColumn}, false);
+            this.Relations.Add(this.relationPAYMENT_PAYMENT_SEALING);
+        }
+
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public static global::System.Xml.Schema.XmlSchemaComplexType GetTypedDataSetSchema(global::System.Xml.Schema.XmlSchemaSet xs) {
+            dsInternationalTreasuryTransfers ds = new dsInternationalTreasuryTransfers();
+            global::System.Xml.Schema.XmlSchemaComplexType type = new global::System.Xml.Schema.XmlSchemaComplexType();
+            global::System.Xml.Schema.XmlSchemaSequence sequence = new global::System.Xml.Schema.XmlSchemaSequence();
+            global::System.Xml.Schema.XmlSchemaAny any = new global::System.Xml.Schema.XmlSchemaAny();
+            any.Namespace = ds.Namespace;
+            sequence.Items.Add(any);
+            type.Particle = sequence;
+            global::System.Xml.Schema.XmlSchema dsSchema = ds.GetSchemaSerializable();
+            if ((xs.Contains(dsSchema.TargetNamespace) == false)) {
+                xs.Add(dsSchema);
+            }
+            return type;
+        }
+
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public delegate void PAYMENTRowChangeEventHandler(object sender, PAYMENTRowChangeEvent e);
+
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public delegate void INTRAGRP_TRANSFERRowChangeEventHandler(object sender, INTRAGRP_TRANSFERRowChangeEvent e);
+
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public delegate void PAYMENT_SEALINGRowChangeEventHandler(object sender, PAYMENT_SEALINGRowChangeEvent e);
+
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class PAYMENTRow : global::System.Data.DataRow {
+            
+            private PAYMENTDataTable tablePAYMENT;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            internal PAYMENTRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablePAYMENT = ((PAYMENTDataTable)(this.Table));
+            }
+        }
+
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class INTRAGRP_TRANSFERRow : global::System.Data.DataRow {
+            
+            private INTRAGRP_TRANSFERDataTable tableINTRAGRP_TRANSFER;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            internal INTRAGRP_TRANSFERRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tableINTRAGRP_TRANSFER = ((INTRAGRP_TRANSFERDataTable)(this.Table));
+            }
+        }
+
+        /// <summary>
+        ///Represents strongly named DataRow class.
+        ///</summary>
+        public partial class PAYMENT_SEALINGRow : global::System.Data.DataRow {
+            
+            private PAYMENT_SEALINGDataTable tablePAYMENT_SEALING;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            internal PAYMENT_SEALINGRow(global::System.Data.DataRowBuilder rb) : 
+                    base(rb) {
+                this.tablePAYMENT_SEALING = ((PAYMENT_SEALINGDataTable)(this.Table));
+            }
+        }
+
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public class PAYMENTRowChangeEvent : global::System.EventArgs {
+            
+            private PAYMENTRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENTRowChangeEvent(PAYMENTRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENTRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
+
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public class INTRAGRP_TRANSFERRowChangeEvent : global::System.EventArgs {
+            
+            private INTRAGRP_TRANSFERRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public INTRAGRP_TRANSFERRowChangeEvent(INTRAGRP_TRANSFERRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public INTRAGRP_TRANSFERRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
+        }
+
+        /// <summary>
+        ///Row event argument class
+        ///</summary>
+        [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+        public class PAYMENT_SEALINGRowChangeEvent : global::System.EventArgs {
+            
+            private PAYMENT_SEALINGRow eventRow;
+            
+            private global::System.Data.DataRowAction eventAction;
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENT_SEALINGRowChangeEvent(PAYMENT_SEALINGRow row, global::System.Data.DataRowAction action) {
+                this.eventRow = row;
+                this.eventAction = action;
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public PAYMENT_SEALINGRow Row {
+                get {
+                    return this.eventRow;
+                }
+            }
+            
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public global::System.Data.DataRowAction Action {
+                get {
+                    return this.eventAction;
+                }
+            }
         }
     }
 }
