@@ -3,8 +3,6 @@ using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Kernel.Services;
 using Raldevio.Universe.Payment.Core.Services;
 using Raldevio.Universe.Payment.Internal.Services;
-using Raldevio.Universe.Payment.Services.MetaData.PaymentElements;
-using Raldevio.Universe.Payment.Services.WorkFlow.GroupSetManagement;
 
 namespace Raldevio.Universe.Payment.Services.PaymentElements
 {

@@ -1,7 +1,6 @@
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Core.Services;
 using Raldevio.Universe.Setup.Services.Managers.Company;
-using Meta = Raldevio.Universe.Payment.Services.MetaData.CommonElements.Validators.TransferModelLinkValidator;
 
 namespace Raldevio.Universe.Payment.Services.CommonElements.Validators
 {

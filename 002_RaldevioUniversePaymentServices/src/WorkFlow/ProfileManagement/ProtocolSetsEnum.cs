@@ -1,4 +1,3 @@
-using Meta = Raldevio.Universe.Payment.Services.MetaData.WorkFlow.ProfileManagement.ProfileConsts;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
 {

@@ -1,5 +1,4 @@
 using System.Data;
-using Raldevio.Universe.Payment.Services.BackEndManagement.Entities;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 using Raldevio.Universe.Kernel.Data;

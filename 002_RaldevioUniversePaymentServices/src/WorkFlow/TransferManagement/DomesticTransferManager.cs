@@ -6,7 +6,6 @@ using Raldevio.Universe.Payment.Core.Services.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Payment.Services.CommonElements.DataSets;
-using Raldevio.Universe.Payment.Services.WorkFlow.CommonElements;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services.CashFlowModel;

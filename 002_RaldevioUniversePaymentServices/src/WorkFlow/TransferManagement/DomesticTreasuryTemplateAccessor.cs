@@ -8,8 +8,6 @@ using Raldevio.Universe.Setup.Services.Currencies;
 using Raldevio.Universe.Setup.Services.ModelManagement;
 using Raldevio.Universe.Cash.Services.ModelManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
-using Raldevio.Universe.Payment.Services.WorkFlow.PaymentInstructionManagement;
-using Raldevio.Universe.Payment.Services.WorkFlow.MessageGeneration;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
 
 

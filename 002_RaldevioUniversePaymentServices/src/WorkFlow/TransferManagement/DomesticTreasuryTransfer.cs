@@ -3,7 +3,6 @@ using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Core.Udf.Services.Entities;
 
 using Raldevio.Universe.Payment.Services.CommonElements;
-using Raldevio.Universe.Payment.WorkFlow.CommonElements.Interfaces;
 
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators;
@@ -12,7 +11,6 @@ using Raldevio.Universe.Payment.Core.Services.TransferManagement.Specifications;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.Industry.WorkFlow.TransferManagement.Validators;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
-using Raldevio.Universe.Payment.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Core.Services.CommonElements;
 

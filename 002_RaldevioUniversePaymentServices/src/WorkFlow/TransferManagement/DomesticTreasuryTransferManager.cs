@@ -18,7 +18,6 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
     using Raldevio.Universe.Setup.Services.EntityProfile;
     using Raldevio.Universe.Cash.Core.WorkFlow.CashTransferManagement;
     using Raldevio.Universe.Setup.Services.CashFlowModel;
-    using Raldevio.Universe.Payment.Services.Segregation;
 
 
     /// <summary>

@@ -1,4 +1,3 @@
-using Meta = Raldevio.Universe.Payment.Services.MetaData.WorkFlow.TransferManagement.ImportReport;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
 {

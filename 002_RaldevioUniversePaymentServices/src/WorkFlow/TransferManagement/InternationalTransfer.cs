@@ -10,17 +10,11 @@ using Raldevio.Universe.Payment.Core.Services.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces;
 using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
-using Raldevio.Universe.Payment.Services.AccountSatement.Interfaces;
 using Raldevio.Universe.Payment.Services.CommonElements;
-using Raldevio.Universe.Payment.Services.CommonElements.Interfaces;
-using Raldevio.Universe.Payment.Services.Entities;
-using Raldevio.Universe.Payment.Services.WorkFlow.AccountSatementManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators;
-using Raldevio.Universe.Payment.WorkFlow;
-using Raldevio.Universe.Payment.WorkFlow.AccountStatementManagement;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services;
 

@@ -5,7 +5,6 @@ using Raldevio.Universe.Core.DbInteraction.Modules;
 using Raldevio.Universe.Core.Security.Modules;
 using Raldevio.Universe.Payment.Core.Services.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
-using Raldevio.Universe.Payment.Services.BackEndManagement;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Diagnostics;
 using Raldevio.Universe.Kernel.Entities;
@@ -20,7 +19,6 @@ using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
 using Raldevio.Universe.Setup.Services.GeneralManagement;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
-using Raldevio.Universe.Payment.Services.BackEndManagement.Entities;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
 {

@@ -18,11 +18,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifi
     using Raldevio.Universe.Payment.Core.Services.CommonElements;
     using Raldevio.Universe.Payment.Core.Services.TransferManagement;
     using Raldevio.Universe.Payment.Core.Services.TransferManagement.Specifications;
-    using Raldevio.Universe.Payment.Services.Properties;
-    using Raldevio.Universe.Payment.Services.WorkFlow.ExchangeControl;
     using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
-    using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications;
-    using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Rejections;
     using Raldevio.Universe.Setup.Services.CashFlowModel;
     using Raldevio.Universe.Setup.Services.CompanyManagement;
     using Raldevio.Universe.Setup.Services.CountryManagement;

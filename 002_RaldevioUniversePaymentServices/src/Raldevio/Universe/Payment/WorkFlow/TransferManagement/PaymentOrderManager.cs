@@ -7,7 +7,6 @@ using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
-using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Managers;
 
 namespace Raldevio.Universe.Payment.WorkFlow.TransferManagement
 {

@@ -1,0 +1,191 @@
+// Stand-in for the Raldevio Universe payment core (Raldevio.Universe.Payment.Core.Services.*): transfer
+// entity and manager bases, transfer filters, value holders, profile info, specifications and the
+// enums part 002 names. Entity/manager/filter bases run on the stand-in's Kernel data path.
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Text;
+using Raldevio.Universe.Core.DbInteraction.Filters;
+using Raldevio.Universe.Kernel.Data;
+using Raldevio.Universe.Kernel.Entities;
+using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;
+using Raldevio.Universe.Setup.Services.CashFlowModel;
+
+namespace Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces
+{
+    public interface IEntityValidation
+    {
+        List<string> Warnings { get; }
+        void AddWarning(string message);
+        void ClearWarnings();
+        bool IsFormatValid { get; set; }
+    }
+
+    public interface IEntityWithRate
+    {
+        string CurrencyCode { get; }
+        decimal Rate { get; set; }
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.CommonElements
+{
+    [Serializable] public class StringLines2 { public string Line1 { get; set; } public string Line2 { get; set; } }
+    [Serializable] public class StringLines3 : StringLines2 { public string Line3 { get; set; } }
+    [Serializable] public class StringLines4 : StringLines3 { public string Line4 { get; set; } }
+    [Serializable] public class StringLines6 : StringLines4 { public string Line5 { get; set; } public string Line6 { get; set; } }
+    [Serializable] public class StringLines7 : StringLines6 { public string Line7 { get; set; } }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.ReSharper
+{
+    [AttributeUsage(AttributeTargets.All)] public class NotNullAttribute : Attribute { }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
+{
+    using Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces;
+
+    public enum TransferStatus : short { Undefined = 0, New = 1, Inserted = 10, Validated = 20, Sent = 30, Cancelled = 90 }
+    public enum TransferSourceType : short { Undefined = 0, BackOffice = 1, NettingProcess = 2, Import = 3, Matrix = 4 }
+    public enum CurruncyType { OutOfCurrency1 = 1, OutOfCurrency2 = 2 }
+
+    public class TransferStatusPropertyConverter : EnumNumBaseConverter<TransferStatus, short> { }
+    public class TransferSourceTypePropertyConverter : EnumNumBaseConverter<TransferSourceType, short> { }
+
+    /// <summary>Who did a back-office step, and when.</summary>
+    [Serializable]
+    public class BackOfficeEntity
+    {
+        public BackOfficeEntity() { }
+        public BackOfficeEntity(object owner) { Owner = owner; }
+        [NonSerialized] object m_Owner;
+        public object Owner { get => m_Owner; set => m_Owner = value; }
+        public DateTime Date { get; set; }
+        public string UserID { get; set; }
+    }
+
+    /// <summary>Where a transfer comes from.</summary>
+    [Serializable]
+    public class TransferSource
+    {
+        public TransferSource() { }
+        public TransferSource(object owner) { }
+        public TransferSourceType Type { get; set; }
+        public string Text { get; set; }
+    }
+
+    public interface IBaseBaseEntity { }
+
+    public interface ISealingKey
+    {
+        int Status { get; set; }
+        int DebitAccountID { get; set; }
+        int CreditAccountID { get; set; }
+        decimal Amount { get; set; }
+        string CurrencyCode { get; set; }
+        string PayeeCode { get; set; }
+        DateTime CreationDate { get; set; }
+    }
+
+    /// <summary>Additional SEPA information kept with a transfer.</summary>
+    public class SEPAaddInfo
+    {
+        public short SiteNumber { get; set; }
+        public string DebitAccountBICcode { get; set; }
+        public string CreditAccountBICcode { get; set; }
+        public string BranchAccountBICcode { get; set; }
+        public string ApplicantDescription { get; set; }
+        public string PayorDescription { get; set; }
+        public string PayeeDescription { get; set; }
+    }
+
+    public interface IProfileInfo
+    {
+        int FormatType { get; set; }
+    }
+
+    public interface IBaseTransferEntity : IBaseBaseEntity, IDisposable
+    {
+        SEPAaddInfo SEPAaddInfo { get; set; }
+    }
+
+    public interface IPropertyValideatedEntity { }
+    public interface IPaymentOrder { }
+    public interface IBaseTransferWithOccasionalTHP { }
+    public interface IBaseTransferTemplate<T> { }
+
+    public interface IBasePaymentEntityManager
+    {
+        int GetEntityByReference(string reference, out BaseEntity entity);
+    }
+
+    /// <summary>Plain helpers of the transfer rules; each failing check writes a warning on the transfer.</summary>
+    public static class TransferService
+    {
+        static bool Warn(object transfer, string message)
+        {
+            if (transfer is IEntityValidation v) v.AddWarning(message);
+            else if (transfer is BaseBaseEntity b) b.AddWarning(message);
+            return false;
+        }
+        public static bool StringLengthValidation(string value, int maxLength, object transfer, string name)
+            => value == null || value.Length <= maxLength || Warn(transfer, name + ": more than " + maxLength + " characters");
+        public static bool AmountMinValueValidation(decimal amount, decimal min, object transfer, string name)
+            => amount >= min || Warn(transfer, name + ": less than " + min);
+        public static bool AmountMaxValueValidation(decimal amount, decimal max, object transfer, string name)
+            => amount <= max || Warn(transfer, name + ": more than " + max);
+        public static bool CurrencyValidation(string currencyCode, object transfer, string name)
+            => !string.IsNullOrEmpty(currencyCode) || Warn(transfer, name + " is required");
+        public static bool EnumRequiredValueValidation(object value, object transfer, string name)
+            => (value != null && Convert.ToInt64(value) != 0) || Warn(transfer, name + " is required");
+        public static string GetReferenceCurrency() => "EUR";
+    }
+
+    /// <summary>Base of transfer filters: the common transfer columns, each made by the concrete filter.</summary>
+    public abstract class BaseTransferFilter : BaseFilter
+    {
+        public readonly FieldExpression KeyFilter, ReferenceFilter, TransactionCategoryFilter, TransferStatusFilter, TransactionNumberFilter,
+            CompanyFilter, ThirdPartyFilter, CurrencyFilter, AmountFilter, OriginFilter, TransactionDateFilter, TransactionCodeFilter,
+            DepositCodeFilter, OccasionalFlagFilter, CashFlagFilter;
+
+        protected BaseTransferFilter()
+        {
+            KeyFilter = NewKeyFilter("KeyFilter");
+            ReferenceFilter = NewReferenceFilter("ReferenceFilter");
+            TransactionCategoryFilter = NewTransactionCategoryFilter("TransactionCategoryFilter");
+            TransferStatusFilter = NewTransferStatusFilter("TransferStatusFilter");
+            TransactionNumberFilter = NewTransferNumberFilter("TransactionNumberFilter");
+            CompanyFilter = NewCompanyFilter("CompanyFilter");
+            ThirdPartyFilter = NewThirdPartyFilter("ThirdPartyFilter");
+            CurrencyFilter = NewCurrencyFilter("CurrencyFilter");
+            AmountFilter = NewAmountFilter("AmountFilter");
+            OriginFilter = NewOriginFilter("OriginFilter");
+            TransactionDateFilter = NewTransactionDateFilter("TransactionDateFilter");
+            TransactionCodeFilter = NewTransactionCodeFilter("TransactionCodeFilter");
+            DepositCodeFilter = NewDepositCodeFilter("DepositCodeFilter");
+            OccasionalFlagFilter = NewOccasionalFlagFilter("OccasionalFlagFilter");
+            CashFlagFilter = NewCashFlagFilter("CashFlagFilter");
+        }
+
+        public override string ObjectName => null;
+        public override Expression PK_Filter => KeyFilter;
+
+        public abstract FieldExpression NewKeyFilter(string exprName);
+        public abstract FieldExpression NewReferenceFilter(string exprName);
+        public abstract FieldExpression NewTransactionCategoryFilter(string exprName);
+        public abstract FieldExpression NewTransferStatusFilter(string exprName);
+        public abstract FieldExpression NewTransferNumberFilter(string exprName);
+        public abstract FieldExpression NewCompanyFilter(string exprName);
+        public abstract FieldExpression NewThirdPartyFilter(string exprName);
+        public abstract FieldExpression NewCurrencyFilter(string exprName);
+        public abstract FieldExpression NewAmountFilter(string exprName);
+        public abstract FieldExpression NewOriginFilter(string exprName);
+        public abstract FieldExpression NewTransactionDateFilter(string exprName);
+        public abstract FieldExpression NewTransactionCodeFilter(string exprName);
+        public abstract FieldExpression NewDepositCodeFilter(string exprName);
+        public abstract FieldExpression NewOccasionalFlagFilter(string exprName);
+        public abstract FieldExpression NewCashFlagFilter(string exprName);
+    }
+}
