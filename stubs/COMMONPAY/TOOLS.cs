@@ -370,12 +370,13 @@ namespace COMMONPAY
             p_sbXml.Append("</lstschema>");
         }
 
-        /// <summary>Appends the entity's payment filters (FILTERPAY) of filter type p_strType (2 transactions, 3 remittances).</summary>
+        /// <summary>Appends the entity's payment filters (FILTERPAY) with elements (ELEMENTPAY) of type p_strType (2 transactions, 3 remittances).</summary>
         public void GetFilterPay(Command p_oCmd, StringBuilder p_sbXml, string p_strEntity, string p_strUser, string p_strDataType,
                                  string p_strIdCatList, string p_strType)
         {
             p_sbXml.Append("<lstfilter>");
-            foreach (object[] r in Rows(p_oCmd, "SELECT IDFILTER, LIBELLE FROM FILTERPAY WHERE VPNAME = ? AND TYPE = ? ORDER BY LIBELLE",
+            foreach (object[] r in Rows(p_oCmd, "SELECT DISTINCT FILTERPAY.IDFILTER, FILTERPAY.LIBELLE FROM FILTERPAY, ELEMENTPAY WHERE FILTERPAY.IDFILTER = ELEMENTPAY.IDFILTER" +
+                         " AND FILTERPAY.VPNAME = ? AND ELEMENTPAY.TYPE = ? ORDER BY FILTERPAY.LIBELLE",
                          p_strEntity ?? "", p_strType ?? ""))
                 p_sbXml.Append("<filter id=\"").Append(XmlEncode(Text(r[0]))).Append("\">").Append(Cdata(Text(r[1]))).Append("</filter>");
             p_sbXml.Append("</lstfilter>");
