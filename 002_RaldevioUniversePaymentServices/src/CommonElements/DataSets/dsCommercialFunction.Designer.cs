@@ -106,8 +106,12 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class TRADING_FUNCTIONSDataTable : global::System.Data.TypedTableBase<TRADING_FUNCTIONSRow> {
+
+            
             private global::System.Data.DataColumn columnTRADING_CODE;
+            
             private global::System.Data.DataColumn columnDESCRIPTION;
+            
             private global::System.Data.DataColumn columnEDIFACT_CODE;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]

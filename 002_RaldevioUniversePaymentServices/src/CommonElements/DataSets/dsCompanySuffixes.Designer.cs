@@ -106,9 +106,14 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class PAY_SUFFIXESDataTable : global::System.Data.TypedTableBase<PAY_SUFFIXESRow> {
+
+            
             private global::System.Data.DataColumn columnSUFFIX_ID;
+            
             private global::System.Data.DataColumn columnCMP_CODE;
+            
             private global::System.Data.DataColumn columnSUFFIX;
+            
             private global::System.Data.DataColumn columnDESCRIPTION;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -169,6 +174,8 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnSUFFIX_ID}, true));
                 this.columnSUFFIX_ID.AutoIncrement = true;
+                this.columnSUFFIX_ID.AutoIncrementSeed = -1;
+                this.columnSUFFIX_ID.AutoIncrementStep = -1;
                 this.columnSUFFIX_ID.AllowDBNull = false;
                 this.columnSUFFIX_ID.Unique = true;
                 this.columnCMP_CODE.MaxLength = 8;

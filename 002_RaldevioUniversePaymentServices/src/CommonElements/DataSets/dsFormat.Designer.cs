@@ -106,12 +106,20 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class PAY_FORMATSDataTable : global::System.Data.TypedTableBase<PAY_FORMATSRow> {
+
+            
             private global::System.Data.DataColumn columnPAY_FORMATS_ID;
+            
             private global::System.Data.DataColumn columnMODULE_ID;
+            
             private global::System.Data.DataColumn columnTRANSACTION_TYPE;
+            
             private global::System.Data.DataColumn columnFORMAT_CODE;
+            
             private global::System.Data.DataColumn columnFORMAT_NAME;
+            
             private global::System.Data.DataColumn columnPROTOCOL_SET;
+            
             private global::System.Data.DataColumn columnDESCRIPTION;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -181,6 +189,8 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnPAY_FORMATS_ID}, true));
                 this.columnPAY_FORMATS_ID.AutoIncrement = true;
+                this.columnPAY_FORMATS_ID.AutoIncrementSeed = -1;
+                this.columnPAY_FORMATS_ID.AutoIncrementStep = -1;
                 this.columnPAY_FORMATS_ID.AllowDBNull = false;
                 this.columnPAY_FORMATS_ID.Unique = true;
             }

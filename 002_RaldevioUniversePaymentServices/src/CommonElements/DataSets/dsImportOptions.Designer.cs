@@ -106,13 +106,22 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class TRANSACTION_IMPORT_OPTIONSDataTable : global::System.Data.TypedTableBase<TRANSACTION_IMPORT_OPTIONSRow> {
+
+            
             private global::System.Data.DataColumn columnTRANSACTION_IMPORT_OPTIONS_ID;
+            
             private global::System.Data.DataColumn columnTRANSACTION_TYPE;
+            
             private global::System.Data.DataColumn columnTRANSACTION_CODE;
+            
             private global::System.Data.DataColumn columnSTRUCTURE_FLAG;
+            
             private global::System.Data.DataColumn columnLEVEL_FLAG;
+            
             private global::System.Data.DataColumn columnTHP_CREATE_FLAG;
+            
             private global::System.Data.DataColumn columnTHP_UPDATE_FLAG;
+            
             private global::System.Data.DataColumn columnTHP_ACC_UPDATE_FLAG;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -185,6 +194,8 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnTRANSACTION_IMPORT_OPTIONS_ID}, true));
                 this.columnTRANSACTION_IMPORT_OPTIONS_ID.AutoIncrement = true;
+                this.columnTRANSACTION_IMPORT_OPTIONS_ID.AutoIncrementSeed = -1;
+                this.columnTRANSACTION_IMPORT_OPTIONS_ID.AutoIncrementStep = -1;
                 this.columnTRANSACTION_IMPORT_OPTIONS_ID.AllowDBNull = false;
                 this.columnTRANSACTION_IMPORT_OPTIONS_ID.Unique = true;
                 this.columnTRANSACTION_CODE.MaxLength = 4;

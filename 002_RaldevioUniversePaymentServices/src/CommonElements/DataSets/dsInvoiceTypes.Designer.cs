@@ -106,8 +106,12 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class INVOICE_TYPESDataTable : global::System.Data.TypedTableBase<INVOICE_TYPESRow> {
+
+            
             private global::System.Data.DataColumn columnINVOICE_TYPE_CODE;
+            
             private global::System.Data.DataColumn columnDESCRIPTION;
+            
             private global::System.Data.DataColumn columnEDIFACT_CODE;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]

@@ -106,33 +106,62 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class THP_EXTRAS_ARCHDataTable : global::System.Data.TypedTableBase<THP_EXTRAS_ARCHRow> {
+
+            
             private global::System.Data.DataColumn columnTHP_EXTRAS_ARCH_ID;
+            
             private global::System.Data.DataColumn columnDESCRIPTION;
+            
             private global::System.Data.DataColumn columnTHP_LEGAL_CODE;
+            
             private global::System.Data.DataColumn columnTHP_ID_TYPE;
+            
             private global::System.Data.DataColumn columnTHP_ID;
+            
             private global::System.Data.DataColumn columnTHP_RESID_FLAG;
+            
             private global::System.Data.DataColumn columnADDRESS_1;
+            
             private global::System.Data.DataColumn columnADDRESS_2;
+            
             private global::System.Data.DataColumn columnADDRESS_3;
+            
             private global::System.Data.DataColumn columnADDRESS_4;
+            
             private global::System.Data.DataColumn columnAREA;
+            
             private global::System.Data.DataColumn columnCOUNTRY_CODE;
+            
             private global::System.Data.DataColumn columnBANK_BIC_CODE;
+            
             private global::System.Data.DataColumn columnBANK_ID_TYPE;
+            
             private global::System.Data.DataColumn columnBANK_ID;
+            
             private global::System.Data.DataColumn columnBANK_DOMICILIATION;
+            
             private global::System.Data.DataColumn columnBANK_DESCRIPTION;
+            
             private global::System.Data.DataColumn columnBANK_CUR_CODE;
+            
             private global::System.Data.DataColumn columnBANK_ADDRESS_1;
+            
             private global::System.Data.DataColumn columnBANK_ADDRESS_2;
+            
             private global::System.Data.DataColumn columnBANK_ADDRESS_3;
+            
             private global::System.Data.DataColumn columnBANK_ADDRESS_4;
+            
             private global::System.Data.DataColumn columnBANK_AREA;
+            
             private global::System.Data.DataColumn columnBANK_COUNTRY_CODE;
+            
             private global::System.Data.DataColumn columnSITE_NUMBER;
+            
             private global::System.Data.DataColumn columnPAYMENT_CODE;
+            
             private global::System.Data.DataColumn columnPAYMENT_TYPE;
+            
             private global::System.Data.DataColumn columnAM_NUMBER;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -265,6 +294,8 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnTHP_EXTRAS_ARCH_ID}, true));
                 this.columnTHP_EXTRAS_ARCH_ID.AutoIncrement = true;
+                this.columnTHP_EXTRAS_ARCH_ID.AutoIncrementSeed = -1;
+                this.columnTHP_EXTRAS_ARCH_ID.AutoIncrementStep = -1;
                 this.columnTHP_EXTRAS_ARCH_ID.AllowDBNull = false;
                 this.columnTHP_EXTRAS_ARCH_ID.Unique = true;
                 this.columnCOUNTRY_CODE.MaxLength = 3;

@@ -106,12 +106,20 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class PAY_TRN_MODEL_LINKDataTable : global::System.Data.TypedTableBase<PAY_TRN_MODEL_LINKRow> {
+
+            
             private global::System.Data.DataColumn columnTM_LINK_ID;
+            
             private global::System.Data.DataColumn columnTRANSACTION_TYPE;
+            
             private global::System.Data.DataColumn columnTRANSACTION_CODE;
+            
             private global::System.Data.DataColumn columnCMP_CODE;
+            
             private global::System.Data.DataColumn columnACC_CODE;
+            
             private global::System.Data.DataColumn columnBRANCH_CODE;
+            
             private global::System.Data.DataColumn columnMODEL_CODE;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -181,6 +189,8 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.DataSets {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnTM_LINK_ID}, true));
                 this.columnTM_LINK_ID.AutoIncrement = true;
+                this.columnTM_LINK_ID.AutoIncrementSeed = -1;
+                this.columnTM_LINK_ID.AutoIncrementStep = -1;
                 this.columnTM_LINK_ID.AllowDBNull = false;
                 this.columnTM_LINK_ID.Unique = true;
                 this.columnTRANSACTION_CODE.MaxLength = 4;

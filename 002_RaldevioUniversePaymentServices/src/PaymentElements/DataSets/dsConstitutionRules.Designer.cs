@@ -106,20 +106,36 @@ namespace Raldevio.Universe.Payment.Services.PaymentElements.DataSets {
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class GRP_RULES_TRANSFERDataTable : global::System.Data.TypedTableBase<GRP_RULES_TRANSFERRow> {
+
+            
             private global::System.Data.DataColumn columnGRP_RULES_TRANSFER_ID;
+            
             private global::System.Data.DataColumn columnTRANSACTION_CODE;
+            
             private global::System.Data.DataColumn columnBRANCH_CODE;
+            
             private global::System.Data.DataColumn columnCMP_CODE;
+            
             private global::System.Data.DataColumn columnDESCRIPTION;
+            
             private global::System.Data.DataColumn columnDESCRIPTION2;
+            
             private global::System.Data.DataColumn columnMAX_LIGNES;
+            
             private global::System.Data.DataColumn columnFLAG_MONO_CUR;
+            
             private global::System.Data.DataColumn columnFLAG_MONO_DATE;
+            
             private global::System.Data.DataColumn columnFLAG_ALERTE;
+            
             private global::System.Data.DataColumn columnMODE_DEBIT;
+            
             private global::System.Data.DataColumn columnFLAG_MULTI_LIG;
+            
             private global::System.Data.DataColumn columnEXP_TRANSF_TYPE;
+            
             private global::System.Data.DataColumn columnEXP_TRANSF_VALUE;
+            
             private global::System.Data.DataColumn columnEXP_TRANSF_ACTION;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -213,6 +229,8 @@ namespace Raldevio.Universe.Payment.Services.PaymentElements.DataSets {
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnGRP_RULES_TRANSFER_ID}, true));
                 this.columnGRP_RULES_TRANSFER_ID.AutoIncrement = true;
+                this.columnGRP_RULES_TRANSFER_ID.AutoIncrementSeed = -1;
+                this.columnGRP_RULES_TRANSFER_ID.AutoIncrementStep = -1;
                 this.columnGRP_RULES_TRANSFER_ID.AllowDBNull = false;
                 this.columnGRP_RULES_TRANSFER_ID.Unique = true;
                 this.columnTRANSACTION_CODE.MaxLength = 4;

@@ -106,73 +106,142 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement.DataSets 
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class DOMESTIC_MOULDDataTable : global::System.Data.TypedTableBase<DOMESTIC_MOULDRow> {
+
+            
             private global::System.Data.DataColumn columnMOULD_CODE;
+            
             private global::System.Data.DataColumn columnLINK_NUMBER;
+            
             private global::System.Data.DataColumn columnDESCRIPTION;
+            
             private global::System.Data.DataColumn columnTRANSACTION_CODE;
+            
             private global::System.Data.DataColumn columnREFERENCE;
+            
             private global::System.Data.DataColumn columnBENEFICIARY_CMP;
+            
             private global::System.Data.DataColumn columnCMP_CODE;
+            
             private global::System.Data.DataColumn columnACC_CODE;
+            
             private global::System.Data.DataColumn columnR_ACCOUNT_ID;
+            
             private global::System.Data.DataColumn columnBRANCH_CODE;
+            
             private global::System.Data.DataColumn columnCLIENT_CODE;
+            
             private global::System.Data.DataColumn columnR_CLIENT_BANK_ID;
+            
             private global::System.Data.DataColumn columnCUR_CODE;
+            
             private global::System.Data.DataColumn columnAMOUNT;
+            
             private global::System.Data.DataColumn columnRATE;
+            
             private global::System.Data.DataColumn columnBUDGET_CODE;
+            
             private global::System.Data.DataColumn columnAIM;
+            
             private global::System.Data.DataColumn columnPURPOSE_LINE1;
+            
             private global::System.Data.DataColumn columnPURPOSE_LINE2;
+            
             private global::System.Data.DataColumn columnPURPOSE_LINE3;
+            
             private global::System.Data.DataColumn columnPURPOSE_LINE4;
+            
             private global::System.Data.DataColumn columnCHARGE_FLAG;
+            
             private global::System.Data.DataColumn columnPAYMENT_MODE;
+            
             private global::System.Data.DataColumn columnPAID_WARN_FLAG;
+            
             private global::System.Data.DataColumn columnPAID_WARN_MODE;
+            
             private global::System.Data.DataColumn columnPAID_WARN_CODE;
+            
             private global::System.Data.DataColumn columnWARN_BANK_FLAG;
+            
             private global::System.Data.DataColumn columnWARN_BANK_MODE;
+            
             private global::System.Data.DataColumn columnWARN_BANK_CODE;
+            
             private global::System.Data.DataColumn columnCONTRACT_PAY;
+            
             private global::System.Data.DataColumn columnINTRA_GROUP_PAY;
+            
             private global::System.Data.DataColumn columnIDENT_FLAG;
+            
             private global::System.Data.DataColumn columnPAY_EXC_FLAG;
+            
             private global::System.Data.DataColumn columnINVOICE1;
+            
             private global::System.Data.DataColumn columnINVOICE2;
+            
             private global::System.Data.DataColumn columnINVOICE3;
+            
             private global::System.Data.DataColumn columnINVOICE4;
+            
             private global::System.Data.DataColumn columnINVOICE5;
+            
             private global::System.Data.DataColumn columnINVOICE6;
+            
             private global::System.Data.DataColumn columnINVOICE7;
+            
             private global::System.Data.DataColumn columnVARIOUS_LINE1;
+            
             private global::System.Data.DataColumn columnVARIOUS_LINE2;
+            
             private global::System.Data.DataColumn columnVARIOUS_LINE3;
+            
             private global::System.Data.DataColumn columnPRIORITY;
+            
             private global::System.Data.DataColumn columnBEGINNING_DATE;
+            
             private global::System.Data.DataColumn columnPERIODICITY;
+            
             private global::System.Data.DataColumn columnGAP;
+            
             private global::System.Data.DataColumn columnDEADLINE;
+            
             private global::System.Data.DataColumn columnNEXT_EXPIRY;
+            
             private global::System.Data.DataColumn columnEXPIRY_ANTICIP;
+            
             private global::System.Data.DataColumn columnRANK;
+            
             private global::System.Data.DataColumn columnCLIENT_BANK_CUR;
+            
             private global::System.Data.DataColumn columnCREATION_DATE;
+            
             private global::System.Data.DataColumn columnCREATION_USER_ID;
+            
             private global::System.Data.DataColumn columnUPDATE_USER_ID;
+            
             private global::System.Data.DataColumn columnUPDATE_DATE;
+            
             private global::System.Data.DataColumn columnCOUNTRY_CODE;
+            
             private global::System.Data.DataColumn columnECO_CODE;
+            
             private global::System.Data.DataColumn columnZU_01;
+            
             private global::System.Data.DataColumn columnZU_02;
+            
             private global::System.Data.DataColumn columnZU_03;
+            
             private global::System.Data.DataColumn columnZU_04;
+            
             private global::System.Data.DataColumn columnZU_05;
+            
             private global::System.Data.DataColumn columnZU_06;
+            
             private global::System.Data.DataColumn columnZU_07;
+            
             private global::System.Data.DataColumn columnZU_08;
+            
             private global::System.Data.DataColumn columnZU_09;
+            
             private global::System.Data.DataColumn columnZU_10;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]

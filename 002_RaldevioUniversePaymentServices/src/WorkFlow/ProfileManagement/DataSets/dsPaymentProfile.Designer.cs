@@ -106,27 +106,50 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement.DataSets
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class TRANSFER_PROFILEDataTable : global::System.Data.TypedTableBase<TRANSFER_PROFILERow> {
+
+            
             private global::System.Data.DataColumn columnTRANSFER_PROFILE_ID;
+            
             private global::System.Data.DataColumn columnTRANSACTION_CODE;
+            
             private global::System.Data.DataColumn columnCOUNTRY_CODE;
+            
             private global::System.Data.DataColumn columnBRANCH_CODE;
+            
             private global::System.Data.DataColumn columnCMP_CODE;
+            
             private global::System.Data.DataColumn columnACC_CODE;
+            
             private global::System.Data.DataColumn columnACC_BAN_ID;
+            
             private global::System.Data.DataColumn columnBEN_CASH_CMP;
+            
             private global::System.Data.DataColumn columnCASH_CMP;
+            
             private global::System.Data.DataColumn columnCASH_ACC;
+            
             private global::System.Data.DataColumn columnCASH_ACC_BAN_ID;
+            
             private global::System.Data.DataColumn columnBENEFICIARY_CLIENT;
+            
             private global::System.Data.DataColumn columnCLIENT_CODE;
+            
             private global::System.Data.DataColumn columnCLIENT_BANK_CUR;
+            
             private global::System.Data.DataColumn columnTHP_BAN_ID;
+            
             private global::System.Data.DataColumn columnADJUST_FLAG;
+            
             private global::System.Data.DataColumn columnFORMAT_TYPE;
+            
             private global::System.Data.DataColumn columnADDITIONAL_FORMAT;
+            
             private global::System.Data.DataColumn columnCORRESPONDENCE;
+            
             private global::System.Data.DataColumn columnDESCRIPTION;
+            
             private global::System.Data.DataColumn columnDESCRIPTION2;
+            
             private global::System.Data.DataColumn columnPROTOCOL_TYPE;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -241,6 +264,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement.DataSets
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnTRANSFER_PROFILE_ID}, true));
                 this.columnTRANSFER_PROFILE_ID.AutoIncrement = true;
+                this.columnTRANSFER_PROFILE_ID.AutoIncrementSeed = -1;
+                this.columnTRANSFER_PROFILE_ID.AutoIncrementStep = -1;
                 this.columnTRANSFER_PROFILE_ID.AllowDBNull = false;
                 this.columnTRANSFER_PROFILE_ID.Unique = true;
                 this.columnTRANSACTION_CODE.MaxLength = 4;

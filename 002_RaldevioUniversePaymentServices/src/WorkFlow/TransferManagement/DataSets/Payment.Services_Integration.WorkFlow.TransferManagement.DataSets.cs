@@ -15,6 +15,160 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class PAYMENTDataTable : global::System.Data.TypedTableBase<PAYMENTRow> {
+            
+            private global::System.Data.DataColumn columnPAYMENT_ID;
+            
+            private global::System.Data.DataColumn columnPAYMENT_CODE;
+            
+            private global::System.Data.DataColumn columnSITE_NUMBER;
+            
+            private global::System.Data.DataColumn columnCHARGE_ACC;
+            
+            private global::System.Data.DataColumn columnACC_CODE;
+            
+            private global::System.Data.DataColumn columnDEPOSIT_CODE;
+            
+            private global::System.Data.DataColumn columnTYPE;
+            
+            private global::System.Data.DataColumn columnREFERENCE;
+            
+            private global::System.Data.DataColumn columnSTATUS;
+            
+            private global::System.Data.DataColumn columnAMOUNT;
+            
+            private global::System.Data.DataColumn columnBOOK_DATE;
+            
+            private global::System.Data.DataColumn columnBUDGET_CODE;
+            
+            private global::System.Data.DataColumn columnPURPOSE_LINE1;
+            
+            private global::System.Data.DataColumn columnPURPOSE_LINE2;
+            
+            private global::System.Data.DataColumn columnPURPOSE_LINE3;
+            
+            private global::System.Data.DataColumn columnPURPOSE_LINE4;
+            
+            private global::System.Data.DataColumn columnVARIOUS_LINE1;
+            
+            private global::System.Data.DataColumn columnVARIOUS_LINE2;
+            
+            private global::System.Data.DataColumn columnCREATION_DATE;
+            
+            private global::System.Data.DataColumn columnCREATION_TIME;
+            
+            private global::System.Data.DataColumn columnUPDATE_DATE;
+            
+            private global::System.Data.DataColumn columnUPDATE_TIME;
+            
+            private global::System.Data.DataColumn columnVALIDATION_DATE;
+            
+            private global::System.Data.DataColumn columnVALIDATION_TIME;
+            
+            private global::System.Data.DataColumn columnPERMISSION_DATE;
+            
+            private global::System.Data.DataColumn columnPERMISSION_TIME;
+            
+            private global::System.Data.DataColumn columnPREPARATION_DATE;
+            
+            private global::System.Data.DataColumn columnPREPARATION_TIME;
+            
+            private global::System.Data.DataColumn columnDELIVERY_DATE;
+            
+            private global::System.Data.DataColumn columnDELIVERY_TIME;
+            
+            private global::System.Data.DataColumn columnSIGNING_DATE;
+            
+            private global::System.Data.DataColumn columnSENDING_DATE;
+            
+            private global::System.Data.DataColumn columnPAYMENT_DATE;
+            
+            private global::System.Data.DataColumn columnORIGIN;
+            
+            private global::System.Data.DataColumn columnORIGIN_TEXT;
+            
+            private global::System.Data.DataColumn columnTICKET_FLAG;
+            
+            private global::System.Data.DataColumn columnFORMAT_CODE;
+            
+            private global::System.Data.DataColumn columnREGIME_CODE;
+            
+            private global::System.Data.DataColumn columnPROTOCOL_CODE;
+            
+            private global::System.Data.DataColumn columnBENEFICIARY_CMP;
+            
+            private global::System.Data.DataColumn columnCMP_CODE;
+            
+            private global::System.Data.DataColumn columnCUR_CODE;
+            
+            private global::System.Data.DataColumn columnCOUNTRY_CODE;
+            
+            private global::System.Data.DataColumn columnCLIENT_CODE;
+            
+            private global::System.Data.DataColumn columnECO_CODE;
+            
+            private global::System.Data.DataColumn columnTRANSACTION_CODE;
+            
+            private global::System.Data.DataColumn columnRANK;
+            
+            private global::System.Data.DataColumn columnDEP_SITE_NUMBER;
+            
+            private global::System.Data.DataColumn columnCLIENT_BANK_CUR;
+            
+            private global::System.Data.DataColumn columnLINK_NUMBER;
+            
+            private global::System.Data.DataColumn columnCASH_FLAG;
+            
+            private global::System.Data.DataColumn columnCASH_CMP;
+            
+            private global::System.Data.DataColumn columnCASH_ACC;
+            
+            private global::System.Data.DataColumn columnTHP_EXTRA_FLAG;
+            
+            private global::System.Data.DataColumn columnROWVERSION;
+            
+            private global::System.Data.DataColumn columnCORRESPONDENCE;
+            
+            private global::System.Data.DataColumn columnBENEFICIARY_CLIENT;
+            
+            private global::System.Data.DataColumn columnSELL_BY_DATE;
+            
+            private global::System.Data.DataColumn columnAIM;
+            
+            private global::System.Data.DataColumn columnCREATION_USER_ID;
+            
+            private global::System.Data.DataColumn columnUPDATE_USER_ID;
+            
+            private global::System.Data.DataColumn columnVALIDATION_USER_ID;
+            
+            private global::System.Data.DataColumn columnPERMISSION_USER_ID;
+            
+            private global::System.Data.DataColumn columnPREPARATION_USER_ID;
+            
+            private global::System.Data.DataColumn columnDELIVERY_USER_ID;
+            
+            private global::System.Data.DataColumn columnR_ACCOUNT_ID;
+            
+            private global::System.Data.DataColumn columnR_CASH_ACCOUNT_ID;
+            
+            private global::System.Data.DataColumn columnR_CLIENT_BANK_ID;
+            
+            private global::System.Data.DataColumn columnBEN_CASH_CMP;
+            
+            private global::System.Data.DataColumn columnADJUST_FLAG;
+            
+            private global::System.Data.DataColumn columnEXPORTED;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENTRowChangeEventHandler PAYMENTRowChanging;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENTRowChangeEventHandler PAYMENTRowChanged;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENTRowChangeEventHandler PAYMENTRowDeleting;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event PAYMENTRowChangeEventHandler PAYMENTRowDeleted;
             /// <summary>
             /// Looks up each typed column field by name in the current Columns collection. Each
             /// name must match the one given in InitClass exactly. The string indexer returns null
@@ -492,89 +646,6 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 xs.Add(dsSchema);
                 return type;
             }
-            private global::System.Data.DataColumn columnPAYMENT_ID;
-            private global::System.Data.DataColumn columnPAYMENT_CODE;
-            private global::System.Data.DataColumn columnSITE_NUMBER;
-            private global::System.Data.DataColumn columnCHARGE_ACC;
-            private global::System.Data.DataColumn columnACC_CODE;
-            private global::System.Data.DataColumn columnDEPOSIT_CODE;
-            private global::System.Data.DataColumn columnTYPE;
-            private global::System.Data.DataColumn columnREFERENCE;
-            private global::System.Data.DataColumn columnSTATUS;
-            private global::System.Data.DataColumn columnAMOUNT;
-            private global::System.Data.DataColumn columnBOOK_DATE;
-            private global::System.Data.DataColumn columnBUDGET_CODE;
-            private global::System.Data.DataColumn columnPURPOSE_LINE1;
-            private global::System.Data.DataColumn columnPURPOSE_LINE2;
-            private global::System.Data.DataColumn columnPURPOSE_LINE3;
-            private global::System.Data.DataColumn columnPURPOSE_LINE4;
-            private global::System.Data.DataColumn columnVARIOUS_LINE1;
-            private global::System.Data.DataColumn columnVARIOUS_LINE2;
-            private global::System.Data.DataColumn columnCREATION_DATE;
-            private global::System.Data.DataColumn columnCREATION_TIME;
-            private global::System.Data.DataColumn columnUPDATE_DATE;
-            private global::System.Data.DataColumn columnUPDATE_TIME;
-            private global::System.Data.DataColumn columnVALIDATION_DATE;
-            private global::System.Data.DataColumn columnVALIDATION_TIME;
-            private global::System.Data.DataColumn columnPERMISSION_DATE;
-            private global::System.Data.DataColumn columnPERMISSION_TIME;
-            private global::System.Data.DataColumn columnPREPARATION_DATE;
-            private global::System.Data.DataColumn columnPREPARATION_TIME;
-            private global::System.Data.DataColumn columnDELIVERY_DATE;
-            private global::System.Data.DataColumn columnDELIVERY_TIME;
-            private global::System.Data.DataColumn columnSIGNING_DATE;
-            private global::System.Data.DataColumn columnSENDING_DATE;
-            private global::System.Data.DataColumn columnPAYMENT_DATE;
-            private global::System.Data.DataColumn columnORIGIN;
-            private global::System.Data.DataColumn columnORIGIN_TEXT;
-            private global::System.Data.DataColumn columnTICKET_FLAG;
-            private global::System.Data.DataColumn columnFORMAT_CODE;
-            private global::System.Data.DataColumn columnREGIME_CODE;
-            private global::System.Data.DataColumn columnPROTOCOL_CODE;
-            private global::System.Data.DataColumn columnBENEFICIARY_CMP;
-            private global::System.Data.DataColumn columnCMP_CODE;
-            private global::System.Data.DataColumn columnCUR_CODE;
-            private global::System.Data.DataColumn columnCOUNTRY_CODE;
-            private global::System.Data.DataColumn columnCLIENT_CODE;
-            private global::System.Data.DataColumn columnECO_CODE;
-            private global::System.Data.DataColumn columnTRANSACTION_CODE;
-            private global::System.Data.DataColumn columnRANK;
-            private global::System.Data.DataColumn columnDEP_SITE_NUMBER;
-            private global::System.Data.DataColumn columnCLIENT_BANK_CUR;
-            private global::System.Data.DataColumn columnLINK_NUMBER;
-            private global::System.Data.DataColumn columnCASH_FLAG;
-            private global::System.Data.DataColumn columnCASH_CMP;
-            private global::System.Data.DataColumn columnCASH_ACC;
-            private global::System.Data.DataColumn columnTHP_EXTRA_FLAG;
-            private global::System.Data.DataColumn columnROWVERSION;
-            private global::System.Data.DataColumn columnCORRESPONDENCE;
-            private global::System.Data.DataColumn columnBENEFICIARY_CLIENT;
-            private global::System.Data.DataColumn columnSELL_BY_DATE;
-            private global::System.Data.DataColumn columnAIM;
-            private global::System.Data.DataColumn columnCREATION_USER_ID;
-            private global::System.Data.DataColumn columnUPDATE_USER_ID;
-            private global::System.Data.DataColumn columnVALIDATION_USER_ID;
-            private global::System.Data.DataColumn columnPERMISSION_USER_ID;
-            private global::System.Data.DataColumn columnPREPARATION_USER_ID;
-            private global::System.Data.DataColumn columnDELIVERY_USER_ID;
-            private global::System.Data.DataColumn columnR_ACCOUNT_ID;
-            private global::System.Data.DataColumn columnR_CASH_ACCOUNT_ID;
-            private global::System.Data.DataColumn columnR_CLIENT_BANK_ID;
-            private global::System.Data.DataColumn columnBEN_CASH_CMP;
-            private global::System.Data.DataColumn columnADJUST_FLAG;
-            private global::System.Data.DataColumn columnEXPORTED;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event PAYMENTRowChangeEventHandler PAYMENTRowChanging;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event PAYMENTRowChangeEventHandler PAYMENTRowChanged;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event PAYMENTRowChangeEventHandler PAYMENTRowDeleting;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event PAYMENTRowChangeEventHandler PAYMENTRowDeleted;
 
             [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -760,39 +831,74 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class COMMERC_TRANSFERDataTable : global::System.Data.TypedTableBase<COMMERC_TRANSFERRow> {
+
+            
             private global::System.Data.DataColumn columnCOMMERC_TRANSFER_ID;
+            
             private global::System.Data.DataColumn columnBENEFICIARY_CMP;
+            
             private global::System.Data.DataColumn columnBRANCH_CODE;
+            
             private global::System.Data.DataColumn columnBENEFICIARY_CLIENT;
+            
             private global::System.Data.DataColumn columnCLIENT_CODE;
+            
             private global::System.Data.DataColumn columnRATE;
+            
             private global::System.Data.DataColumn columnSELL_BY_DATE;
+            
             private global::System.Data.DataColumn columnCHARGE_FLAG;
+            
             private global::System.Data.DataColumn columnCHARGE_ACC;
+            
             private global::System.Data.DataColumn columnR_CHARGE_ACC_ID;
+            
             private global::System.Data.DataColumn columnPAYMENT_MODE;
+            
             private global::System.Data.DataColumn columnPAYMENT_MODE_BEN;
+            
             private global::System.Data.DataColumn columnTRADING_CODE;
+            
             private global::System.Data.DataColumn columnFIN_TRANSFER_FLAG;
+            
             private global::System.Data.DataColumn columnRATE_CODE;
+            
             private global::System.Data.DataColumn columnMARGIN;
+            
             private global::System.Data.DataColumn columnTICKET_FLAG;
+            
             private global::System.Data.DataColumn columnCONFIRM_FLAG;
+            
             private global::System.Data.DataColumn columnDEPOSIT_FLAG;
+            
             private global::System.Data.DataColumn columnSITE_NUMBER;
+            
             private global::System.Data.DataColumn columnPAYMENT_CODE;
+            
             private global::System.Data.DataColumn columnBEN_THP_EXTRA_FLAG;
+            
             private global::System.Data.DataColumn columnZU_01;
+            
             private global::System.Data.DataColumn columnZU_02;
+            
             private global::System.Data.DataColumn columnZU_03;
+            
             private global::System.Data.DataColumn columnZU_04;
+            
             private global::System.Data.DataColumn columnZU_05;
+            
             private global::System.Data.DataColumn columnZU_06;
+            
             private global::System.Data.DataColumn columnZU_07;
+            
             private global::System.Data.DataColumn columnZU_08;
+            
             private global::System.Data.DataColumn columnZU_09;
+            
             private global::System.Data.DataColumn columnZU_10;
+            
             private global::System.Data.DataColumn columnCUR_PURCHASE_REF;
+            
             private global::System.Data.DataColumn columnCUR_PURCHASE_DATE;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -951,6 +1057,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnCOMMERC_TRANSFER_ID}, true));
                 this.columnCOMMERC_TRANSFER_ID.AutoIncrement = true;
+                this.columnCOMMERC_TRANSFER_ID.AutoIncrementSeed = -1;
+                this.columnCOMMERC_TRANSFER_ID.AutoIncrementStep = -1;
                 this.columnCOMMERC_TRANSFER_ID.AllowDBNull = false;
                 this.columnCOMMERC_TRANSFER_ID.Unique = true;
                 this.columnBENEFICIARY_CMP.MaxLength = 8;
@@ -1074,9 +1182,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class PAYMENT_SEALINGDataTable : global::System.Data.TypedTableBase<PAYMENT_SEALINGRow> {
+
+            
             private global::System.Data.DataColumn columnPAYMENT_SEALING_ID;
+            
             private global::System.Data.DataColumn columnPAYMENT_CODE;
+            
             private global::System.Data.DataColumn columnSITE_NUMBER;
+            
             private global::System.Data.DataColumn columnSEALING_KEY;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -1145,6 +1258,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnPAYMENT_SEALING_ID}, true));
                 this.columnPAYMENT_SEALING_ID.AutoIncrement = true;
+                this.columnPAYMENT_SEALING_ID.AutoIncrementSeed = -1;
+                this.columnPAYMENT_SEALING_ID.AutoIncrementStep = -1;
                 this.columnPAYMENT_SEALING_ID.AllowDBNull = false;
                 this.columnPAYMENT_SEALING_ID.Unique = true;
                 this.columnPAYMENT_CODE.AllowDBNull = false;

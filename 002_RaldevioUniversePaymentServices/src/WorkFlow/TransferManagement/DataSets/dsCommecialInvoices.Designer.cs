@@ -106,19 +106,34 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class COMMERC_INVOICESDataTable : global::System.Data.TypedTableBase<COMMERC_INVOICESRow> {
+
+            
             private global::System.Data.DataColumn columnCOMMERC_INVOICES_ID;
+            
             private global::System.Data.DataColumn columnINVOICE_TYPE_CODE;
+            
             private global::System.Data.DataColumn columnEXP_REC_FLAG;
+            
             private global::System.Data.DataColumn columnINTERNAL_CODE;
+            
             private global::System.Data.DataColumn columnBENEFICIARY_REF;
+            
             private global::System.Data.DataColumn columnEMISSION_DATE;
+            
             private global::System.Data.DataColumn columnPAYMENT_AMOUNT;
+            
             private global::System.Data.DataColumn columnINVOICE_AMOUNT;
+            
             private global::System.Data.DataColumn columnJUSTIFICATION_FLAG;
+            
             private global::System.Data.DataColumn columnACCEPTANCE_FLAG;
+            
             private global::System.Data.DataColumn columnCOMMUNIC_BY;
+            
             private global::System.Data.DataColumn columnSITE_NUMBER;
+            
             private global::System.Data.DataColumn columnPAYMENT_CODE;
+            
             private global::System.Data.DataColumn columnLINE_NB;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -209,6 +224,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnCOMMERC_INVOICES_ID}, true));
                 this.columnCOMMERC_INVOICES_ID.AutoIncrement = true;
+                this.columnCOMMERC_INVOICES_ID.AutoIncrementSeed = -1;
+                this.columnCOMMERC_INVOICES_ID.AutoIncrementStep = -1;
                 this.columnCOMMERC_INVOICES_ID.AllowDBNull = false;
                 this.columnCOMMERC_INVOICES_ID.Unique = true;
                 this.columnPAYMENT_CODE.MaxLength = 13;

@@ -17,6 +17,124 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
         ///Represents the strongly named DataTable class.
         ///</summary>
         public partial class DOMESTIC_TRANSFERDataTable : global::System.Data.TypedTableBase<DOMESTIC_TRANSFERRow> {
+            
+            private global::System.Data.DataColumn columnDOMESTIC_TRANSFER_ID;
+            
+            private global::System.Data.DataColumn columnPAYMENT_CODE;
+            
+            private global::System.Data.DataColumn columnSITE_NUMBER;
+            
+            private global::System.Data.DataColumn columnBRANCH_CODE;
+            
+            private global::System.Data.DataColumn columnRATE;
+            
+            private global::System.Data.DataColumn columnSELL_BY_DATE;
+            
+            private global::System.Data.DataColumn columnAIM;
+            
+            private global::System.Data.DataColumn columnCHARGE_FLAG;
+            
+            private global::System.Data.DataColumn columnPAYMENT_MODE;
+            
+            private global::System.Data.DataColumn columnPAID_WARN_FLAG;
+            
+            private global::System.Data.DataColumn columnPAID_WARN_MODE;
+            
+            private global::System.Data.DataColumn columnPAID_WARN_CODE;
+            
+            private global::System.Data.DataColumn columnWARN_BANK_FLAG;
+            
+            private global::System.Data.DataColumn columnWARN_BANK_MODE;
+            
+            private global::System.Data.DataColumn columnWARN_BANK_CODE;
+            
+            private global::System.Data.DataColumn columnCONTRACT_PAY;
+            
+            private global::System.Data.DataColumn columnINTRA_GROUP_PAY;
+            
+            private global::System.Data.DataColumn columnIDENT_FLAG;
+            
+            private global::System.Data.DataColumn columnPAY_EXC_FLAG;
+            
+            private global::System.Data.DataColumn columnVARIOUS_LINE3;
+            
+            private global::System.Data.DataColumn columnINVOICE1;
+            
+            private global::System.Data.DataColumn columnINVOICE2;
+            
+            private global::System.Data.DataColumn columnINVOICE3;
+            
+            private global::System.Data.DataColumn columnINVOICE4;
+            
+            private global::System.Data.DataColumn columnINVOICE5;
+            
+            private global::System.Data.DataColumn columnINVOICE6;
+            
+            private global::System.Data.DataColumn columnINVOICE7;
+            
+            private global::System.Data.DataColumn columnTICKET_FLAG;
+            
+            private global::System.Data.DataColumn columnCONFIRM_FLAG;
+            
+            private global::System.Data.DataColumn columnDEPOSIT_FLAG;
+            
+            private global::System.Data.DataColumn columnBENEFICIARY_CMP;
+            
+            private global::System.Data.DataColumn columnZU_01;
+            
+            private global::System.Data.DataColumn columnZU_02;
+            
+            private global::System.Data.DataColumn columnZU_03;
+            
+            private global::System.Data.DataColumn columnZU_04;
+            
+            private global::System.Data.DataColumn columnZU_05;
+            
+            private global::System.Data.DataColumn columnZU_06;
+            
+            private global::System.Data.DataColumn columnZU_07;
+            
+            private global::System.Data.DataColumn columnZU_08;
+            
+            private global::System.Data.DataColumn columnZU_09;
+            
+            private global::System.Data.DataColumn columnZU_10;
+            
+            private global::System.Data.DataColumn columnPRIORITY;
+            
+            private global::System.Data.DataColumn columnDUE_DATE;
+            
+            private global::System.Data.DataColumn columnDIRECT_FLAG;
+            
+            private global::System.Data.DataColumn columnBENEF_REFER;
+            
+            private global::System.Data.DataColumn columnFINOPER_FLAG;
+            
+            private global::System.Data.DataColumn columnNIF;
+            
+            private global::System.Data.DataColumn columnNOF;
+            
+            private global::System.Data.DataColumn columnCMP_SUFF;
+            
+            private global::System.Data.DataColumn columnBENEFICIARY_SUFF;
+            
+            private global::System.Data.DataColumn columnISIN_CODE;
+            
+            private global::System.Data.DataColumn columnRTGS_FLAG;
+            
+            private global::System.Data.DataColumn columnPURPOSE2;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowChanging;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowChanged;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowDeleting;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowDeleted;
             [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
             internal void InitVars() {
@@ -338,71 +456,6 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 xs.Add(dsSchema);
                 return type;
             }
-            private global::System.Data.DataColumn columnDOMESTIC_TRANSFER_ID;
-            private global::System.Data.DataColumn columnPAYMENT_CODE;
-            private global::System.Data.DataColumn columnSITE_NUMBER;
-            private global::System.Data.DataColumn columnBRANCH_CODE;
-            private global::System.Data.DataColumn columnRATE;
-            private global::System.Data.DataColumn columnSELL_BY_DATE;
-            private global::System.Data.DataColumn columnAIM;
-            private global::System.Data.DataColumn columnCHARGE_FLAG;
-            private global::System.Data.DataColumn columnPAYMENT_MODE;
-            private global::System.Data.DataColumn columnPAID_WARN_FLAG;
-            private global::System.Data.DataColumn columnPAID_WARN_MODE;
-            private global::System.Data.DataColumn columnPAID_WARN_CODE;
-            private global::System.Data.DataColumn columnWARN_BANK_FLAG;
-            private global::System.Data.DataColumn columnWARN_BANK_MODE;
-            private global::System.Data.DataColumn columnWARN_BANK_CODE;
-            private global::System.Data.DataColumn columnCONTRACT_PAY;
-            private global::System.Data.DataColumn columnINTRA_GROUP_PAY;
-            private global::System.Data.DataColumn columnIDENT_FLAG;
-            private global::System.Data.DataColumn columnPAY_EXC_FLAG;
-            private global::System.Data.DataColumn columnVARIOUS_LINE3;
-            private global::System.Data.DataColumn columnINVOICE1;
-            private global::System.Data.DataColumn columnINVOICE2;
-            private global::System.Data.DataColumn columnINVOICE3;
-            private global::System.Data.DataColumn columnINVOICE4;
-            private global::System.Data.DataColumn columnINVOICE5;
-            private global::System.Data.DataColumn columnINVOICE6;
-            private global::System.Data.DataColumn columnINVOICE7;
-            private global::System.Data.DataColumn columnTICKET_FLAG;
-            private global::System.Data.DataColumn columnCONFIRM_FLAG;
-            private global::System.Data.DataColumn columnDEPOSIT_FLAG;
-            private global::System.Data.DataColumn columnBENEFICIARY_CMP;
-            private global::System.Data.DataColumn columnZU_01;
-            private global::System.Data.DataColumn columnZU_02;
-            private global::System.Data.DataColumn columnZU_03;
-            private global::System.Data.DataColumn columnZU_04;
-            private global::System.Data.DataColumn columnZU_05;
-            private global::System.Data.DataColumn columnZU_06;
-            private global::System.Data.DataColumn columnZU_07;
-            private global::System.Data.DataColumn columnZU_08;
-            private global::System.Data.DataColumn columnZU_09;
-            private global::System.Data.DataColumn columnZU_10;
-            private global::System.Data.DataColumn columnPRIORITY;
-            private global::System.Data.DataColumn columnDUE_DATE;
-            private global::System.Data.DataColumn columnDIRECT_FLAG;
-            private global::System.Data.DataColumn columnBENEF_REFER;
-            private global::System.Data.DataColumn columnFINOPER_FLAG;
-            private global::System.Data.DataColumn columnNIF;
-            private global::System.Data.DataColumn columnNOF;
-            private global::System.Data.DataColumn columnCMP_SUFF;
-            private global::System.Data.DataColumn columnBENEFICIARY_SUFF;
-            private global::System.Data.DataColumn columnISIN_CODE;
-            private global::System.Data.DataColumn columnRTGS_FLAG;
-            private global::System.Data.DataColumn columnPURPOSE2;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowChanging;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowChanged;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowDeleting;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event DOMESTIC_TRANSFERRowChangeEventHandler DOMESTIC_TRANSFERRowDeleted;
 
             [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -815,9 +868,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class PAYMENT_SEALINGDataTable : global::System.Data.TypedTableBase<PAYMENT_SEALINGRow> {
+
+            
             private global::System.Data.DataColumn columnPAYMENT_SEALING_ID;
+            
             private global::System.Data.DataColumn columnPAYMENT_CODE;
+            
             private global::System.Data.DataColumn columnSITE_NUMBER;
+            
             private global::System.Data.DataColumn columnSEALING_KEY;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -886,6 +944,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnPAYMENT_SEALING_ID}, true));
                 this.columnPAYMENT_SEALING_ID.AutoIncrement = true;
+                this.columnPAYMENT_SEALING_ID.AutoIncrementSeed = -1;
+                this.columnPAYMENT_SEALING_ID.AutoIncrementStep = -1;
                 this.columnPAYMENT_SEALING_ID.AllowDBNull = false;
                 this.columnPAYMENT_SEALING_ID.Unique = true;
                 this.columnPAYMENT_CODE.AllowDBNull = false;

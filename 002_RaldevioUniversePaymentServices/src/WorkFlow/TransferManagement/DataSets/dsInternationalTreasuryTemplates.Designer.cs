@@ -106,66 +106,128 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class INTRAGRP_MODELDataTable : global::System.Data.TypedTableBase<INTRAGRP_MODELRow> {
+
+            
             private global::System.Data.DataColumn columnMODEL_CODE;
+            
             private global::System.Data.DataColumn columnTRANSACTION_CODE;
+            
             private global::System.Data.DataColumn columnLINK_NUMBER;
+            
             private global::System.Data.DataColumn columnCMP_CODE;
+            
             private global::System.Data.DataColumn columnACC_CODE;
+            
             private global::System.Data.DataColumn columnR_ACCOUNT_ID;
+            
             private global::System.Data.DataColumn columnBENEFICIARY_CMP;
+            
             private global::System.Data.DataColumn columnBRANCH_CODE;
+            
             private global::System.Data.DataColumn columnCASH_CMP;
+            
             private global::System.Data.DataColumn columnCASH_ACC;
+            
             private global::System.Data.DataColumn columnR_CASH_ACCOUNT_ID;
+            
             private global::System.Data.DataColumn columnBEN_CASH_CMP;
+            
             private global::System.Data.DataColumn columnOCC_FLAG;
+            
             private global::System.Data.DataColumn columnOCC_BRANCH;
+            
             private global::System.Data.DataColumn columnCORRESPONDENT;
+            
             private global::System.Data.DataColumn columnCUR_CODE;
+            
             private global::System.Data.DataColumn columnSELL_BY_DATE;
+            
             private global::System.Data.DataColumn columnPURPOSE_LINE2;
+            
             private global::System.Data.DataColumn columnPURPOSE_LINE1;
+            
             private global::System.Data.DataColumn columnPURPOSE_LINE3;
+            
             private global::System.Data.DataColumn columnPURPOSE_LINE4;
+            
             private global::System.Data.DataColumn columnBUDGET_CODE;
+            
             private global::System.Data.DataColumn columnCOUNTRY_CODE;
+            
             private global::System.Data.DataColumn columnECO_CODE;
+            
             private global::System.Data.DataColumn columnVARIOUS_LINE1;
+            
             private global::System.Data.DataColumn columnVARIOUS_LINE2;
+            
             private global::System.Data.DataColumn columnRATE;
+            
             private global::System.Data.DataColumn columnCHARGE_FLAG;
+            
             private global::System.Data.DataColumn columnCHARGE_ACC;
+            
             private global::System.Data.DataColumn columnR_CHARGE_ACC_ID;
+            
             private global::System.Data.DataColumn columnPAYMENT_MODE;
+            
             private global::System.Data.DataColumn columnAIM;
+            
             private global::System.Data.DataColumn columnCUR_PURCHASE;
+            
             private global::System.Data.DataColumn columnCUR_PURCHASE_REF;
+            
             private global::System.Data.DataColumn columnCUR_PURCHASE_DATE;
+            
             private global::System.Data.DataColumn columnPAID_WARN;
+            
             private global::System.Data.DataColumn columnPAID_WARN_MODE;
+            
             private global::System.Data.DataColumn columnPAID_WARN_CODE;
+            
             private global::System.Data.DataColumn columnWARN_BANK_FLAG;
+            
             private global::System.Data.DataColumn columnWARN_BANK_MODE;
+            
             private global::System.Data.DataColumn columnWARN_BANK_CODE;
+            
             private global::System.Data.DataColumn columnCONTRACT_PAY;
+            
             private global::System.Data.DataColumn columnINTRA_GROUP_PAY;
+            
             private global::System.Data.DataColumn columnIDENT_NEEDED_FLAG;
+            
             private global::System.Data.DataColumn columnPAYMENT_EXC_FLAG;
+            
             private global::System.Data.DataColumn columnPRIORITY;
+            
             private global::System.Data.DataColumn columnSETT_OFF_FLAG;
+            
             private global::System.Data.DataColumn columnRTGS_FLAG;
+            
             private global::System.Data.DataColumn columnINSTRUCTION_FLAG;
+            
             private global::System.Data.DataColumn columnINSTRUCTION_TEXT;
+            
             private global::System.Data.DataColumn columnZU_01;
+            
             private global::System.Data.DataColumn columnZU_02;
+            
             private global::System.Data.DataColumn columnZU_03;
+            
             private global::System.Data.DataColumn columnZU_04;
+            
             private global::System.Data.DataColumn columnZU_05;
+            
             private global::System.Data.DataColumn columnZU_06;
+            
             private global::System.Data.DataColumn columnZU_07;
+            
             private global::System.Data.DataColumn columnZU_08;
+            
             private global::System.Data.DataColumn columnZU_09;
+            
             private global::System.Data.DataColumn columnZU_10;
+            
             private global::System.Data.DataColumn columnDESCRIPTION;
 
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]

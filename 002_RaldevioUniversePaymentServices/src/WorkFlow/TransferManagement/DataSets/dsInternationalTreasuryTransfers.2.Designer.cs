@@ -86,6 +86,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnPAYMENT_SEALING_ID}, true));
                 this.columnPAYMENT_SEALING_ID.AutoIncrement = true;
+                this.columnPAYMENT_SEALING_ID.AutoIncrementSeed = -1;
+                this.columnPAYMENT_SEALING_ID.AutoIncrementStep = -1;
                 this.columnPAYMENT_SEALING_ID.AllowDBNull = false;
                 this.columnPAYMENT_SEALING_ID.Unique = true;
                 this.columnPAYMENT_CODE.AllowDBNull = false;
@@ -190,6 +192,120 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
         [global::System.Serializable()]
         [global::System.Xml.Serialization.XmlSchemaProviderAttribute("GetTypedTableSchema")]
         public partial class INTRAGRP_TRANSFERDataTable : global::System.Data.TypedTableBase<INTRAGRP_TRANSFERRow> {
+            
+            private global::System.Data.DataColumn columnINTRAGRP_TRANSFER_ID;
+            
+            private global::System.Data.DataColumn columnPAYMENT_CODE;
+            
+            private global::System.Data.DataColumn columnSITE_NUMBER;
+            
+            private global::System.Data.DataColumn columnBENEFICIARY_CMP;
+            
+            private global::System.Data.DataColumn columnCORRESPONDENT;
+            
+            private global::System.Data.DataColumn columnRATE;
+            
+            private global::System.Data.DataColumn columnSELL_BY_DATE;
+            
+            private global::System.Data.DataColumn columnCHARGE_FLAG;
+            
+            private global::System.Data.DataColumn columnPAYMENT_MODE;
+            
+            private global::System.Data.DataColumn columnCUR_PURCHASE_FLAG;
+            
+            private global::System.Data.DataColumn columnCUR_PURCHASE_REF;
+            
+            private global::System.Data.DataColumn columnCUR_PURCHASE_DATE;
+            
+            private global::System.Data.DataColumn columnPAID_WARN;
+            
+            private global::System.Data.DataColumn columnPAID_WARN_MODE;
+            
+            private global::System.Data.DataColumn columnPAID_WARN_CODE;
+            
+            private global::System.Data.DataColumn columnWARN_BANK_FLAG;
+            
+            private global::System.Data.DataColumn columnWARN_BANK_MODE;
+            
+            private global::System.Data.DataColumn columnWARN_BANK_CODE;
+            
+            private global::System.Data.DataColumn columnCONTRACT_PAY;
+            
+            private global::System.Data.DataColumn columnINTRA_GROUP_PAY;
+            
+            private global::System.Data.DataColumn columnSET_OFF_FLAG;
+            
+            private global::System.Data.DataColumn columnPRIORITY;
+            
+            private global::System.Data.DataColumn columnRTGS_FLAG;
+            
+            private global::System.Data.DataColumn columnINSTRUCTION_FLAG;
+            
+            private global::System.Data.DataColumn columnINSTRUCTION_TEXT;
+            
+            private global::System.Data.DataColumn columnIDENT_FLAG;
+            
+            private global::System.Data.DataColumn columnPAYM_EXC_FLAG;
+            
+            private global::System.Data.DataColumn columnTICKET_FLAG;
+            
+            private global::System.Data.DataColumn columnCONFIRM_FLAG;
+            
+            private global::System.Data.DataColumn columnDEPOSIT_FLAG;
+            
+            private global::System.Data.DataColumn columnCHARGE_ACC;
+            
+            private global::System.Data.DataColumn columnOCC_FLAG;
+            
+            private global::System.Data.DataColumn columnOCC_BRANCH;
+            
+            private global::System.Data.DataColumn columnAMOUNT_FLAG;
+            
+            private global::System.Data.DataColumn columnBRANCH_CODE;
+            
+            private global::System.Data.DataColumn columnBEN_CASH_CMP;
+            
+            private global::System.Data.DataColumn columnZU_01;
+            
+            private global::System.Data.DataColumn columnZU_02;
+            
+            private global::System.Data.DataColumn columnZU_03;
+            
+            private global::System.Data.DataColumn columnZU_04;
+            
+            private global::System.Data.DataColumn columnZU_05;
+            
+            private global::System.Data.DataColumn columnZU_06;
+            
+            private global::System.Data.DataColumn columnZU_07;
+            
+            private global::System.Data.DataColumn columnZU_08;
+            
+            private global::System.Data.DataColumn columnZU_09;
+            
+            private global::System.Data.DataColumn columnZU_10;
+            
+            private global::System.Data.DataColumn columnR_CHARGE_ACC_ID;
+            
+            private global::System.Data.DataColumn columnROWVERSION;
+            
+            private global::System.Data.DataColumn columnCMP_SUFF;
+            
+            private global::System.Data.DataColumn columnBENEFICIARY_SUFF;
+            
+            private global::System.Data.DataColumn columnAIM;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowChanging;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowChanged;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowDeleting;
+
+            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
+            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowDeleted;
 
             [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
@@ -590,69 +706,6 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 xs.Add(dsSchema);
                 return type;
             }
-            private global::System.Data.DataColumn columnINTRAGRP_TRANSFER_ID;
-            private global::System.Data.DataColumn columnPAYMENT_CODE;
-            private global::System.Data.DataColumn columnSITE_NUMBER;
-            private global::System.Data.DataColumn columnBENEFICIARY_CMP;
-            private global::System.Data.DataColumn columnCORRESPONDENT;
-            private global::System.Data.DataColumn columnRATE;
-            private global::System.Data.DataColumn columnSELL_BY_DATE;
-            private global::System.Data.DataColumn columnCHARGE_FLAG;
-            private global::System.Data.DataColumn columnPAYMENT_MODE;
-            private global::System.Data.DataColumn columnCUR_PURCHASE_FLAG;
-            private global::System.Data.DataColumn columnCUR_PURCHASE_REF;
-            private global::System.Data.DataColumn columnCUR_PURCHASE_DATE;
-            private global::System.Data.DataColumn columnPAID_WARN;
-            private global::System.Data.DataColumn columnPAID_WARN_MODE;
-            private global::System.Data.DataColumn columnPAID_WARN_CODE;
-            private global::System.Data.DataColumn columnWARN_BANK_FLAG;
-            private global::System.Data.DataColumn columnWARN_BANK_MODE;
-            private global::System.Data.DataColumn columnWARN_BANK_CODE;
-            private global::System.Data.DataColumn columnCONTRACT_PAY;
-            private global::System.Data.DataColumn columnINTRA_GROUP_PAY;
-            private global::System.Data.DataColumn columnSET_OFF_FLAG;
-            private global::System.Data.DataColumn columnPRIORITY;
-            private global::System.Data.DataColumn columnRTGS_FLAG;
-            private global::System.Data.DataColumn columnINSTRUCTION_FLAG;
-            private global::System.Data.DataColumn columnINSTRUCTION_TEXT;
-            private global::System.Data.DataColumn columnIDENT_FLAG;
-            private global::System.Data.DataColumn columnPAYM_EXC_FLAG;
-            private global::System.Data.DataColumn columnTICKET_FLAG;
-            private global::System.Data.DataColumn columnCONFIRM_FLAG;
-            private global::System.Data.DataColumn columnDEPOSIT_FLAG;
-            private global::System.Data.DataColumn columnCHARGE_ACC;
-            private global::System.Data.DataColumn columnOCC_FLAG;
-            private global::System.Data.DataColumn columnOCC_BRANCH;
-            private global::System.Data.DataColumn columnAMOUNT_FLAG;
-            private global::System.Data.DataColumn columnBRANCH_CODE;
-            private global::System.Data.DataColumn columnBEN_CASH_CMP;
-            private global::System.Data.DataColumn columnZU_01;
-            private global::System.Data.DataColumn columnZU_02;
-            private global::System.Data.DataColumn columnZU_03;
-            private global::System.Data.DataColumn columnZU_04;
-            private global::System.Data.DataColumn columnZU_05;
-            private global::System.Data.DataColumn columnZU_06;
-            private global::System.Data.DataColumn columnZU_07;
-            private global::System.Data.DataColumn columnZU_08;
-            private global::System.Data.DataColumn columnZU_09;
-            private global::System.Data.DataColumn columnZU_10;
-            private global::System.Data.DataColumn columnR_CHARGE_ACC_ID;
-            private global::System.Data.DataColumn columnROWVERSION;
-            private global::System.Data.DataColumn columnCMP_SUFF;
-            private global::System.Data.DataColumn columnBENEFICIARY_SUFF;
-            private global::System.Data.DataColumn columnAIM;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowChanging;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowChanged;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowDeleting;
-
-            [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
-            public event INTRAGRP_TRANSFERRowChangeEventHandler INTRAGRP_TRANSFERRowDeleted;
 
             [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
             [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "4.0.0.0")]
