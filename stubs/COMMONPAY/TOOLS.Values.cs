@@ -117,15 +117,14 @@ namespace COMMONPAY
             p_oNav?.SelectSingleNode(p_strXPath, p_oManager)?.Value ?? "";
 
         /// <summary>
-        /// Stores in p_hash under p_strKey the value of the node p_strXPath selects in the document.
-        /// On an update (p_blnUpdate) a node missing from the document leaves the stored value alone;
-        /// on a creation it stores "".
+        /// Stores in p_hash under p_strKey the value of the node p_strXPath selects in the document ("" when
+        /// none): overwriting the key when the hash is being reused (p_blnUpdate), adding it otherwise.
         /// </summary>
         public void SetTagValue(Hashtable p_hash, string p_strKey, string p_strXPath, XPathNavigator p_oNav, bool p_blnUpdate)
         {
-            XPathNavigator node = p_oNav?.SelectSingleNode(p_strXPath);
-            if (node != null) p_hash[p_strKey] = node.Value;
-            else if (!p_blnUpdate) p_hash[p_strKey] = "";
+            string value = p_oNav?.SelectSingleNode(p_strXPath)?.Value ?? "";
+            if (p_blnUpdate) p_hash[p_strKey] = value;
+            else p_hash.Add(p_strKey, value);
         }
 
         /// <summary>Applies the XSLT file to the XML file into p_strOutFile; False when the transformation fails.</summary>
@@ -369,8 +368,8 @@ namespace COMMONPAY
         /// <summary>Decrypts Base64 data with the private RSA key of the certificate CN=p_strCn (PKCS#1 v1.5).</summary>
         public string GetRSADecrypt(string p_strData, string p_strCn)
         {
-            var rsa = (RSACryptoServiceProvider)Certificate(p_strCn).PrivateKey;
-            return Encoding.UTF8.GetString(rsa.Decrypt(Convert.FromBase64String(p_strData), false));
+            RSA rsa = Certificate(p_strCn).PrivateKey as RSA ?? throw new CryptographicException("No private RSA key for CN=" + p_strCn);
+            return Encoding.UTF8.GetString(rsa.Decrypt(Convert.FromBase64String(p_strData), RSAEncryptionPadding.Pkcs1));
         }
 
         /// <summary>The public RSA key of the certificate CN=p_strCn as &lt;RSAKeyValue&gt; XML.</summary>

@@ -11,18 +11,11 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
-using System.Diagnostics;
 using System.Globalization;
-using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
-using System.Security.Cryptography;
-using System.Security.Cryptography.X509Certificates;
 using System.Text;
 using System.Text.RegularExpressions;
-using System.Xml;
-using System.Xml.XPath;
-using System.Xml.Xsl;
 using ADODB;
 
 namespace COMMONPAY
@@ -134,7 +127,7 @@ namespace COMMONPAY
 
         #region Lists, paging and selections
 
-        /// <summary>Runs the count SQL (NUMELMNT, rows summed) and returns the paging block of a list page.</summary>
+        /// <summary>Runs the count SQL (NUMELMNT, rows summed) and returns the paging block of a list page (p_strOption: every caller passes "").</summary>
         public string GetPagination(string p_strCurrentPage, string p_strPageSize, string p_strSqlCount, Command p_oCmd, string p_strOption = "")
         {
             long total = 0;
