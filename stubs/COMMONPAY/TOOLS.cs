@@ -33,11 +33,12 @@ namespace COMMONPAY
 
         #region Database helpers
 
-        /// <summary>Runs sql on the caller's Command with values bound to its "?" markers, then restores the Command.</summary>
+        /// <summary>Runs sql on the caller's Command with values bound to its "?" markers, then restores the Command (text and parameters).</summary>
         static Recordset Run(Command cmd, string sql, bool noRecords, params object[] values)
         {
             string text = cmd.CommandText;
-            int count = cmd.Parameters.Count;
+            var saved = new List<Parameter>();
+            while (cmd.Parameters.Count > 0) { saved.Add(cmd.Parameters[0]); cmd.Parameters.Delete(0); }
             try
             {
                 foreach (object v in values)
@@ -48,7 +49,8 @@ namespace COMMONPAY
             }
             finally
             {
-                while (cmd.Parameters.Count > count) cmd.Parameters.Delete(cmd.Parameters.Count - 1);
+                while (cmd.Parameters.Count > 0) cmd.Parameters.Delete(0);
+                foreach (Parameter p in saved) cmd.Parameters.Append(p);
                 cmd.CommandText = text;
             }
         }
