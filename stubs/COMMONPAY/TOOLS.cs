@@ -296,8 +296,8 @@ namespace COMMONPAY
 
         /// <summary>
         /// Adds a row to the status history table p_strTable (STATUS_VIR, ORDERPAYSTATUS...): the
-        /// transaction's new status, now, the user; account, amount, currency, operation date, cause
-        /// and cause id when given.
+        /// transaction's new status, now, the user; account, amount, currency, operation date (as the
+        /// user typed it), cause and cause id when given.
         /// </summary>
         public void UpdateTableStatus(Command p_oCmd, string p_strId, string p_strStatus, string p_strUser, string p_strFullUser,
                                       string p_strAcctFrom, string p_strAmount, string p_strCurrency, string p_strOpDate,
@@ -309,11 +309,21 @@ namespace COMMONPAY
             Add("ACCT_FROM", p_strAcctFrom, s => s);
             Add("AMOUNT", p_strAmount, s => AmountToDbl(s));
             Add("CURRENCY_AMOUNT", p_strCurrency, s => s.Trim());
-            Add("OP_DATE", p_strOpDate, s => ParseDate(s).Date);
+            Add("OP_DATE", p_strOpDate, s => UserDate(s));
             Add("CAUSE", p_strCause, s => s);
             Add("IDCAUSE", p_strIdCause, s => int.Parse(s.Trim(), Inv));
             Run(p_oCmd, "INSERT INTO " + Identifier(p_strTable) + " (STATUS_DATE," + string.Join(",", cols) + ") VALUES ({fn now()}," +
                 string.Join(",", cols.Select(c => "?")) + ")", true, values.ToArray());
+        }
+
+        /// <summary>A date as the user typed it, day and month in the order of the current culture (as GetThreadLocale reads it), or ISO.</summary>
+        static DateTime UserDate(string s)
+        {
+            Match m = Regex.Match(s.Trim(), @"^(\d{1,2})[/.-](\d{1,2})[/.-](\d{4})");
+            if (!m.Success) return ParseDate(s).Date;
+            int a = int.Parse(m.Groups[1].Value, Inv), b = int.Parse(m.Groups[2].Value, Inv), y = int.Parse(m.Groups[3].Value, Inv);
+            return CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern.TrimStart().StartsWith("M", StringComparison.OrdinalIgnoreCase)
+                ? new DateTime(y, a, b) : new DateTime(y, b, a);
         }
 
         /// <summary>True when a profile of the entity grants the mandate function p_strFunction (PRF, PRF_FN).</summary>
