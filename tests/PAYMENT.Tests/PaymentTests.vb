@@ -5,7 +5,7 @@ Public Class PaymentTests
     Private Shared ReadOnly Cs As String = "Server=127.0.0.1;Port=" & If(Environment.GetEnvironmentVariable("MARIADB_PORT"), "3307") & ";User ID=pay;Password=pay;Database="
 
     <Fact>
-    Public Sub CreatedPurgeIsSeenByRulesExistSeries()
+    Public Sub CreatedSerieIsSeenByRulesExistSeries()
         Dim host As Object = CreateObject("PAYMENT.PAYMENT")
         host.EntityName = "T" & (DateTime.Now.Ticks Mod 10000000).ToString()
         host.UserName = "tester"
@@ -16,9 +16,8 @@ Public Class PaymentTests
         Assert.False(rules.ExistSeries("1"))
 
         Dim values As Object = CreateObject("PAYMENT.REQUESTDATA")
-        values.Add("APLABEL", "purge") : values.Add("DATATYPE", "1") : values.Add("PERIOD", "1")
-        values.Add("STARTDATE", "1/6/2030") : values.Add("STARTHOUR", "10:00")
-        Assert.True(host.AP().APPURGE().CreatePurge(values) > 0)
+        values.Add("APLABEL", "serie") : values.Add("DATATYPE", "1") : values.Add("APLEVEL", "0")
+        Assert.True(host.AP().APSERIES().CreateSerie(values) > 0)
         Assert.True(rules.ExistSeries("1"))
     End Sub
 
