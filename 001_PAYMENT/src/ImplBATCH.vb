@@ -35,6 +35,20 @@ Public Class ImplBATCH
         Return l_oCmd
     End Function
 
+    ''' <summary>
+    ''' The pagination of a count that takes values: GetPagination runs its count SQL without the
+    ''' command's parameters, so the count runs here and is handed on as a number.
+    ''' </summary>
+    Private Function m_GetPagination(ByVal p_strCurrentPage As String, ByVal p_strPageSize As String, ByVal p_strCountSQL As String, ByRef p_oCmd As ADODB.Command) As String
+        Dim l_oRs As ADODB.Recordset
+        Dim l_lngNb As Long
+        p_oCmd.CommandText = p_strCountSQL
+        l_oRs = p_oCmd.Execute()
+        l_lngNb = CLng(l_oRs.Fields("NUMELMNT").Value)
+        l_oRs.Close()
+        Return GetPagination(p_strCurrentPage, p_strPageSize, "SELECT " & l_lngNb.ToString() & " AS NUMELMNT" & If(Dsn_FiType = 1, "", " FROM DUAL"), p_oCmd, "")
+    End Function
+
     Private Function m_FormatDate(ByVal p_oDate As Object, ByVal p_blnTime As Boolean) As String
         If IsDBNull(p_oDate) Then Return ""
         If GetThreadLocale() = 1033 Then
@@ -159,7 +173,7 @@ Public Class ImplBATCH
             l_strFrom.Append(")")
             l_strFrom.Append(p_strWhere)
 
-            l_strXml.Append(GetPagination(p_strCurrentPage, p_strPageSize, "SELECT COUNT(*) AS NUMELMNT" & l_strFrom.ToString(), l_oCmd, ""))
+            l_strXml.Append(m_GetPagination(p_strCurrentPage, p_strPageSize, "SELECT COUNT(*) AS NUMELMNT" & l_strFrom.ToString(), l_oCmd))
 
             l_oCmd.CommandText = "SELECT PAYBATCH.IDBATCH,PAYBATCH.APP_ORI,PAYBATCH.APP_DESC,PAYBATCH.FILENAME,PAYBATCH.REC_DATE,PAYBATCH.VUNAME,PAYBATCH.IMPTYPE,PAYBATCH.IMPLEVEL,PAYBATCH.STATUS" & _
                                  l_strFrom.ToString() & " ORDER BY PAYBATCH.IDBATCH DESC"

@@ -27,6 +27,20 @@ Public Class ImplPARAM
         Return l_oCmd
     End Function
 
+    ''' <summary>
+    ''' The pagination of a count that takes values: GetPagination runs its count SQL without the
+    ''' command's parameters, so the count runs here and is handed on as a number.
+    ''' </summary>
+    Private Function m_GetPagination(ByVal p_strCurrentPage As String, ByVal p_strPageSize As String, ByVal p_strCountSQL As String, ByRef p_oCmd As ADODB.Command) As String
+        Dim l_oRs As ADODB.Recordset
+        Dim l_lngNb As Long
+        p_oCmd.CommandText = p_strCountSQL
+        l_oRs = p_oCmd.Execute()
+        l_lngNb = CLng(l_oRs.Fields("NUMELMNT").Value)
+        l_oRs.Close()
+        Return GetPagination(p_strCurrentPage, p_strPageSize, "SELECT " & l_lngNb.ToString() & " AS NUMELMNT" & If(Dsn_FiType = 1, "", " FROM DUAL"), p_oCmd, "")
+    End Function
+
 #Region "List Base URL"
     Public Function ImplLstBaseUrl(ByVal p_strCurrentPage As String, ByVal p_strPageSize As String) As String
         Dim l_strXml As New StringBuilder("", 4096)
@@ -46,7 +60,7 @@ Public Class ImplPARAM
             InitConnection(l_oCnx)
 
             l_oCmd = m_NewCmd(l_oCnx, "", Entity_Name)
-            l_strXml.Append(GetPagination(p_strCurrentPage, p_strPageSize, "SELECT COUNT(*) AS NUMELMNT FROM BASEURL WHERE VPNAME = ?", l_oCmd, ""))
+            l_strXml.Append(m_GetPagination(p_strCurrentPage, p_strPageSize, "SELECT COUNT(*) AS NUMELMNT FROM BASEURL WHERE VPNAME = ?", l_oCmd))
 
             l_oCmd.CommandText = "SELECT IDURL,URLBASE,LIBELLE FROM BASEURL WHERE VPNAME = ? ORDER BY IDURL"
             l_oRs = l_oCmd.Execute()

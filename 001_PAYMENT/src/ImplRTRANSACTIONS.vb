@@ -37,6 +37,20 @@ Public Class ImplRTRANSACTIONS
         Return l_oCmd
     End Function
 
+    ''' <summary>
+    ''' The pagination of a count that takes values: GetPagination runs its count SQL without the
+    ''' command's parameters, so the count runs here and is handed on as a number.
+    ''' </summary>
+    Private Function m_GetPagination(ByVal p_strCurrentPage As String, ByVal p_strPageSize As String, ByVal p_strCountSQL As String, ByRef p_oCmd As ADODB.Command) As String
+        Dim l_oRs As ADODB.Recordset
+        Dim l_lngNb As Long
+        p_oCmd.CommandText = p_strCountSQL
+        l_oRs = p_oCmd.Execute()
+        l_lngNb = CLng(l_oRs.Fields("NUMELMNT").Value)
+        l_oRs.Close()
+        Return GetPagination(p_strCurrentPage, p_strPageSize, "SELECT " & l_lngNb.ToString() & " AS NUMELMNT" & If(Dsn_FiType = 1, "", " FROM DUAL"), p_oCmd, "")
+    End Function
+
     Private Function m_OpenConnection() As ADODB.Connection
         Dim l_oCnx As ADODB.Connection = New ADODB.Connection
         l_oCnx.CursorLocation = CursorLocationEnum.adUseClient
@@ -92,7 +106,7 @@ Public Class ImplRTRANSACTIONS
         Dim i, j As Integer
 
         If String.IsNullOrEmpty(p_strPageSize) Then p_strPageSize = "20"
-        p_strXml.Append(GetPagination(p_strCurrentPage, p_strPageSize, p_strCountSQL, l_oCmd, ""))
+        p_strXml.Append(m_GetPagination(p_strCurrentPage, p_strPageSize, p_strCountSQL, l_oCmd))
 
         l_oCmd.CommandText = p_strSQL
         l_oRs = l_oCmd.Execute()
