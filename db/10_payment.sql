@@ -530,7 +530,7 @@ DROP TABLE IF EXISTS GESTION_REGLE;
 CREATE TABLE GESTION_REGLE (
   MODSTRICT INT NULL,
   MODSUP INT NULL,
-  REQ TEXT NULL,
+  REQ INT NULL,
   VALID INT NULL,
   VALIDTIERS INT NULL,
   VPNAME VARCHAR(35) NULL
@@ -2169,3 +2169,232 @@ CREATE TABLE WMSTATUS_S_TFI (
   STATUS_DATE DATETIME NULL,
   STATUS_VUNAME VARCHAR(100) NULL
 ) ENGINE=InnoDB;
+
+-- ---------------------------------------------------------------------------------------------
+-- Stored routines called by the SQL for Dsn_FiType = 3 (unqualified names resolve here).
+-- ---------------------------------------------------------------------------------------------
+DELIMITER //
+
+-- Series run request (ImplAPRUN.2.vb, after the batch/series association): every batch newly
+-- linked to a series (AP_EXEC, STATUS 0) gets one history row per task of the series, pending
+-- (STATUS 0), which RunApSeries then picks up.
+DROP PROCEDURE IF EXISTS RunRequest//
+CREATE PROCEDURE RunRequest()
+MODIFIES SQL DATA
+BEGIN
+  INSERT INTO AP_EXEC_HST (IDAP, IDBATCH, IDTASK, TASKTYPE, LABEL, STATUS)
+  SELECT AP_EXEC.IDAP, AP_EXEC.IDBATCH, AP_TASK.IDTASK, AP_TASK.TASKTYPE, AP_TASK.LABEL, 0
+  FROM AP_EXEC, AP_TASK
+  WHERE AP_TASK.IDAP = AP_EXEC.IDAP AND AP_EXEC.STATUS = 0
+    AND NOT EXISTS (SELECT 1 FROM AP_EXEC_HST H WHERE H.IDAP = AP_EXEC.IDAP AND H.IDBATCH = AP_EXEC.IDBATCH);
+END//
+
+-- Level I check of one pending task of a batch (ImplAPRUN.3.vb): 0 lets the task go on.
+-- 1: the batch is not linked to a series of this entity and data type; 2: the batch is held
+-- (ISLOCKBY set); 3: an earlier task of the same series (lower TASKPOS) is not finished
+-- (history STATUS 2) for this batch.
+DROP PROCEDURE IF EXISTS RunApLevelI//
+CREATE PROCEDURE RunApLevelI(IN p_iTypeTrans INT, IN p_strVpName VARCHAR(35), IN p_strVuName VARCHAR(35),
+  IN p_iBatch BIGINT, IN p_iIsLockBy INT, IN p_iTaskType INT, IN p_iIdTask BIGINT, OUT p_iRes INT)
+READS SQL DATA
+BEGIN
+  SET p_iRes = 0;
+  IF NOT EXISTS (SELECT 1 FROM AP_EXEC, AP WHERE AP_EXEC.IDBATCH = p_iBatch AND AP.IDAP = AP_EXEC.IDAP
+                 AND AP.VPNAME = p_strVpName AND AP.DATATYPE = p_iTypeTrans) THEN
+    SET p_iRes = 1;
+  ELSEIF IFNULL(p_iIsLockBy, 0) <> 0 THEN
+    SET p_iRes = 2;
+  ELSEIF EXISTS (SELECT 1 FROM AP_EXEC_HST H, AP_TASK T, AP_TASK CUR
+                 WHERE CUR.IDTASK = p_iIdTask AND H.IDBATCH = p_iBatch AND H.IDAP = CUR.IDAP
+                   AND T.IDTASK = H.IDTASK AND T.TASKPOS < CUR.TASKPOS AND H.STATUS <> 2) THEN
+    SET p_iRes = 3;
+  END IF;
+END//
+
+-- Level II check of a task (ImplAPRUN.3/.4/.5/.6.vb): 1 when the task may run now. RUNTASK 1 runs
+-- at once, 0 runs by its planning (AP_TASK_CAL: the start day and hour are reached), 2 (manual)
+-- waits for the user.
+DROP FUNCTION IF EXISTS RunApLevelII//
+CREATE FUNCTION RunApLevelII(p_iIdTask BIGINT) RETURNS INT
+READS SQL DATA
+BEGIN
+  DECLARE v_iRun INT;
+  SET v_iRun = (SELECT RUNTASK FROM AP_TASK WHERE IDTASK = p_iIdTask);
+  IF v_iRun = 1 THEN
+    RETURN 1;
+  ELSEIF v_iRun = 0 THEN
+    RETURN IF(EXISTS (SELECT 1 FROM AP_TASK_CAL WHERE IDTASK = p_iIdTask AND STARTDAYHOUR <= NOW()
+                      AND TIME(STARTDAYHOUR) <= CURRENT_TIME()), 1, 0);
+  END IF;
+  RETURN 0;
+END//
+
+-- Objective run check (ImplRPObjectif.vb): 1 when the objective has started (DATE_INIT reached)
+-- and has no job dated today yet.
+DROP FUNCTION IF EXISTS RunRpObjectif//
+CREATE FUNCTION RunRpObjectif(p_iIdObj BIGINT) RETURNS INT
+READS SQL DATA
+BEGIN
+  IF NOT EXISTS (SELECT 1 FROM RP_OBJECTIF WHERE IDOBJ = p_iIdObj AND DATE_INIT <= NOW()) THEN
+    RETURN 0;
+  END IF;
+  RETURN IF(EXISTS (SELECT 1 FROM RP_OBJECTIF_JOB WHERE IDOBJ = p_iIdObj AND DATE_JOB >= CURRENT_DATE), 0, 1);
+END//
+
+-- Treatment environment (ImplCONSTITUTE.vb m_SetTabEnv): the text of a SELECT giving the
+-- IDTRSVIR of the entity's authorized transactions (STATUS 4) of the type, over VIR and CPTE
+-- with the caller's WHERE clause; the caller embeds it as the derived table TABENV. Rule 1
+-- (GESTION_REGLE.REQ) takes every such transaction; any other rule leaves out those already
+-- allocated by a distribution schema (REPARTI = 1).
+DROP FUNCTION IF EXISTS setTabEnv//
+CREATE FUNCTION setTabEnv(p_iTypeTrans INT, p_strWhere TEXT, p_iReq INT, p_strEntity VARCHAR(35), p_strOpt VARCHAR(255))
+RETURNS TEXT
+DETERMINISTIC
+BEGIN
+  RETURN CONCAT('SELECT VIR.IDTRSVIR FROM VIR,CPTE', p_strWhere,
+                ' AND VIR.VPNAME=''', REPLACE(p_strEntity, '''', ''''''), '''',
+                ' AND VIR.VIR_TYPE=', p_iTypeTrans, ' AND VIR.STATUS=4',
+                IF(p_iReq = 1, '', ' AND (VIR.REPARTI IS NULL OR VIR.REPARTI <> 1)'));
+END//
+
+-- Rank of a direct debit on its mandate (ImplCONSTITUTE.6/.7.vb): 0 without a mandate, 1 for
+-- the first debit of the mandate (no earlier, not cancelled debit), 2 for the following ones.
+DROP FUNCTION IF EXISTS GroupPrelevByRank//
+CREATE FUNCTION GroupPrelevByRank(p_lngIdTrsVir BIGINT) RETURNS INT
+READS SQL DATA
+BEGIN
+  DECLARE v_lngMdt BIGINT;
+  DECLARE v_dtOp DATETIME;
+  DECLARE v_strVp VARCHAR(35);
+  SELECT IDMANDAT, OP_DATE, VPNAME INTO v_lngMdt, v_dtOp, v_strVp FROM VIR WHERE IDTRSVIR = p_lngIdTrsVir;
+  IF v_lngMdt IS NULL THEN
+    RETURN 0;
+  END IF;
+  RETURN IF(EXISTS (SELECT 1 FROM VIR WHERE IDMANDAT = v_lngMdt AND VPNAME = v_strVp AND VIR_TYPE = 6
+                    AND STATUS <> 13 AND IDTRSVIR <> p_lngIdTrsVir
+                    AND (OP_DATE < v_dtOp OR (OP_DATE = v_dtOp AND IDTRSVIR < p_lngIdTrsVir))), 2, 1);
+END//
+
+-- Same rank for a debit still in the import table (ImplIMP.30.vb): debits already stored in VIR
+-- for the mandate, and earlier ones of VIR_TMP, make it 2.
+DROP FUNCTION IF EXISTS GroupPrelevByRankOnVirTmp//
+CREATE FUNCTION GroupPrelevByRankOnVirTmp(p_lngIdTrsVir BIGINT) RETURNS INT
+READS SQL DATA
+BEGIN
+  DECLARE v_lngMdt BIGINT;
+  DECLARE v_dtOp DATETIME;
+  DECLARE v_strVp VARCHAR(35);
+  SELECT IDMANDAT, OP_DATE, VPNAME INTO v_lngMdt, v_dtOp, v_strVp FROM VIR_TMP WHERE IDTRSVIR = p_lngIdTrsVir;
+  IF v_lngMdt IS NULL THEN
+    RETURN 0;
+  END IF;
+  IF EXISTS (SELECT 1 FROM VIR WHERE IDMANDAT = v_lngMdt AND VPNAME = v_strVp AND VIR_TYPE = 6 AND STATUS <> 13) THEN
+    RETURN 2;
+  END IF;
+  RETURN IF(EXISTS (SELECT 1 FROM VIR_TMP WHERE IDMANDAT = v_lngMdt AND VPNAME = v_strVp AND VIR_TYPE = 6
+                    AND IDTRSVIR <> p_lngIdTrsVir
+                    AND (OP_DATE < v_dtOp OR (OP_DATE = v_dtOp AND IDTRSVIR < p_lngIdTrsVir))), 2, 1);
+END//
+
+-- 1 when the user validated the transaction (status 2 written by him in its history), so he may
+-- not authorize it (ImplCHANGE.vb). Type 7 is a payment order (ORDERPAYSTATUS), others VIR.
+DROP FUNCTION IF EXISTS IsVuNameValVir//
+CREATE FUNCTION IsVuNameValVir(p_iTypeTrans INT, p_lngIdTrsVir BIGINT, p_strVuName VARCHAR(35)) RETURNS INT
+READS SQL DATA
+BEGIN
+  IF p_iTypeTrans = 7 THEN
+    RETURN IF(EXISTS (SELECT 1 FROM ORDERPAYSTATUS WHERE IDTRSVIR = p_lngIdTrsVir AND STATUS = 2 AND STATUS_VUNAME = p_strVuName), 1, 0);
+  END IF;
+  RETURN IF(EXISTS (SELECT 1 FROM STATUS_VIR WHERE IDTRSVIR = p_lngIdTrsVir AND STATUS = 2 AND STATUS_VUNAME = p_strVuName), 1, 0);
+END//
+
+-- One piece of third-party data by export field key (ImplEXP.7.vb, ImplORDERPAY.6.vb): 227/229
+-- label, 27 bank town, 28 bank country, 29 BIC. An occasional third party (flag 1) is held on
+-- the transaction itself, any other one in BENEF (name, entity).
+DROP FUNCTION IF EXISTS getBenefData//
+CREATE FUNCTION getBenefData(p_strName VARCHAR(100), p_strVpName VARCHAR(35), p_iField INT, p_iTiersOcc INT, p_lngIdTrsVir BIGINT)
+RETURNS VARCHAR(255)
+READS SQL DATA
+BEGIN
+  IF p_iTiersOcc = 1 AND p_lngIdTrsVir <> 0 THEN
+    RETURN (SELECT CASE p_iField WHEN 27 THEN BENEF_BANK_TOWN WHEN 28 THEN BENEF_BANK_COUNTRY
+                   WHEN 29 THEN BENEF_BIC_CODE ELSE BENEF_LABEL END FROM VIR WHERE IDTRSVIR = p_lngIdTrsVir);
+  END IF;
+  RETURN (SELECT CASE p_iField WHEN 27 THEN BENEF_BANK_TOWN WHEN 28 THEN BENEF_BANK_COUNTRY
+                 WHEN 29 THEN BENEF_BIC_CODE ELSE BENEF_LABEL END
+          FROM BENEF WHERE BENEF_NAME = p_strName AND VPNAME = p_strVpName LIMIT 1);
+END//
+
+-- IBAN check digits (ImplEXP.2/.7.vb) for a country code and a BBAN: 98 - (BBAN + country +
+-- "00", letters as 10..35) mod 97, two digits.
+DROP FUNCTION IF EXISTS CALCULCLEIBAN//
+CREATE FUNCTION CALCULCLEIBAN(p_strCountry VARCHAR(10), p_strRib VARCHAR(100)) RETURNS VARCHAR(2)
+DETERMINISTIC
+BEGIN
+  DECLARE v_str VARCHAR(120);
+  DECLARE v_i INT DEFAULT 1;
+  DECLARE v_c CHAR(1);
+  DECLARE v_r INT DEFAULT 0;
+  IF p_strCountry IS NULL OR p_strRib IS NULL THEN
+    RETURN NULL;
+  END IF;
+  SET v_str = CONCAT(UPPER(TRIM(p_strRib)), UPPER(TRIM(p_strCountry)), '00');
+  WHILE v_i <= CHAR_LENGTH(v_str) DO
+    SET v_c = SUBSTRING(v_str, v_i, 1);
+    IF v_c BETWEEN '0' AND '9' THEN
+      SET v_r = (v_r * 10 + (ASCII(v_c) - 48)) MOD 97;
+    ELSEIF v_c BETWEEN 'A' AND 'Z' THEN
+      SET v_r = (v_r * 100 + (ASCII(v_c) - 55)) MOD 97;
+    END IF;
+    SET v_i = v_i + 1;
+  END WHILE;
+  RETURN LPAD(98 - v_r, 2, '0');
+END//
+
+-- Next due date of a recurrence (REC_TYPE 2 months, 3 weeks, 4 days, as ImplRECURRENCE.vb
+-- NextDateEcheance); any other type gives NULL.
+DROP FUNCTION IF EXISTS NextEcheance//
+CREATE FUNCTION NextEcheance(p_dt DATETIME, p_iInterval INT, p_iType INT) RETURNS DATETIME
+DETERMINISTIC
+BEGIN
+  RETURN CASE p_iType WHEN 2 THEN p_dt + INTERVAL p_iInterval MONTH
+                      WHEN 3 THEN p_dt + INTERVAL (7 * p_iInterval) DAY
+                      WHEN 4 THEN p_dt + INTERVAL p_iInterval DAY END;
+END//
+
+-- First due date of a recurrence: from the start date, by steps of the interval, the first one
+-- on or after the operation date (the start date itself when there is none).
+DROP FUNCTION IF EXISTS GetFirstEcheance//
+CREATE FUNCTION GetFirstEcheance(p_dtStart DATETIME, p_iInterval INT, p_dtOp DATETIME, p_iType INT) RETURNS DATETIME
+DETERMINISTIC
+BEGIN
+  DECLARE v_dt DATETIME DEFAULT p_dtStart;
+  IF p_dtStart IS NULL OR p_dtOp IS NULL OR IFNULL(p_iInterval, 0) <= 0 OR p_iType NOT IN (2, 3, 4) THEN
+    RETURN p_dtStart;
+  END IF;
+  WHILE v_dt < p_dtOp DO
+    SET v_dt = NextEcheance(v_dt, p_iInterval, p_iType);
+  END WHILE;
+  RETURN v_dt;
+END//
+
+-- Last due date of a recurrence: from its first due date, by steps of the interval, the last one
+-- on or before the end date; NULL when the end date comes before the first due date.
+DROP FUNCTION IF EXISTS GetLastEcheance//
+CREATE FUNCTION GetLastEcheance(p_dtFirst DATETIME, p_iInterval INT, p_dtEnd DATETIME, p_iType INT) RETURNS DATETIME
+DETERMINISTIC
+BEGIN
+  DECLARE v_dt DATETIME DEFAULT p_dtFirst;
+  IF p_dtFirst IS NULL OR p_dtEnd IS NULL OR p_dtEnd < p_dtFirst THEN
+    RETURN NULL;
+  END IF;
+  IF IFNULL(p_iInterval, 0) <= 0 OR p_iType NOT IN (2, 3, 4) THEN
+    RETURN p_dtFirst;
+  END IF;
+  WHILE NextEcheance(v_dt, p_iInterval, p_iType) <= p_dtEnd DO
+    SET v_dt = NextEcheance(v_dt, p_iInterval, p_iType);
+  END WHILE;
+  RETURN v_dt;
+END//
+
+DELIMITER ;
