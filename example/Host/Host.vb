@@ -1,7 +1,10 @@
 ' The web front end's part, and no more: creates a component by its ProgId, sets its settings,
 ' walks its accessors and calls one method late-bound, then prints the result and every argument.
 ' Usage: Host ProgId [Name=Value ...] [Accessor. ...]Method [argument ...]
+' An argument written ProgId{Key=Value;Key=Value} is a created object filled with Add(Key, Value),
+' as the host hands a PAYMENT.REQUESTDATA to the jobs that take one.
 Imports Microsoft.VisualBasic.CompilerServices
+Imports System.Text.RegularExpressions
 
 Module Host
 
@@ -21,7 +24,7 @@ Module Host
         For Each accessor As String In path.Take(path.Length - 1)
             target = NewLateBinding.LateGet(target, Nothing, accessor, New Object() {}, Nothing, Nothing, Nothing)
         Next
-        Dim callArgs As Object() = args.Skip(i + 1).Cast(Of Object)().ToArray()
+        Dim callArgs As Object() = args.Skip(i + 1).Select(AddressOf Argument).ToArray()
         Dim copyBack(callArgs.Length - 1) As Boolean
         For k As Integer = 0 To copyBack.Length - 1
             copyBack(k) = True
@@ -32,6 +35,17 @@ Module Host
             Console.WriteLine("arg" & (k + 1) & ": " & Convert.ToString(callArgs(k)))
         Next
         Return 0
+    End Function
+
+    Private Function Argument(ByVal text As String) As Object
+        Dim bag As Match = Regex.Match(text, "^([\w.]+)\{(.*)\}$", RegexOptions.Singleline)
+        If Not bag.Success Then Return text
+        Dim data As Object = CreateObject(bag.Groups(1).Value)
+        For Each pair As String In bag.Groups(2).Value.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim keyValue As String() = pair.Split(New Char() {"="c}, 2)
+            data.Add(keyValue(0), If(keyValue.Length > 1, keyValue(1), ""))
+        Next
+        Return data
     End Function
 
 End Module
