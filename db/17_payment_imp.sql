@@ -1,0 +1,6 @@
+-- What the import jobs of 001 (IMP: RecordFromXmlFile, Benef) need of tables that 10_payment.sql
+-- creates: the beneficiary's national identifier is text (ImplIMP.vb registers it as STRING,
+-- ImplIMP.21.vb limits it to 35 characters). Re-runnable.
+USE payment;
+ALTER TABLE BENEF MODIFY ID_NATIONAL VARCHAR(35) NULL;
+ALTER TABLE BENEF_TMP MODIFY ID_NATIONAL VARCHAR(35) NULL;
