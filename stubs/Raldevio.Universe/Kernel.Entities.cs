@@ -57,6 +57,14 @@ namespace Raldevio.Universe.Kernel.Entities
         public PropertyValidationAttribute(params object[] args) { }
     }
 
+    public enum ValidationTypeID { NotEmpty = 1, MaxLength, AlphaNumeric }
+    public enum ValidationType { NotEmpty = 1, MaxLength, AlphaNumeric }
+    public enum RuleType { CheckMaxLength = 1, CheckNotEmpty }
+    public enum FieldSize { Invoice = 35 }
+    public static class Notification { public const int Validation_Mandatory = 1, Validation_Length = 2, Validation_AmountBetweenMinMax = 3, Validation_MinValue = 4, Validation_PositiveValue = 5; }
+
+    public enum Category { Header = 1, Parties, Payee, Amount, Operation, Detail, Reminder, Notification, BackOffice, Audit, TransferProperties, AdditionalInfo, UDF }
+
     public enum PropertyCategory { Fields = 1, TransferAmount, GeneralInformations, Critera, BackOfficeParty, Options, Category, Category10 = 10 }
     public enum PropertiesCategory { OPT_TRANSFERT = 1, CC_SYSTEME, DT_TRANSFERT, CC_TRANSFERT, DTF_TRANSFERT }
     public enum PropertyCategories { Notification = 1, OtherInformation, CurrencyOperationData, BasicGeneralData, SpecialInstructions, UDF }
@@ -92,7 +100,7 @@ namespace Raldevio.Universe.Kernel.Entities
         public virtual object ConvertToDb(object value) => value == null ? (object)DBNull.Value : Convert.ChangeType(Convert.ToInt64(value), typeof(TNum));
     }
 
-    public enum EntityChangeType { None = 0, AddNew, UpdateExisting, Delete }
+    public enum EntityChangeType { None = 0, NoChange = 0, AddNew, UpdateExisting, Delete }
 
     /// <summary>Status of an entity's validation; the names the callers use in pairs share a value.</summary>
     public enum EntityValidationStatus
@@ -154,8 +162,11 @@ namespace Raldevio.Universe.Kernel.Entities
 
         protected virtual void OnPropertyChanged(string propertyName) { }
 
-        public virtual List<string> Warnings => m_Warnings;
+        /// <summary>The warnings collected on the entity, one a line.</summary>
+        public virtual string Warnings => string.Join(Environment.NewLine, m_Warnings);
+        public virtual IList<string> WarningList => m_Warnings;
         public virtual List<string> Errors => m_Errors;
+        public virtual void ClearWarnings() => m_Warnings.Clear();
         public virtual void AddWarning(string message) { if (message != null) m_Warnings.Add(message); }
         public virtual void AddWarning(string format, params object[] args) => AddWarning(args == null || args.Length == 0 ? format : string.Format(format, args));
         public virtual void AddError(string message) { if (message != null) m_Errors.Add(message); }
@@ -163,6 +174,9 @@ namespace Raldevio.Universe.Kernel.Entities
         public virtual void ClearMessages() { m_Warnings.Clear(); m_Errors.Clear(); }
 
         public virtual void AcceptChanges() => m_Changed.Clear();
+
+        /// <summary>The validator of the entity, if it has one.</summary>
+        public virtual Raldevio.Universe.Payment.Core.Services.EntityValidationManagement.IBaseValidator Validator => null;
 
         public virtual object Clone() => MemberwiseClone();
 
@@ -276,6 +290,17 @@ namespace Raldevio.Universe.Kernel.Entities
     {
         public virtual int ID { get; set; }
         public virtual EntityValidationStatus ValidationStatus { get; set; }
-        public virtual EntityValidationStatus Validate() => Errors.Count == 0 ? EntityValidationStatus.OK : EntityValidationStatus.Error;
+        protected virtual EntityValidationStatus Validate(EntityChangeType changeType)
+            => Validator == null ? EntityValidationStatus.OK : Validator.Validate(this, changeType);
+    }
+}
+
+namespace Raldevio.Universe.Kernel.Entities
+{
+    /// <summary>Names of the members of composite property values that table bindings feed.</summary>
+    public static class GroupName
+    {
+        public const string Line1 = "Line1", Line2 = "Line2", Line3 = "Line3", Line4 = "Line4", Line5 = "Line5", Line6 = "Line6", Line7 = "Line7";
+        public const string Date = "Date", UserID = "UserID";
     }
 }

@@ -16,10 +16,10 @@ namespace Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces
 {
     public interface IEntityValidation
     {
-        List<string> Warnings { get; }
+        string Warnings { get; }
         void AddWarning(string message);
         void ClearWarnings();
-        bool IsFormatValid { get; set; }
+        bool IsFormatValid();
     }
 
     public interface IEntityWithRate
@@ -56,14 +56,12 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
 
     /// <summary>Who did a back-office step, and when.</summary>
     [Serializable]
-    public class BackOfficeEntity
+    public class BackOfficeEntity : Raldevio.Universe.Setup.Services.BackOfficeManagement.BackOfficeEntity
     {
         public BackOfficeEntity() { }
         public BackOfficeEntity(object owner) { Owner = owner; }
         [NonSerialized] object m_Owner;
         public object Owner { get => m_Owner; set => m_Owner = value; }
-        public DateTime Date { get; set; }
-        public string UserID { get; set; }
     }
 
     /// <summary>Where a transfer comes from.</summary>
@@ -101,6 +99,11 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
         public string PayeeDescription { get; set; }
     }
 
+    public class BaseProfileInfo
+    {
+        public int FormatType { get; set; }
+    }
+
     public interface IProfileInfo
     {
         int FormatType { get; set; }
@@ -112,7 +115,6 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
     }
 
     public interface IPropertyValideatedEntity { }
-    public interface IPaymentOrder { }
     public interface IBaseTransferWithOccasionalTHP { }
     public interface IBaseTransferTemplate<T> { }
 
@@ -188,4 +190,23 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
         public abstract FieldExpression NewOccasionalFlagFilter(string exprName);
         public abstract FieldExpression NewCashFlagFilter(string exprName);
     }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces
+{
+    using Raldevio.Universe.Setup.Services.CashFlowModel;
+
+    /// <summary>Makes the status and format validators of a transaction category.</summary>
+    public interface IBaseCustomValidatorFactory
+    {
+        IBaseCustomValidator CreateStatusValidator(TransactionCategories transactionType);
+        IBaseCustomValidator CreateFormatValidator(TransactionCategories transactionType, int format);
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces
+{
+    using Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces;
+
+    public interface ITransferValidatedEntity : IEntityValidation, IPropertyValideatedEntity { }
 }

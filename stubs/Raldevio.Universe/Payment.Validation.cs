@@ -15,49 +15,107 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
         EntityValidationStatus Validate(object entity, EntityChangeType changeType);
     }
 
-    public delegate EntityValidationStatus ValidationRule(EntityChangeType changeType);
+    internal interface IErrorSink { void Add(EntityValidationErrorInfo e); }
+
+    public delegate EntityValidationStatus Validate(EntityChangeType changeType);
+    public delegate EntityValidationStatus ValidateProperty(EntityChangeType changeType);
 
     public enum ValidationRulePriority : short { InDependent = 0, High = 10, Normal = 20, Low = 30 }
 
-    /// <summary>Runs the entity-level rules in priority order (in registration order within a priority);
-    /// a rule answering Error stops the run unless it is of the lowest priority.</summary>
-    public class BaseValidator<T> : IBaseValidator where T : class
+    public enum ValidationCode
     {
-        readonly List<(short priority, int order, ValidationRule rule)> m_Rules = new List<(short, int, ValidationRule)>();
+        PropertyNotFilled = 1, BranchInvalid, CalendarDateIsHoliday, PaymentDateInvalidCurrency, TlxRejectInvalidCompany,
+        TlxRejectMustBeEmptyIfCorrespondentOccasionalFlagSetTrue, TlxRejectMustBeNoneIfPayeeBankReminderModeNone,
+        TlxRejectMustBeNoneIfPayeeReminderModeNone, TlxRejectMustIfPayeeBankReminderModeNone, TlxRejectMustIfPayeeReminderModeNone,
+        TrxRejectInvalidCurrenyAndIB, ZeroAmount = 32
+    }
+
+    /// <summary>Runs the entity-level rules in priority order (registration order within a priority),
+    /// with the rules of the validators added through AddValidatorRules; errors are collected and the
+    /// status is Error when any rule answers Error.</summary>
+    public class BaseValidator<T> : IBaseValidator, IErrorSink where T : class
+    {
+        readonly List<(short priority, int order, Validate rule, object owner)> m_Rules = new List<(short, int, Validate, object)>();
         readonly List<EntityValidationErrorInfo> m_Errors = new List<EntityValidationErrorInfo>();
-        bool m_Initialized;
+        protected Dictionary<int, ValidateProperty> m_propValidationRules;
 
         protected T Entity { get; private set; }
         public IList<EntityValidationErrorInfo> ValidationErrors => m_Errors;
 
-        protected void AddValidationRule(short priority, ValidationRule rule) => m_Rules.Add((priority, m_Rules.Count, rule));
-        protected void AddValidationRule(int priority, ValidationRule rule) => AddValidationRule((short)priority, rule);
+        protected Dictionary<int, ValidateProperty> PropValidationRules => m_propValidationRules ?? (m_propValidationRules = new Dictionary<int, ValidateProperty>());
+        protected virtual void InitPropertyValidationRules() { var r = PropValidationRules; }
 
-        protected virtual void InitPropertyValidationRules() { }
+        protected void AddValidationRule(short priority, Validate rule) => m_Rules.Add((priority, m_Rules.Count, rule, this));
+        protected void AddValidationRule(int priority, Validate rule) => AddValidationRule((short)priority, rule);
+
+        /// <summary>Takes the rules of another validator into this one's run.</summary>
+        protected void AddValidatorRules<TV>(BaseValidator<TV> other) where TV : class
+        {
+            foreach (var r in other.m_Rules) m_Rules.Add((r.priority, m_Rules.Count, r.rule, other));
+            foreach (var e in other.m_Errors) m_Errors.Add(e);
+            other.m_Sink = this;
+        }
+        protected void RemoveRules<TV>(BaseValidator<TV> other) where TV : class
+        {
+            m_Rules.RemoveAll(r => ReferenceEquals(r.owner, other));
+            other.m_Sink = null;
+        }
+        internal IErrorSink m_Sink;
 
         protected void AddError(string propertyName, int code, string message)
-            => m_Errors.Add(new EntityValidationErrorInfo(propertyName, code, message, EntityValidationStatus.Error));
+        {
+            var e = new EntityValidationErrorInfo(propertyName, code, message, EntityValidationStatus.Error);
+            m_Errors.Add(e);
+            m_Sink?.Add(e);
+        }
         protected void AddError(string propertyName, string message) => AddError(propertyName, 0, message);
 
-        protected virtual void StartValidate(T entity) { Entity = entity; m_Errors.Clear(); }
-        protected virtual void EndValidate(T entity) { }
+        void IErrorSink.Add(EntityValidationErrorInfo e) { m_Errors.Add(e); m_Sink?.Add(e); }
+
+        public virtual void StartValidate(object entity) { Entity = entity as T; m_Errors.Clear(); }
+        public virtual void EndValidate() { }
+
+        /// <summary>A zero amount is an error.</summary>
+        protected EntityValidationStatus ZeroAmountValidation(EntityChangeType changeType)
+        {
+            var p = Entity?.GetType().GetProperty("Amount");
+            if (p != null && Convert.ToDecimal(p.GetValue(Entity)) == 0m)
+            {
+                AddError("Amount", (int)ValidationCode.ZeroAmount, "The amount must not be zero");
+                return EntityValidationStatus.Error;
+            }
+            return EntityValidationStatus.InProcess;
+        }
 
         public virtual EntityValidationStatus Validate(T entity, EntityChangeType changeType)
         {
-            if (!m_Initialized) { m_Initialized = true; InitPropertyValidationRules(); }
+            if (m_propValidationRules == null) InitPropertyValidationRules();
             StartValidate(entity);
-            EntityValidationStatus result = EntityValidationStatus.OK;
+            var errors = new List<EntityValidationErrorInfo>();
             try
             {
-                foreach (var r in m_Rules.OrderBy(x => x.priority).ThenBy(x => x.order))
-                {
-                    EntityValidationStatus s = r.rule(changeType);
-                    if (s == EntityValidationStatus.Error || s == EntityValidationStatus.Exception) result = EntityValidationStatus.Error;
-                }
+                EntityValidationStatus result = RunRules(changeType);
+                foreach (var rule in m_propValidationRules.Values)
+                    if (rule(changeType) == EntityValidationStatus.Error) result = EntityValidationStatus.Error;
                 if (m_Errors.Count > 0) result = EntityValidationStatus.Error;
-                if (entity is BaseBaseEntity be) foreach (var e in m_Errors) be.AddError(e.Message);
+                errors.AddRange(m_Errors);
+                return result;
             }
-            finally { EndValidate(entity); }
+            finally
+            {
+                EndValidate();
+                if (entity is BaseBaseEntity be) foreach (var e in errors) be.AddError(e.Message);
+            }
+        }
+
+        protected virtual EntityValidationStatus RunRules(EntityChangeType changeType)
+        {
+            EntityValidationStatus result = EntityValidationStatus.OK;
+            foreach (var r in m_Rules.OrderBy(x => x.priority).ThenBy(x => x.order).ToList())
+            {
+                EntityValidationStatus s = r.rule(changeType);
+                if (s == EntityValidationStatus.Error || s == EntityValidationStatus.Exception) result = EntityValidationStatus.Error;
+            }
             return result;
         }
 
@@ -67,29 +125,9 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
     }
 }
 
-namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement
+namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
 {
-    public delegate bool CheckRule();
-
-    public enum RuleCategoryOrdinal : short { Mandatory = 10, Required = 20, Optional = 40, Warning = 60, Last = 80 }
-
-    /// <summary>A rule that applies from a given transfer status on.</summary>
-    public class StatusCheck
-    {
-        public enum ValidStatus : short { New = 0, Inserted = 10, Validated = 20 }
-        public StatusCheck(CheckRule rule) { Rule = rule; }
-        public CheckRule Rule { get; }
-    }
-
-    /// <summary>Helpers shared by the rules: allowed values of a format as values of the domain enum.</summary>
-    public class RuleValidator
-    {
-        /// <summary>The values of the format enum, as the domain enum values of the same number.</summary>
-        public TDomain[] ConvertArray<TFormat, TDomain>(Type formatEnum)
-        {
-            return Enum.GetValues(formatEnum).Cast<object>().Select(v => (TDomain)Enum.ToObject(typeof(TDomain), Convert.ToInt64(v))).Distinct().ToArray();
-        }
-    }
+    using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
 
     public interface IBaseCustomValidator : IDisposable
     {
@@ -131,8 +169,8 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationM
 
         public IEnumerable<CheckRule> Rules => m_Rules.OrderBy(r => r.priority).ThenBy(r => r.order).Select(r => r.rule);
 
-        protected virtual void StartCheck(T transfer) { Transfer = transfer; }
-        protected virtual void EndCheck(T transfer) { }
+        public virtual void StartCheck(T transfer) { Transfer = transfer; }
+        public virtual void EndCheck() { }
 
         public virtual bool Validate(object transfer)
         {
@@ -142,7 +180,7 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationM
             StartCheck(t);
             bool ok = true;
             try { foreach (CheckRule r in Rules.ToList()) ok &= r(); }
-            finally { EndCheck(t); }
+            finally { EndCheck(); }
             return ok;
         }
 
@@ -171,9 +209,69 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationM
         public virtual void Dispose() { }
     }
 
+    public class BaseTransferRules<T> : BaseCustomValidator<T> where T : class
+    {
+        public BaseTransferRules() { }
+        public BaseTransferRules(RuleValidator validator) : base(validator) { }
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement
+{
+    using Raldevio.Universe.Payment.Core.Services.TransferManagement;
+
+    public delegate bool CheckRule();
+
+    public enum RuleCategoryOrdinal : short { Mandatory = 10, Required = 20, Optional = 40, Warning = 60, Last = 80 }
+
+    /// <summary>A rule that applies from a given transfer status on.</summary>
+    public class StatusCheck
+    {
+        public enum ValidStatus : short { New = 0, Inserted = 10, Validated = 20 }
+        public StatusCheck(CheckRule rule) { Rule = rule; }
+        public CheckRule Rule { get; }
+    }
+
+    /// <summary>Helpers shared by the rules: allowed values of a format as values of the domain enum.</summary>
+    public class RuleValidator
+    {
+        /// <summary>The values of the format enum, as the domain enum values of the same number.</summary>
+        public TDomain[] ConvertArray<TFormat, TDomain>(Type formatEnum)
+        {
+            return Enum.GetValues(formatEnum).Cast<object>().Select(v => (TDomain)Enum.ToObject(typeof(TDomain), Convert.ToInt64(v))).Distinct().ToArray();
+        }
+    }
+
     public class BaseStatusValidator<T> : BaseCustomValidator<T> where T : class
     {
         public BaseStatusValidator() { }
         public BaseStatusValidator(RuleValidator validator) : base(validator) { }
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
+{
+    using Raldevio.Universe.Payment.Core.Services.TransferManagement;
+
+    /// <summary>Validator of a transfer: the entity rules, then the status validator and the format
+    /// validator that the transfer's category and format call for.</summary>
+    public class BaseTransferValidator<T> : BaseValidator<T> where T : class
+    {
+        protected IBaseCustomValidator statusValidator;
+        protected IBaseCustomValidator formatValidator;
+
+        public virtual IBaseCustomValidator GetStatusValidator(object transfer) => statusValidator;
+        public virtual IBaseCustomValidator GetFormatValidator(object transfer) => formatValidator;
+
+        protected override EntityValidationStatus RunRules(EntityChangeType changeType)
+        {
+            EntityValidationStatus result = base.RunRules(changeType);
+            IBaseCustomValidator status = GetStatusValidator(Entity), format = GetFormatValidator(Entity);
+            if (status != null && !status.Validate(Entity)) result = EntityValidationStatus.Error;
+            bool formatOk = format == null || format.Validate(Entity);
+            if (Entity is BaseTransferEntity<T> te) te.SetFormatValidFlag(formatOk);
+            if (!formatOk) result = EntityValidationStatus.Error;
+            return result;
+        }
     }
 }

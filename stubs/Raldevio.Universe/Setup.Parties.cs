@@ -98,7 +98,13 @@ namespace Raldevio.Universe.Setup.Services.CurrencyManagement
         public CurrencyFilter() { CodeFilter = CreateFieldExpression(TypeDescriptor.String, "CURRENCY", "CUR_CODE", "CodeFilter"); }
         public override Expression PK_Filter => CodeFilter;
     }
-    public class CurrencyManager : SetupManager<Currency, CurrencyFilter, CurrencyManager>
+    public interface ICurrencyManager
+    {
+        bool IsEUR(string currencyCode);
+        Currency GetCurrencyEntity(string code);
+    }
+
+    public class CurrencyManager : SetupManager<Currency, CurrencyFilter, CurrencyManager>, ICurrencyManager
     {
         public string CodeEuro => "EUR";
         public bool IsEUR(string currencyCode) => string.Equals(currencyCode, CodeEuro, StringComparison.OrdinalIgnoreCase);
@@ -126,7 +132,12 @@ namespace Raldevio.Universe.Setup.Services.CountryManagement
         [TableBinding("COUNTRY", "CUR_CODE")] public string CurrencyCode { get; set; }
         [TableBinding("COUNTRY", "SEPA_FLAG")] public bool IsSEPA { get; set; }
     }
-    public class CountryManager : SetupManager<Country, SimplePKFilter, CountryManager>
+    public interface ICountryManager
+    {
+        bool IsSEPACountry(string countryCode);
+    }
+
+    public class CountryManager : SetupManager<Country, SimplePKFilter, CountryManager>, ICountryManager
     {
         public bool IsSEPACountry(string countryCode)
         {

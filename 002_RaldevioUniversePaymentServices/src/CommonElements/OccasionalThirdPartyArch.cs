@@ -17,7 +17,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 	{
 		private string m_description;
 
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.DESCRIPTION)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.Description)]
 		public string Description
 		{
 			get { return m_description;	}
@@ -40,7 +40,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 
 		private string m_corpIDCode;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.THP_LEGAL_CODE)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.CorpIDCode)]
 		public string CorpIDCode
 		{
 			get { return m_corpIDCode;	}
@@ -49,7 +49,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 			
 		private short m_additionalIdentifierType;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.THP_ID_TYPE)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.AdditionalIdentifierType)]
 		public short AdditionalIdentifierType
 		{
 			get{return m_additionalIdentifierType;}
@@ -72,7 +72,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 			
 		private string m_additionalIdentifier;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.THP_ID)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.AdditionalIdentifier)]
 		public string AdditionalIdentifier
 		{
 			get{return m_additionalIdentifier;}
@@ -85,7 +85,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		/// The bool goes through BoolPropertyConverter because the column does not hold a native
 		/// boolean.
 		/// </summary>
-		[ConvertableTableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.THP_RESID_FLAG, typeof(BoolPropertyConverter))]
+		[ConvertableTableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.ResidentFlag, typeof(BoolPropertyConverter))]
 		public bool ResidentFlag
 		{
 			get {return m_residentFlag;}
@@ -98,12 +98,12 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		/// Each binding maps one column to a named member of Address, so the six payee address
 		/// columns land on a single Address object.
 		/// </summary>
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.ADDRESS_1, "StreetAddress1")]
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.ADDRESS_2, "StreetAddress2")]
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.ADDRESS_3, "CityZip")]
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.ADDRESS_4, "CountryDescription")]
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.AREA, "Area")]
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.COUNTRY_CODE, "CountryCode")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.Address_Street1, "StreetAddress1")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.Address_Street2, "StreetAddress2")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.Address_ZipCodeAndCity, "CityZip")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.Address_CountryName, "CountryDescription")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.Province, "Area")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.CountryCode, "CountryCode")]
 		public Address Address
 		{
 			get	{
@@ -119,7 +119,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 
 		private string m_bankBICCode;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_BIC_CODE)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankBICCode)]
 		public string BankBICCode
 		{
 			get{return m_bankBICCode;}
@@ -128,7 +128,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 			
 		private short m_bankAdditionalIdentifierType;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_ID_TYPE)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankAdditionalIdentifierType)]
 		public short BankAdditionalIdentifierType
 		{
 			get{return m_bankAdditionalIdentifierType;}
@@ -151,7 +151,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 						
 		private string m_bankAdditionalIdentifier;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_ID)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankAdditionalIdentifier)]
 		public string BankAdditionalIdentifier
 		{
 			get{return m_bankAdditionalIdentifier;}
@@ -160,7 +160,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 			
 		private string m_bankDomiciliation;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_DOMICILIATION)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankDomiciliation)]
 		public string BankDomiciliation
 		{
 			get{return m_bankDomiciliation;}
@@ -169,7 +169,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 			
 		private string m_bankDescription;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_DESCRIPTION)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankDescription)]
 		public string BankDescription
 		{
 			get{return m_bankDescription;}
@@ -188,7 +188,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 
 		private string m_bankCurrencyCode;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_CUR_CODE)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankCurrencyCode)]
 		public string BankCurrencyCode
 		{
 			get{return m_bankCurrencyCode;}
@@ -227,12 +227,12 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		/// <summary>
 		/// Same column-to-member layout as Address, but read from the BANK_ columns.
 		/// </summary>
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_ADDRESS_1, "StreetAddress1")]
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_ADDRESS_2, "StreetAddress2")]
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_ADDRESS_3, "CityZip")]
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_ADDRESS_4, "CountryDescription")]
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_AREA, "Area")]
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.BANK_COUNTRY_CODE, "CountryCode")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankAddress_Street1, "StreetAddress1")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankAddress_Street2, "StreetAddress2")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankAddress_ZipCodeAndCity, "CityZip")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankAddress_CountryName, "CountryDescription")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankProvince, "Area")]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.BankCountryCode, "CountryCode")]
 		public Address BankAddress
 		{
 			get	{
@@ -246,7 +246,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 
 		private int m_OccasionalThirdPartyArchID;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.THP_EXTRAS_ARCH_ID)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.OccasionalThirdPartyArchID)]
 		public int OccasionalThirdPartyArchID
 		{
 			get{return m_OccasionalThirdPartyArchID;}
@@ -255,7 +255,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 			
 		private short m_siteNumber;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.SITE_NUMBER)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.SiteNumber)]
 		public short SiteNumber
 		{
 			get{return m_siteNumber;}
@@ -268,7 +268,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		/// TransactionNumber is bound to the PAYMENT_CODE column, and that is the column
 		/// SearchByTrnNumber filters on.
 		/// </summary>
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.PAYMENT_CODE)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.TransactionNumber)]
 		public string TransactionNumber
 		{
 			get{return m_transactionNumber;}
@@ -277,7 +277,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 
 		private TransactionCategories m_transactionType;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.PAYMENT_TYPE)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.TransactionType)]
 		public TransactionCategories TransactionType
 		{
 			get{return m_transactionType;}
@@ -286,7 +286,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 			
 		private int m_amendmentNumber;
 		
-		[TableBinding(DBTableNames.THP_EXTRAS_ARCH, Fields.AM_NUMBER)]
+		[TableBinding(OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.AmendmentNumber)]
 		public int AmendmentNumber
 		{
 			get{return m_amendmentNumber;}

@@ -32,7 +32,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
         /// <summary>
         /// The primary key is THP_EXTRAS_ARCH_ID, so the ID filter also serves as the key filter.
         /// </summary>
-        public override Core.DbInteraction.Filters.Expression PK_Filter
+        public override global::Raldevio.Universe.Core.DbInteraction.Filters.Expression PK_Filter
         {
             get
             {
@@ -42,7 +42,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 	
 		public FieldExpression New_OccasionalThirdPartyID_Filter (string exprName)
 		{
-			return CreateFieldExpression (TypeDescriptor.Integer, DBTableNames.THP_EXTRAS_ARCH, Fields.THP_EXTRAS_ARCH_ID, exprName);
+			return CreateFieldExpression (TypeDescriptor.Integer, OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.OccasionalThirdPartyArchID, exprName);
 		}
 		
 		/// <summary>
@@ -55,7 +55,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		
 		public FieldExpression New_TransactionNumber_Filter (string exprName)
 		{
-			return CreateFieldExpression (TypeDescriptor.NVarChar, DBTableNames.THP_EXTRAS_ARCH, Fields.PAYMENT_CODE, exprName);
+			return CreateFieldExpression (TypeDescriptor.NVarChar, OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.TransactionNumber, exprName);
 		}
 		
 		public FieldExpression New_TransactionNumber_Filter()
@@ -69,7 +69,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		/// </summary>
 		public FieldExpression New_TransactionType_Filter (string exprName)
 		{
-			return CreateFieldExpression (TypeDescriptor.Decimal, DBTableNames.THP_EXTRAS_ARCH, Fields.PAYMENT_TYPE, exprName);
+			return CreateFieldExpression (TypeDescriptor.Decimal, OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.TransactionType, exprName);
 		}
 		
 		public FieldExpression New_TransactionType_Filter()
@@ -82,7 +82,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		/// </summary>
 		public FieldExpression New_SiteNumber_Filter(string exprName)
 		{
-			return CreateFieldExpression(TypeDescriptor.Decimal, DBTableNames.THP_EXTRAS_ARCH, Fields.SITE_NUMBER, exprName);
+			return CreateFieldExpression(TypeDescriptor.Decimal, OccasionalThirdPartyArchDBFields.TableName, OccasionalThirdPartyArchDBFields.SiteNumber, exprName);
 		}
 		
 		public FieldExpression New_SiteNumber_Filter()

@@ -27,7 +27,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
 
         private FieldExpression NewMatrixCodeFilter(string exprName)
         {
-            return base.CreateFieldExpression(TypeDescriptor.String, DbTables.DOMESTIC_MOULD, "MOULD_CODE", exprName);
+            return base.CreateFieldExpression(TypeDescriptor.String, PaymentMatrixDBFields.TableName, "MOULD_CODE", exprName);
         }
 
         /// <summary>

@@ -74,7 +74,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <remarks>
         /// <para>Matrix codes are automatically converted to uppercase characters</para>
         /// </remarks>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "MOULD_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "MOULD_CODE")]
         public override String MatrixCode
         {
             get
@@ -101,7 +101,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the link number
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "LINK_NUMBER")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "LINK_NUMBER")]
         public String LinkNumber
         {
             get
@@ -117,7 +117,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets a descriptive text relative to this Matrix 
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "DESCRIPTION")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "DESCRIPTION")]
         public String Description
         {
             get
@@ -133,7 +133,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets a transaction code
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "TRANSACTION_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "TRANSACTION_CODE")]
         public String TransactionCode
         {
             get
@@ -156,7 +156,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the transaction's reference 
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "REFERENCE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "REFERENCE")]
         public String Reference
         {
             get
@@ -172,7 +172,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the applicant code
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "BENEFICIARY_CMP")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "BENEFICIARY_CMP")]
         public String ApplicantCode
         {
             get
@@ -197,7 +197,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the payer/debit code.
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "CMP_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "CMP_CODE")]
         public String PayerCode
         {
             get
@@ -219,7 +219,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the debit account name
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ACC_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ACC_CODE")]
         public String DebitAccount
         {
             get
@@ -242,7 +242,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the debit account identity
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "R_ACCOUNT_ID")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "R_ACCOUNT_ID")]
         public int? DebitAccountID
         {
             get
@@ -258,7 +258,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets a branch for the Matrix issuing bank
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "BRANCH_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "BRANCH_CODE")]
         public String IssuingBranch
         {
             get
@@ -280,7 +280,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the third party code
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "CLIENT_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "CLIENT_CODE")]
         public String THPPayeeCode
         {
             get 
@@ -303,7 +303,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the third party account identity
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "R_CLIENT_BANK_ID")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "R_CLIENT_BANK_ID")]
         public int? THPPayeeAccountID
         {
             get
@@ -319,7 +319,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the transaction's currency code
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "CUR_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "CUR_CODE")]
         public String CurrencyCode
         {
             get
@@ -342,7 +342,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the transaction's amount
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "AMOUNT")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "AMOUNT")]
         public Decimal TransactionAmount
         {
             get
@@ -358,7 +358,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the foreign exchange rate
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "RATE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "RATE")]
         public Decimal Rate
         {
             get
@@ -374,7 +374,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the budget code
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "BUDGET_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "BUDGET_CODE")]
         public String BudgetCode
         {
             get
@@ -396,7 +396,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the balance of payments transaction type
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "AIM", typeof(PurposeTypePropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "AIM", typeof(PurposeTypePropertyConverter))]
         public PurposeType Purpose
         {
             // The column value is converted to and from PurposeType by the converter named in the
@@ -415,10 +415,10 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets the free None regulatory lines 
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "PURPOSE_LINE1", GroupName.Line1)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "PURPOSE_LINE2", GroupName.Line2)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "PURPOSE_LINE3", GroupName.Line3)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "PURPOSE_LINE4", GroupName.Line4)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "PURPOSE_LINE1", GroupName.Line1)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "PURPOSE_LINE2", GroupName.Line2)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "PURPOSE_LINE3", GroupName.Line3)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "PURPOSE_LINE4", GroupName.Line4)]
         public StringLines4 Reasons
         {
             // The four purpose columns are bound through group names Line1 to Line4 on one
@@ -440,7 +440,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the allocation of charges code
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "CHARGE_FLAG", typeof(DomesticAllocationOfChargesPropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "CHARGE_FLAG", typeof(DomesticAllocationOfChargesPropertyConverter))]
         public DomesticAllocationOfCharges DisbursementFlag
         {
             // The column value is converted by the charges converter in the binding; the enum is
@@ -458,7 +458,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the method of payment
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "PAYMENT_MODE", typeof(DomesticMethodOfPaymentPropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "PAYMENT_MODE", typeof(DomesticMethodOfPaymentPropertyConverter))]
         public DomesticMethodOfPayment MethodOfPayment
         {
             get
@@ -474,7 +474,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the payee notification flag
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "PAID_WARN_FLAG", typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "PAID_WARN_FLAG", typeof(BoolPropertyConverter))]
         public bool PayeeReminderFlag
         {
             // Stored through BoolPropertyConverter, so the column holds whatever form that
@@ -492,7 +492,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the payee notification mode
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "PAID_WARN_MODE", typeof(ReminderModePropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "PAID_WARN_MODE", typeof(ReminderModePropertyConverter))]
         public ReminderMode PayeeReminderMode
         {
             get
@@ -508,7 +508,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the payee notification communication reference
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "PAID_WARN_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "PAID_WARN_CODE")]
         public String PayeeReminderNumber
         {
             get
@@ -524,7 +524,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the payee bank notification flag
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "WARN_BANK_FLAG", typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "WARN_BANK_FLAG", typeof(BoolPropertyConverter))]
         public bool PayeeBankReminderFlag
         {
             get 
@@ -540,7 +540,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the payee bank notification mode
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "WARN_BANK_MODE", typeof(ReminderModePropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "WARN_BANK_MODE", typeof(ReminderModePropertyConverter))]
         public ReminderMode PayeeBankReminderMode
         {
             get
@@ -556,7 +556,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the payee bank notification communication reference
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "WARN_BANK_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "WARN_BANK_CODE")]
         public String PayeeBankReminderNumber
         {
             get 
@@ -573,7 +573,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the contract settlement flag
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "CONTRACT_PAY", typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "CONTRACT_PAY", typeof(BoolPropertyConverter))]
         public bool ContractSettlementFlag
         {
             get 
@@ -589,7 +589,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the intercompany flag
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "INTRA_GROUP_PAY", typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "INTRA_GROUP_PAY", typeof(BoolPropertyConverter))]
         public bool IntercompanyFlag
         {
             get 
@@ -605,7 +605,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the beneficiary identification flag
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "IDENT_FLAG", typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "IDENT_FLAG", typeof(BoolPropertyConverter))]
         public bool BeneficiaryIDRequiredFlag
         {
             get 
@@ -621,7 +621,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the exclusive settlement flag
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "PAY_EXC_FLAG", typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "PAY_EXC_FLAG", typeof(BoolPropertyConverter))]
         public bool ExclusiveSettlementFlag
         {
             get 
@@ -637,13 +637,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets the invoice lines
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "INVOICE1", GroupName.Line1)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "INVOICE2", GroupName.Line2)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "INVOICE3", GroupName.Line3)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "INVOICE4", GroupName.Line4)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "INVOICE5", GroupName.Line5)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "INVOICE6", GroupName.Line6)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "INVOICE7", GroupName.Line7)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "INVOICE1", GroupName.Line1)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "INVOICE2", GroupName.Line2)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "INVOICE3", GroupName.Line3)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "INVOICE4", GroupName.Line4)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "INVOICE5", GroupName.Line5)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "INVOICE6", GroupName.Line6)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "INVOICE7", GroupName.Line7)]
         public StringLines7 Invoices
         {
             // Seven invoice columns are grouped into one StringLines7 through Line1 to Line7 and
@@ -663,9 +663,9 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets the free text lines
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "VARIOUS_LINE1", GroupName.Line1)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "VARIOUS_LINE2", GroupName.Line2)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "VARIOUS_LINE3", GroupName.Line3)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "VARIOUS_LINE1", GroupName.Line1)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "VARIOUS_LINE2", GroupName.Line2)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "VARIOUS_LINE3", GroupName.Line3)]
         public StringLines3 FreeText
         {
             // Three free-text columns are grouped into one StringLines3 and edited in place.
@@ -684,7 +684,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets Priority flag
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "PRIORITY", typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "PRIORITY", typeof(BoolPropertyConverter))]
         public bool PriorityFlag
         {
             get 
@@ -700,7 +700,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets start date
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "BEGINNING_DATE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "BEGINNING_DATE")]
         public override DateTime StartDate
         {
             get
@@ -718,7 +718,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets Frequency
         /// </summary>
-        [ConvertableTableBinding(DbTables.DOMESTIC_MOULD, "PERIODICITY", typeof(FrequencyTypeConverter))]
+        [ConvertableTableBinding(PaymentMatrixDBFields.TableName, "PERIODICITY", typeof(FrequencyTypeConverter))]
         public override FrequencyType Frequency
         {
             get
@@ -734,7 +734,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets Gap
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "GAP")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "GAP")]
         public override Int16 Gap
         {
             get
@@ -752,7 +752,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets DeadLine
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "DEADLINE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "DEADLINE")]
         public override DateTime? DeadLine
         {
             get
@@ -781,7 +781,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets Next Expiry
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "NEXT_EXPIRY")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "NEXT_EXPIRY")]
         public override DateTime NextExpiry
         {
             get
@@ -797,7 +797,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets Create Before
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "EXPIRY_ANTICIP")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "EXPIRY_ANTICIP")]
         public override Int16 CreateBefore
         {
             get
@@ -815,7 +815,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets rank
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "RANK")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "RANK")]
         public override Int16 Rank
         {
             get 
@@ -831,7 +831,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets THP payee currency code
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "CLIENT_BANK_CUR")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "CLIENT_BANK_CUR")]
         public String THPPayeeCurrencyCode
         {
             get
@@ -853,8 +853,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets the creation backoffice values
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "CREATION_DATE", GroupName.Date)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "CREATION_USER_ID", GroupName.UserID)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "CREATION_DATE", GroupName.Date)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "CREATION_USER_ID", GroupName.UserID)]
         public Setup.Services.BackOfficeManagement.BackOfficeEntity Creation
         {
             // The creation date and user columns are grouped on one BackOfficeEntity that is
@@ -873,8 +873,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets the update backoffice values
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "UPDATE_USER_ID", GroupName.UserID)]
-        [TableBinding(DbTables.DOMESTIC_MOULD, "UPDATE_DATE", GroupName.Date)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "UPDATE_USER_ID", GroupName.UserID)]
+        [TableBinding(PaymentMatrixDBFields.TableName, "UPDATE_DATE", GroupName.Date)]
         public Setup.Services.BackOfficeManagement.BackOfficeEntity Update
         {
             // Separate from Creation, so the update user and date are kept apart from the creation
@@ -893,7 +893,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets country code
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "COUNTRY_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "COUNTRY_CODE")]
         public String CountryCode
         {
             get
@@ -915,7 +915,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets the economic code
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ECO_CODE")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ECO_CODE")]
         public String EconomicCode
         {
             get
@@ -937,7 +937,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets whatever optional field 01
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ZU_01")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ZU_01")]
         public new String ZU_01
         {
             // Hides the base member with new only to add the table binding. The value is still
@@ -955,7 +955,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets whatever optional field 02
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ZU_02")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ZU_02")]
         public new String ZU_02
         {
             get
@@ -971,7 +971,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets whatever optional field 03
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ZU_03")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ZU_03")]
         public new String ZU_03
         {
             get
@@ -987,7 +987,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets whatever optional field 04
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ZU_04")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ZU_04")]
         public new String ZU_04
         {
             get
@@ -1003,7 +1003,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets whatever optional field 05
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ZU_05")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ZU_05")]
         public new String ZU_05
         {
             get
@@ -1019,7 +1019,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets whatever optional field 06
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ZU_06")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ZU_06")]
         public new String ZU_06
         {
             get
@@ -1035,7 +1035,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets whatever optional field 07
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ZU_07")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ZU_07")]
         public new String ZU_07
         {
             get
@@ -1051,7 +1051,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets whatever optional field 08
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ZU_08")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ZU_08")]
         public new String ZU_08
         {
             get
@@ -1067,7 +1067,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets whatever optional field 09
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ZU_09")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ZU_09")]
         public new String ZU_09
         {
             get
@@ -1083,7 +1083,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         /// <summary>
         /// Gets or sets whatever optional field 10
         /// </summary>
-        [TableBinding(DbTables.DOMESTIC_MOULD, "ZU_10")]
+        [TableBinding(PaymentMatrixDBFields.TableName, "ZU_10")]
         public new String ZU_10
         {
             get

@@ -9,7 +9,6 @@ using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
-using ResourceKey = Raldevio.Universe.Payment.Core.Services.ResourceKey;
 using Raldevio.Universe.Core.Udf.Services.Entities;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement

@@ -98,7 +98,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// DOMESTIC_TRANSFER column, so both columns always hold the same upper-cased code.
         /// </summary>
         [PropertyCategory((int)Category.Payee)]
-        [TableBinding(PAYMENT, BENEFICIARY_CMP)]
+        [TableBinding(PaymentTables.PaymentOrder, DomesticTransferFields.ApplicantCode)]
         public string ApplicantCode
         {
             get { return m_applicantCode; }
@@ -110,7 +110,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// binding overwrites the other, and the change is raised under the name
         /// "ApplicantCodeDom".
         /// </summary>
-        [TableBinding("DOMESTIC_TRANSFER", BENEFICIARY_CMP)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.ApplicantCode)]
         protected string ApplicantCodeDom
         {
             get { return m_applicantCode; }
@@ -118,7 +118,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         }
 
         [PropertyCategory((int)Category.Payee)]
-        [TableBinding("DOMESTIC_TRANSFER", BENEFICIARY_SUFF)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.ApplicantSuffix)]
         public int? ApplicantSuffix
         {
             get { return m_ApplicantSuffix; }
@@ -126,7 +126,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         }
 
         [PropertyCategory((int)Category.Payee)]
-        [TableBinding("DOMESTIC_TRANSFER", CMP_SUFF)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.CompanySuffix)]
         public int? CompanySuffix
         {
             get { return m_CompanySuffix; }
@@ -137,7 +137,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
 
         #region WorkFlow
 
-        [TableBinding("DOMESTIC_TRANSFER", BRANCH_CODE)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.IssuingBranch)]
         [PropertyCategory((int)Category.Payee)]
         public string IssuingBranch
         {
@@ -163,7 +163,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
 
         #region Amount
 
-        [TableBinding("DOMESTIC_TRANSFER", RATE)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Rate)]
         [PropertyCategory((int)Category.Amount)]
         public override decimal Rate
         {
@@ -175,7 +175,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// Exposes the shared value date under a second name so it binds to SELL_BY_DATE. Setting
         /// it changes the inherited value date as well.
         /// </summary>
-        [TableBinding("DOMESTIC_TRANSFER", SELL_BY_DATE)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.ValueDate)]
         public DateTime ValueDateDom
         {
             get { return m_valueDate; }
@@ -187,7 +187,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// so the two AIM columns cannot diverge.
         /// </summary>
         [PropertyCategory((int)Category.Amount)]
-        [ConvertableTableBinding(PAYMENT, AIM, typeof(PurposeTypePropertyConverter))]
+        [ConvertableTableBinding(PaymentTables.PaymentOrder, DomesticTransferFields.Purpose, typeof(PurposeTypePropertyConverter))]
         public PurposeType Purpose
         {
             get { return m_purpose; }
@@ -198,7 +198,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// Protected mirror of Purpose for DOMESTIC_TRANSFER. It raises its change under
         /// "PurposeDom" rather than "Purpose".
         /// </summary>
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", AIM, typeof(PurposeTypePropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Purpose, typeof(PurposeTypePropertyConverter))]
         protected PurposeType PurposeDom
         {
             get { return m_purpose; }
@@ -210,14 +210,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         #region Details
 
         [PropertyCategory((int)Category.Amount)]
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", CHARGE_FLAG, typeof(DomesticAllocationOfChargesPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.DisbursementFlag, typeof(DomesticAllocationOfChargesPropertyConverter))]
         public DomesticAllocationOfCharges DisbursementFlag
         {
             get { return m_disbursementFlag; }
             set { SetPropertyValue("DisbursementFlag", ref m_disbursementFlag, value); }
         }
 
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", PAYMENT_MODE, typeof(DomesticMethodOfPaymentPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.MethodOfPayment, typeof(DomesticMethodOfPaymentPropertyConverter))]
         [PropertyCategory((int)Category.Amount)]
         public DomesticMethodOfPayment MethodOfPayment
         {
@@ -225,7 +225,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             set { SetPropertyValue("MethodOfPayment", ref m_methodOfPayment, value); }
         }
 
-        [TableBinding("DOMESTIC_TRANSFER", PURPOSE2)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Purpose2)]
         public string Purpose2
         {
             get { return m_purpose2; }
@@ -237,7 +237,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         #region Reminder
 
         [PropertyCategory((int)Category.Reminder)]
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", PAID_WARN_FLAG, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.PayeeReminderFlag, typeof(BoolPropertyConverter))]
         public bool PayeeReminderFlag
         {
             get { return m_payeeReminderFlag; }
@@ -245,14 +245,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         }
 
         [PropertyCategory((int)Category.Reminder)]
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", PAID_WARN_MODE, typeof(ReminderModePropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.PayeeReminderMode, typeof(ReminderModePropertyConverter))]
         public ReminderMode PayeeReminderMode
         {
             get { return m_payeeReminderMode; }
             set { SetPropertyValue("PayeeReminderMode", ref m_payeeReminderMode, value); }
         }
 
-        [TableBinding("DOMESTIC_TRANSFER", PAID_WARN_CODE)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.PayeeReminderNumber)]
         [PropertyCategory((int)Category.Reminder)]
         public string PayeeReminderNumber
         {
@@ -260,7 +260,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             set { SetPropertyValue("PayeeReminderNumber", ref m_payeeReminderNumber, value); }
         }
 
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", WARN_BANK_FLAG, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.PayeeBankReminderFlag, typeof(BoolPropertyConverter))]
         [PropertyCategory((int)Category.Reminder)]
         public bool PayeeBankReminderFlag
         {
@@ -268,7 +268,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             set { SetPropertyValue("PayeeBankReminderFlag", ref m_payeeBankReminderFlag, value); }
         }
 
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", WARN_BANK_MODE, typeof(ReminderModePropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.PayeeBankReminderMode, typeof(ReminderModePropertyConverter))]
         [PropertyCategory((int)Category.Reminder)]
         public ReminderMode PayeeBankReminderMode
         {
@@ -276,7 +276,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             set { SetPropertyValue("PayeeBankReminderMode", ref m_payeeBankReminderMode, value); }
         }
 
-        [TableBinding("DOMESTIC_TRANSFER", WARN_BANK_CODE)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.PayeeBankReminderNumber)]
         [PropertyCategory((int)Category.Reminder)]
         public string PayeeBankReminderNumber
         {
@@ -285,14 +285,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         }
 
         [PropertyCategory((int)Category.Reminder)]
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", CONTRACT_PAY, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.ContractSettlementFlag, typeof(BoolPropertyConverter))]
         public bool ContractSettlementFlag
         {
             get { return m_contractSettlementFlag; }
             set { SetPropertyValue("ContractSettlementFlag", ref m_contractSettlementFlag, value); }
         }
 
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", INTRA_GROUP_PAY, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.IntercompanyFlag, typeof(BoolPropertyConverter))]
         [PropertyCategory((int)Category.Reminder)]
         public bool IntercompanyFlag
         {
@@ -300,7 +300,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             set { SetPropertyValue("IntercompanyFlag", ref m_intercompanyFlag, value); }
         }
 
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", IDENT_FLAG, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.BeneficiaryIDRequiredFlag, typeof(BoolPropertyConverter))]
         [PropertyCategory((int)Category.Reminder)]
         public bool BeneficiaryIDRequiredFlag
         {
@@ -309,7 +309,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         }
 
         [PropertyCategory((int)Category.Reminder)]
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", PAY_EXC_FLAG, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.ExclusiveSettlementFlag, typeof(BoolPropertyConverter))]
         public bool ExclusiveSettlementFlag
         {
             get { return m_exclusiveSettlementFlag; }
@@ -328,13 +328,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         [PropertyValidation(true, RuleType.CheckMaxLength, "Line5", (int)FieldSize.Invoice)]
         [PropertyValidation(true, RuleType.CheckMaxLength, "Line6", (int)FieldSize.Invoice)]
         [PropertyValidation(true, RuleType.CheckMaxLength, "Line7", (int)FieldSize.Invoice)]
-        [TableBinding("DOMESTIC_TRANSFER", INVOICE1, "Line1")]
-        [TableBinding("DOMESTIC_TRANSFER", INVOICE2, "Line2")]
-        [TableBinding("DOMESTIC_TRANSFER", INVOICE3, "Line3")]
-        [TableBinding("DOMESTIC_TRANSFER", INVOICE4, "Line4")]
-        [TableBinding("DOMESTIC_TRANSFER", INVOICE5, "Line5")]
-        [TableBinding("DOMESTIC_TRANSFER", INVOICE6, "Line6")]
-        [TableBinding("DOMESTIC_TRANSFER", INVOICE7, "Line7")]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Invoice1, "Line1")]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Invoice2, "Line2")]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Invoice3, "Line3")]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Invoice4, "Line4")]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Invoice5, "Line5")]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Invoice6, "Line6")]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Invoice7, "Line7")]
         public StringLines7 Invoices
         {
             // Created on first read with this entity as owner, and the property has no setter.
@@ -349,7 +349,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             }
         }
 
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", PRIORITY, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.PriorityFlag, typeof(BoolPropertyConverter))]
         [PropertyCategory((int)Category.Reminder)]
         public bool PriorityFlag
         {
@@ -358,7 +358,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         }
 
         [PropertyCategory((int)Category.Reminder)]
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", RTGS_FLAG, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.RTGSFlag, typeof(BoolPropertyConverter))]
         public bool RTGSFlag
         {
             get { return m_RTGSFlag; }
@@ -366,7 +366,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         }
 
         [PropertyCategory((int)Category.Reminder)]
-        [TableBinding("DOMESTIC_TRANSFER", VARIOUS_LINE3)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.FreeText3)]
         public string FreeText3
         {
             get { return m_freeText3; }
@@ -381,14 +381,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// Raises its change as "TicketFlag", the name of the inherited flag, not "TicketFlagDom".
         /// Listeners keyed on the public name therefore see loads from DOMESTIC_TRANSFER too.
         /// </summary>
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", TICKET_FLAG, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.TicketFlag, typeof(BoolPropertyConverter))]
         protected bool TicketFlagDom
         {
             get { return m_ticketFlag; }
             set { SetPropertyValue("TicketFlag", ref m_ticketFlag, value); }
         }
 
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", CONFIRM_FLAG, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.ConfirmFlag, typeof(BoolPropertyConverter))]
         [PropertyCategory((int)Category.Audit)]
         public bool ConfirmFlag
         {
@@ -396,7 +396,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             set { SetPropertyValue("ConfirmFlag", ref m_confirmFlag, value); }
         }
 
-        [ConvertableTableBinding("DOMESTIC_TRANSFER", DEPOSIT_FLAG, typeof(BoolPropertyConverter))]
+        [ConvertableTableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.RemittanceFlag, typeof(BoolPropertyConverter))]
         [PropertyCategory((int)Category.Audit)]
         public bool RemittanceFlag
         {
@@ -408,14 +408,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// Protected mirrors of inherited site and transaction values, used only to bind them to
         /// DOMESTIC_TRANSFER columns.
         /// </summary>
-        [TableBinding("DOMESTIC_TRANSFER", SITE_NUMBER)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.SiteNumber)]
         protected Int16 SiteNumberDom
         {
             get { return m_siteNumber; }
             set { SetPropertyValue("SiteNumberDom", ref m_siteNumber, value); }
         }
 
-        [TableBinding("DOMESTIC_TRANSFER", PAYMENT_CODE)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.TransactionNumber)]
         protected string TransactionNumberDom
         {
             get { return m_transactionNumber; }
@@ -513,14 +513,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         #region Spanish regulation
 
         [PropertyCategory((int)Category.Amount)]
-        [TableBinding("DOMESTIC_TRANSFER", DUE_DATE)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.DueDate)]
         public DateTime DueDate
         {
             get { return m_DueDate; }
             set { SetPropertyValue("DueDate", ref m_DueDate, value); }
         }
 
-        [TableBinding("DOMESTIC_TRANSFER", DIRECT_FLAG)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.Direct)]
         [PropertyCategory((int)Category.Reminder)]
         public bool Direct
         {
@@ -529,7 +529,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         }
 
         [PropertyCategory((int)Category.Reminder)]
-        [TableBinding("DOMESTIC_TRANSFER", BENEF_REFER)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.BenefRef)]
         public string BenefRef
         {
             get { return m_benefRef; }
@@ -543,7 +543,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             }
         }
 
-        [TableBinding("DOMESTIC_TRANSFER", FINOPER_FLAG)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.GoodsPurchase)]
         [PropertyCategory((int)Category.Operation)]
         public bool GoodsPurchase
         {
@@ -567,7 +567,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             set { SetPropertyValue("NOF", ref m_nof, value); }
         }
 
-        [TableBinding("DOMESTIC_TRANSFER", ISIN_CODE)]
+        [TableBinding("DOMESTIC_TRANSFER", DomesticTransferFields.ISINCode)]
         [PropertyCategory((int)Category.Operation)]
         public string ISINCode
         {

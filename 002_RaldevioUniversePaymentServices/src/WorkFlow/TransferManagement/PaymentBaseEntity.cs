@@ -22,7 +22,6 @@ using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Setup.Services;
 using Raldevio.Universe.Setup.Services.Accounts;
 using Raldevio.Universe.Setup.Services.AccountsID;
-using Raldevio.Universe.Setup.Services.BackOfficeManagement;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 using Raldevio.Universe.Setup.Services.CompanyManagement;
 using Raldevio.Universe.Setup.Services.CountryManagement;

@@ -10,7 +10,6 @@ using Raldevio.Universe.Kernel.Diagnostics;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Kernel.Threading;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces;
-using Raldevio.Universe.Setup.Services.BackOfficeManagement;
 using Raldevio.Universe.Core.Integration.Modules;
 using Raldevio.Universe.Kernel.SessionMngt;
 using Raldevio.Universe.Core.DbInteraction.Filters;

@@ -57,7 +57,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// <summary>
         /// Id of the holder
         /// </summary>
-        [Raldevio.Universe.Payment.Services.CommonElements.PropertyCategory(PropertyCategory.Category10)]
+        [PropertyCategory(PropertyCategory.Category10)]
         [TableBinding("PAYMENT", "CASH_CMP")]
         public string CmpPayeeCode
         {
@@ -71,7 +71,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// FK to an account ID in TABLE_VT_ACCONT_REL for cash company payee
         /// </summary>
         /// <value>int</value>
-        [Raldevio.Universe.Payment.Services.CommonElements.PropertyCategory(PropertyCategory.Category10)]
+        [PropertyCategory(PropertyCategory.Category10)]
         [TableBinding("PAYMENT", "R_CASH_ACCOUNT_ID")]
         public Int32? CmpPayeeAccountID
         {

@@ -3,7 +3,6 @@ using System;
 using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Core.DbInteraction.DAP;
 using Raldevio.Universe.Kernel.Entities;
-using DataMgrAPI = Raldevio.Universe.Kernel.Entities.WorkFlow_BaseEntityManagerAPI;
 using ManagerAPIAttribute = Raldevio.Universe.Kernel.Data.ManagerAPIAttribute;
 using RecordNotFoundException = Raldevio.Universe.Kernel.Data.RecordNotFoundException;
 using PaymentWorkFlow = Raldevio.Universe.Payment.WorkFlow;

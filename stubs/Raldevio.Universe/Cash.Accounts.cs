@@ -1,0 +1,284 @@
+// Stand-in for further parts of the Raldevio Universe framework that part 002 names: account ids and
+// occasional third parties (Setup.Services.AccountsID), posting sources and the cash transactions and
+// ledger read from their tables, import plumbing and matrices (plain stand-ins).
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using Raldevio.Universe.Core.DbInteraction.Filters;
+using Raldevio.Universe.Kernel;
+using Raldevio.Universe.Kernel.Data;
+using Raldevio.Universe.Kernel.Entities;
+using Raldevio.Universe.Setup.Services;
+using Raldevio.Universe.Setup.Services.CashFlowModel;
+
+namespace Raldevio.Universe.Setup.Services.AccountsID
+{
+    public enum BafItemType { Undefined = 0, REGULAR_ACCOUNT = 1, IBAN = 2, IBAN_BIS = 3 }
+    public enum AccountIDNotFoundReason { None = 0, NotFound, Ambiguous }
+
+    public static class BafItemTypeExtensions
+    {
+        public static bool IsIn(this BafItemType value, params BafItemType[] values) => values.Contains(value);
+    }
+
+    /// <summary>One-off third party (payee) of a transfer.</summary>
+    public class OccasionalThirdParty : BaseEntity
+    {
+        public string Description { get; set; }
+        public bool ResidentFlag { get; set; }
+        public string AdditionalIdentifier { get; set; }
+        public string BankBICCode { get; set; }
+        public int DefaultFormatType { get; set; }
+        public Address Address { get; set; } = new Address();
+        public Address BankAddress { get; set; } = new Address();
+    }
+
+    /// <summary>Bank account id (RIB/IBAN) of a third party.</summary>
+    public class AccountIDThirdParty : IDisposable
+    {
+        public int BafID { get; set; }
+        public string Owner { get; set; }
+        public string CountryCode { get; set; }
+        public BafItemType SelectedItemType { get; set; }
+        public BafItemType DefaultItemType { get; set; }
+        public void Dispose() { }
+    }
+
+    /// <summary>Account ids of the group's bank accounts (plain: ids are the given numbers).</summary>
+    public class AccountIDManagerBank
+    {
+        public static AccountIDManagerBank Instance { get; } = new AccountIDManagerBank();
+        public AccountIDThirdParty GetAccountIDByInstance(int id) => id > 0 ? new AccountIDThirdParty { BafID = id } : null;
+        public int GetIDByItemID(int id) => id;
+        public int? GetDefaultAccountID(string accCode, out AccountIDNotFoundReason reason) { reason = AccountIDNotFoundReason.NotFound; return null; }
+    }
+
+    /// <summary>Account ids of third parties (plain: ids are the given numbers).</summary>
+    public class AccountIDManagerThirdParty
+    {
+        public static AccountIDManagerThirdParty Instance { get; } = new AccountIDManagerThirdParty();
+        public AccountIDThirdParty GetAccountIDByInstance(int id) => id > 0 ? new AccountIDThirdParty { BafID = id } : null;
+        public int GetIDByItemID(int id) => id;
+        public AccountIDThirdParty GetAccountID(int id) => GetAccountIDByInstance(id);
+        public int GetAccountID(string accCode, int accID) => accID;
+        public AccountIDThirdParty GetAccountIDByOwnerIDAndCourencyCode(string owner, string currencyCode) => null;
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces
+{
+    /// <summary>A posted transaction a transfer is made from.</summary>
+    public interface IPaymentTrnPostSource
+    {
+        string TransactionCode { get; }
+        string TransactionNumber { get; set; }
+        string PostedTransactionCode { get; set; }
+        string Reference { get; }
+        DateTime TransactionDate { get; }
+        string DebitAccountCode { get; }
+        string CreditAccountCode { get; }
+        string CurrencyCode { get; }
+        string Description { get; }
+        decimal TransactionAmount { get; }
+        decimal Rate { get; }
+        string Source { get; }
+    }
+
+    public interface IPaymentTrnNettingPostSource : IPaymentTrnPostSource
+    {
+        int DebitAccountId { get; }
+        int CreditAccountId { get; }
+        string Applicant { get; }
+    }
+
+    public interface IPaymentTrnNettingExternalPostSource : IPaymentTrnNettingPostSource
+    {
+        string THPPayeeCode { get; }
+        string THPAccountCurrency { get; }
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.CommonElements
+{
+    using Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces;
+    using Raldevio.Universe.Setup.Services.AccountsID;
+
+    public enum CoreRejectCode { InvalidValue = 1, MandatoryFieldValueMissing = 2 }
+    public enum OccasionalThirdPartyErrorCode { DescriptionNull = 1, RegexIdentifierValidation = 2 }
+
+    /// <summary>Values of an imported record, by field name (plain stand-in of the import engine).</summary>
+    public class IntegrationStructure
+    {
+        readonly Dictionary<string, object> m_Values = new Dictionary<string, object>();
+        public object this[string field] { get => m_Values.TryGetValue(field, out object v) ? v : null; set => m_Values[field] = value; }
+        public string GetStringFieldValue(string field, string defaultValue) => this[field] as string ?? defaultValue;
+        public int GetIntFieldValue(string field, int defaultValue) => this[field] == null ? defaultValue : Convert.ToInt32(this[field]);
+        public bool GetBooleanFieldValue(string field, bool defaultValue) => this[field] == null ? defaultValue : Convert.ToBoolean(this[field]);
+    }
+
+    /// <summary>Import driver (plain stand-in: collects rejects).</summary>
+    public class BaseBaseImportProcessor
+    {
+        public Raldevio.Universe.Payment.Core.Services.WorkFlow.ImportExportManagement.ImportMode ImportMode { get; set; }
+        public List<KeyValuePair<int, string>> Rejects { get; } = new List<KeyValuePair<int, string>>();
+        public void AddReject(int code, string field) => Rejects.Add(new KeyValuePair<int, string>(code, field));
+    }
+
+    /// <summary>Occasional beneficiary kept with a transfer (plain stand-in).</summary>
+    public class BeneficiaryOccasionalThirdParty : BaseEntity
+    {
+        public string Description { get; set; }
+        public string CorpIDCode { get; set; }
+        public int AdditionalIdentifierType { get; set; }
+        public string AdditionalIdentifier { get; set; }
+        public bool ResidentFlag { get; set; }
+        public TransactionCategories TransactionType { get; set; }
+        public string TransactionNumber { get; set; }
+        public int OccasionalThirdPartyID { get; set; }
+        public Address Address { get; set; } = new Address();
+        public bool IsValid => Errors.Count == 0;
+        public void AssignInvalidValue(string property, object value) { }
+        public void ForceAssignSamePropertyValue(string property) { }
+        public List<(string propertyName, int propertyErrorCode)> GetErrors() => new List<(string, int)>();
+    }
+
+    public class BeneficiaryOccasionalThirdPartyManager
+    {
+        readonly List<BeneficiaryOccasionalThirdParty> m_New = new List<BeneficiaryOccasionalThirdParty>();
+        public void Initialize() { }
+        public BeneficiaryOccasionalThirdParty NewInstance() { var e = new BeneficiaryOccasionalThirdParty(); m_New.Add(e); return e; }
+        public BeneficiaryOccasionalThirdParty SearchByTrnNumber(string trnNumber, TransactionCategories trnType, short siteNumber) => null;
+        public void SaveInstanceChangesToDataSet(BeneficiaryOccasionalThirdParty entity) { }
+        public void SaveAllChangesToDB(DataSetHelperUpdateMode updateMode, bool updateOnlyRecordsModifiedInCallingThread, DataSetUpdateTarget updateTarget, EntityManagerManagerTransactionMode transactionMode) { }
+        public void SaveAllChangesToDB() { }
+        public void DeleteInstance(int id) { }
+        public void RejectAllChanges() => m_New.Clear();
+    }
+
+    public class OccasionalThirdPartyManager { }
+
+    /// <summary>Keeps the occasional payee of a transfer (plain stand-in).</summary>
+    public class TransferWithOccasionalTHPHelper
+    {
+        public TransferWithOccasionalTHPHelper(object transfer) { }
+        public OccasionalThirdPartyManager OccasionalTHPManager { get; } = new OccasionalThirdPartyManager();
+        public OccasionalThirdParty OccasionalEntity { get; private set; }
+        public int? OccasionalAccountId { get; set; }
+        public void SetOccasionalPayeeEntity(OccasionalThirdParty entity) => OccasionalEntity = entity;
+        public void DeleteOccasionalEntity() => OccasionalEntity = null;
+    }
+
+    /// <summary>A cash transaction (table CASH_TRANSACTION) that a treasury transfer is made from.</summary>
+    [TableBinding("CASH_TRANSACTION", "CASH_TRN_CODE")]
+    public class CashTransaction : BaseEntity, IPaymentTrnPostSource
+    {
+        [TableBinding("CASH_TRANSACTION", "CASH_TRN_CODE")] public string CashTransactionCode { get; set; }
+        [TableBinding("CASH_TRANSACTION", "SITE_NUMBER")] public short SiteNumber { get; set; }
+        [TableBinding("CASH_TRANSACTION", "TRANSACTION_CODE")] public string TransactionCode { get; set; }
+        [TableBinding("CASH_TRANSACTION", "TRANSACTION_NUMBER")] public string TransactionNumber { get; set; }
+        [TableBinding("CASH_TRANSACTION", "POSTED_TRN_CODE")] public string PostedTransactionCode { get; set; }
+        [TableBinding("CASH_TRANSACTION", "REFERENCE")] public string Reference { get; set; }
+        [TableBinding("CASH_TRANSACTION", "TRANSACTION_DATE")] public DateTime TransactionDate { get; set; }
+        [TableBinding("CASH_TRANSACTION", "DEBIT_ACC_CODE")] public string DebitAccountCode { get; set; }
+        [TableBinding("CASH_TRANSACTION", "CREDIT_ACC_CODE")] public string CreditAccountCode { get; set; }
+        [TableBinding("CASH_TRANSACTION", "CUR_CODE")] public string CurrencyCode { get; set; }
+        [TableBinding("CASH_TRANSACTION", "DESCRIPTION")] public string Description { get; set; }
+        [TableBinding("CASH_TRANSACTION", "AMOUNT")] public decimal TransactionAmount { get; set; }
+        [TableBinding("CASH_TRANSACTION", "RATE")] public decimal Rate { get; set; }
+        [TableBinding("CASH_TRANSACTION", "SOURCE")] public string Source { get; set; }
+    }
+
+    public class CashTransactionFilter : BaseFilter
+    {
+        public readonly FieldExpression CodeFilter, SiteNumberFilter;
+        public CashTransactionFilter()
+        {
+            CodeFilter = CreateFieldExpression(TypeDescriptor.String, "CASH_TRANSACTION", "CASH_TRN_CODE", "CodeFilter");
+            SiteNumberFilter = CreateFieldExpression(TypeDescriptor.Integer, "CASH_TRANSACTION", "SITE_NUMBER", "SiteNumberFilter");
+        }
+        public override Expression PK_Filter => CodeFilter;
+    }
+
+    public class CashTransactionsManager : BaseEntityManagerWithDefAccessor<CashTransaction, DataSet, string, CashTransactionFilter>
+    {
+        /// <summary>Reads the cash transaction of a code and site.</summary>
+        public bool TryGetCashTransaction(string code, int siteNumber, out CashTransaction transaction)
+        {
+            var f = new CashTransactionFilter();
+            f.AddExpression(f.CodeFilter == code);
+            f.AddExpression(f.SiteNumberFilter == siteNumber);
+            Load(f);
+            var acc = SearchLoaded(f);
+            transaction = acc.Count > 0 ? acc.Current : null;
+            return transaction != null;
+        }
+    }
+
+    /// <summary>A cash ledger entry (table CASH_LEDGER).</summary>
+    [TableBinding("CASH_LEDGER", "CASH_LEDGER_ID")]
+    public class CashLedger : BaseEntity
+    {
+        [TableBinding("CASH_LEDGER", "CASH_LEDGER_ID")] public override int ID { get; set; }
+        [TableBinding("CASH_LEDGER", "SITE_NUMBER")] public short SiteNumber { get; set; }
+        [TableBinding("CASH_LEDGER", "ACC_CODE")] public string AccountCode { get; set; }
+        [TableBinding("CASH_LEDGER", "EXT_KEY")] public string ExtKey { get; set; }
+        [TableBinding("CASH_LEDGER", "VALUE_DATE")] public DateTime ValueDate { get; set; }
+    }
+
+    public class CashLedgerFilter : BaseFilter
+    {
+        public readonly FieldExpression CashLedgerSiteNumberFilter, CashLedgerAccountCodeFilter, CashLedgerExtKey_Filter, KeyFilter;
+        public CashLedgerFilter()
+        {
+            KeyFilter = CreateFieldExpression(TypeDescriptor.Integer, "CASH_LEDGER", "CASH_LEDGER_ID", "KeyFilter");
+            CashLedgerSiteNumberFilter = CreateFieldExpression(TypeDescriptor.Integer, "CASH_LEDGER", "SITE_NUMBER", "CashLedgerSiteNumberFilter");
+            CashLedgerAccountCodeFilter = CreateFieldExpression(TypeDescriptor.String, "CASH_LEDGER", "ACC_CODE", "CashLedgerAccountCodeFilter");
+            CashLedgerExtKey_Filter = CreateFieldExpression(TypeDescriptor.String, "CASH_LEDGER", "EXT_KEY", "CashLedgerExtKey_Filter");
+        }
+        public override Expression PK_Filter => KeyFilter;
+    }
+
+    public class CashLedgerManager : BaseEntityManagerWithDefAccessor<CashLedger, DataSet, int, CashLedgerFilter>
+    {
+        public static CashLedgerManager Instance { get; } = new CashLedgerManager();
+    }
+
+    public enum FrequencyType : short { None = 0, Daily = 1, Weekly = 2, Monthly = 3, Quarterly = 4, HalfYearly = 5, Yearly = 6 }
+    public class FrequencyTypeConverter : EnumNumBaseConverter<FrequencyType, short> { }
+
+    /// <summary>Recurring-payment template: its schedule.</summary>
+    [Serializable]
+    public abstract class BaseMatrix : BaseBaseEntityUdf
+    {
+        public abstract string MatrixCode { get; set; }
+        public abstract DateTime StartDate { get; set; }
+        public abstract FrequencyType Frequency { get; set; }
+        public abstract short Gap { get; set; }
+        public abstract DateTime? DeadLine { get; set; }
+        public abstract DateTime NextExpiry { get; set; }
+        public abstract short CreateBefore { get; set; }
+        public abstract short Rank { get; set; }
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.MatrixManagement
+{
+    public interface IMatrixProccesor
+    {
+        bool ExecMatrix(string trxID, string matrixID);
+        bool ExecMatrix(string trxID, string[] listMatrix);
+    }
+
+    /// <summary>Runs matrices through a helper (plain stand-in of the matrix engine: nothing is generated).</summary>
+    public static class MatrixProcessorFactory
+    {
+        public static bool Process(object helper, string[] matrixIds) => helper != null && matrixIds != null;
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.RemittanceManagement
+{
+    public class BaseRemittanceAttributes { }
+    public class BaseRemittanceDBFields { }
+}

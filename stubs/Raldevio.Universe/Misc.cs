@@ -1,0 +1,85 @@
+// Stand-in for smaller parts of the Raldevio Universe framework that part 002 names: security (plain:
+// every feature allowed), cash transactions and ledger (read from their tables), posting sources,
+// occasional third parties, import plumbing, matrices, localisation and module enums (plain).
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using Raldevio.Universe.Core.DbInteraction.Filters;
+using Raldevio.Universe.Kernel.Data;
+using Raldevio.Universe.Kernel.Entities;
+using Raldevio.Universe.Setup.Services;
+
+namespace Raldevio.Universe.Core.Security.SecurityManagement
+{
+    public enum SecurityFeature { SF_None = 0, SF_Module, Level5, ReadExternalTd, CreateExternalTd }
+    public enum SecurityObject { Company = 1, CompanyLimited, Debit, Internal, OutgoingTransferTxEdition, ThirdParty, ThirdPartyCommercial, ThirdPartyLimited }
+
+    /// <summary>Security context of the current session (plain: no restriction is applied).</summary>
+    public class SecurityManager
+    {
+        public static SecurityManager Instance { get; } = new SecurityManager();
+        public SecurityFeature SecurityFeature { get; set; }
+    }
+
+    /// <summary>Seal of a transfer's key values: a hash of them.</summary>
+    public static class SealingKeyService
+    {
+        public static string Generate(Raldevio.Universe.Payment.Core.Services.TransferManagement.ISealingKey key)
+        {
+            if (key == null) return null;
+            string text = string.Join("|", key.Status, key.DebitAccountID, key.CreditAccountID, key.Amount.ToString(System.Globalization.CultureInfo.InvariantCulture), key.CurrencyCode, key.PayeeCode, key.CreationDate.ToString("yyyyMMddHHmmss"));
+            using (var sha = System.Security.Cryptography.SHA1.Create())
+                return Convert.ToBase64String(sha.ComputeHash(System.Text.Encoding.UTF8.GetBytes(text)));
+        }
+    }
+}
+
+namespace Raldevio.Universe.Setup.Services.BackOfficeManagement
+{
+    [Serializable]
+    public class BackOfficeEntity
+    {
+        public DateTime Date { get; set; }
+        public string UserID { get; set; }
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.WorkFlow.ImportExportManagement
+{
+    public enum ImportMode { Create = 0, Update }
+}
+
+namespace Raldevio.Universe.Core.ComponentManagement
+{
+    public enum RaldevioModule : short { None = 0, Payment = 1, Cash = 2, Market = 3 }
+    public class ModuleTypePropertyConverter : EnumNumBaseConverter<RaldevioModule, short> { }
+
+    /// <summary>Localised names of an enum's values (plain: the value names).</summary>
+    public abstract class EnumBaseLocalization<TEnum, TNum>
+    {
+        protected readonly Dictionary<TEnum, string> m_List = new Dictionary<TEnum, string>();
+        protected virtual void InitLocalizationList() { }
+        public string GetText(TEnum value) { if (m_List.Count == 0) InitLocalizationList(); return m_List.TryGetValue(value, out string s) ? s : value.ToString(); }
+    }
+}
+
+namespace Raldevio.Universe.Kernel.Data
+{
+    /// <summary>DataSet of an entity manager.</summary>
+    public class BaseDataSetRowCollection : DataSet { }
+
+    /// <summary>Transaction scope shared by repositories (plain: the database's own transaction).</summary>
+    public class BaseTransactionManager
+    {
+        public static BaseTransactionManager Instance { get; } = new BaseTransactionManager();
+    }
+
+    /// <summary>Repository over an entity manager.</summary>
+    public class BaseEntityReporitory<TEntity, TManager, TFilter, TKey, TAccessor> where TManager : class
+    {
+        public BaseEntityReporitory(TManager manager, BaseTransactionManager transactionManager) { Manager = manager; TransactionManager = transactionManager; }
+        public TManager Manager { get; }
+        public BaseTransactionManager TransactionManager { get; }
+    }
+}

@@ -1,0 +1,203 @@
+// Stand-in for the Raldevio Universe transfer bases (Raldevio.Universe.Payment.Core.Services.TransferManagement
+// and the UDF entity layer): bound transfer entities over PAYMENT and their child tables, their managers on
+// the stand-in's data path, profile info and specifications (combined with And, codes looked up through
+// the setup managers).
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Reflection;
+using System.Text;
+using Raldevio.Universe.Core.DbInteraction.Filters;
+using Raldevio.Universe.Kernel.Data;
+using Raldevio.Universe.Kernel.Entities;
+using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;
+using Raldevio.Universe.Payment.Core.Services.TransferManagement;
+using Raldevio.Universe.Payment.Core.Services.TransferManagement.Specifications;
+using Raldevio.Universe.Setup.Services.CashFlowModel;
+
+namespace Raldevio.Universe.Core.Technical.EntryPoints.Attributes
+{
+    [AttributeUsage(AttributeTargets.All, AllowMultiple = true)]
+    public class ClassHasEntryPointAttribute : Attribute { }
+}
+
+namespace Raldevio.Universe.Core.Udf.Services.Entities
+{
+    /// <summary>Names the child table an entity's user-defined fields are kept in.</summary>
+    [AttributeUsage(AttributeTargets.Class, AllowMultiple = true, Inherited = true)]
+    public class UdfTableBindingAttribute : Attribute
+    {
+        public UdfTableBindingAttribute(string table) { Table = table; }
+        public string Table { get; }
+    }
+
+    public abstract class BaseEntityManagerUdf<TEntity, TDataSet, TKey, TFilter, TAccessor> : BaseEntityManager<TEntity, TDataSet, TKey, TFilter, TAccessor>
+        where TEntity : BaseBaseEntity, new()
+        where TDataSet : DataSet, new()
+        where TFilter : BaseFilter, new()
+        where TAccessor : BaseEntityManagerReadOnly<TEntity, TDataSet, TKey, TFilter, TAccessor>.Accessor, new()
+    {
+    }
+}
+
+namespace Raldevio.Universe.Kernel.Entities
+{
+    /// <summary>Entity with user-defined fields ZU_01..ZU_10.</summary>
+    [Serializable]
+    public class BaseBaseEntityUdf : BaseBaseEntity
+    {
+        string[] m_Udf = new string[10];
+        public string ZU_01 { get => m_Udf[0]; set => m_Udf[0] = value; }
+        public string ZU_02 { get => m_Udf[1]; set => m_Udf[1] = value; }
+        public string ZU_03 { get => m_Udf[2]; set => m_Udf[2] = value; }
+        public string ZU_04 { get => m_Udf[3]; set => m_Udf[3] = value; }
+        public string ZU_05 { get => m_Udf[4]; set => m_Udf[4] = value; }
+        public string ZU_06 { get => m_Udf[5]; set => m_Udf[5] = value; }
+        public string ZU_07 { get => m_Udf[6]; set => m_Udf[6] = value; }
+        public string ZU_08 { get => m_Udf[7]; set => m_Udf[7] = value; }
+        public string ZU_09 { get => m_Udf[8]; set => m_Udf[8] = value; }
+        public string ZU_10 { get => m_Udf[9]; set => m_Udf[9] = value; }
+        public override object Clone() { var c = (BaseBaseEntityUdf)base.Clone(); c.m_Udf = (string[])m_Udf.Clone(); return c; }
+    }
+}
+
+namespace Raldevio.Universe.Kernel.Data
+{
+    public interface IBaseBaseEntityManager<TEntity, TFilter, TKey, TAccessor>
+    {
+        TAccessor SearchLoaded(TFilter filter);
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement
+{
+    using Raldevio.Universe.Payment.Core.Services.TransferManagement;
+
+    /// <summary>Format, regime, protocol and options of a payment profile.</summary>
+    public class PaymentProfileInfo : BaseProfileInfo, IProfileInfo
+    {
+        /// <summary>Property names of the profile info.</summary>
+        public static class AttributeNames
+        {
+            public const string FormatType = "FormatType", RegimeType = "RegimeType", ProtocolType = "ProtocolType",
+                Correspondence = "Correspondence", AdjustFlag = "AdjustFlag", Description = "Description", Description2 = "Description2";
+        }
+        public int RegimeType { get; set; }
+        public int ProtocolType { get; set; }
+        public string Correspondence { get; set; }
+        public bool AdjustFlag { get; set; }
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
+{
+    using Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement;
+    using Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces;
+
+    /// <summary>Base of the transfer entities: UDF fields, warnings, validator and specification hooks,
+    /// profile lookup.</summary>
+    [Serializable]
+    public class BaseTransferEntity<T> : BaseBaseEntityUdf, IBaseTransferEntity, IEntityValidation where T : class
+    {
+        public const int AlphaNumericSpaceValidationType = 3;
+
+        [NonSerialized] IProfileInfo m_ProfileInfo;
+        bool m_IsFormatValid = true;
+
+        public virtual SEPAaddInfo SEPAaddInfo { get; set; }
+        public virtual decimal Rate { get; set; }
+        protected virtual Specification<T> Specification => null;
+
+        /// <summary>Whether the transfer met its format rules at its last validation.</summary>
+        public virtual bool IsFormatValid() => m_IsFormatValid;
+        internal void SetFormatValidFlag(bool value) => m_IsFormatValid = value;
+
+        /// <summary>The profile (format, regime...) of the transfer, found once from its parameters.</summary>
+        public virtual IProfileInfo SetupProfileInfo
+        {
+            get
+            {
+                if (m_ProfileInfo == null || IsProfileParamsChanged()) m_ProfileInfo = GetProfileInfo() as IProfileInfo;
+                return m_ProfileInfo;
+            }
+        }
+        protected virtual BaseProfileInfo GetProfileInfo() => null;
+        protected virtual bool IsProfileParamsChanged() => false;
+
+        public virtual void SetValidationStatus(IBaseTransferEntity entity) { }
+
+        /// <summary>Runs the transfer's specification against it.</summary>
+        public virtual bool IsSatisfiedBy(StringBuilder warnings) => Specification == null || Specification.IsSatisfiedBy(this as T, warnings);
+    }
+
+    /// <summary>Manager of one kind of transfer over PAYMENT and its child tables.</summary>
+    public abstract class BaseTransferEntityManager<TEntity, TDataSet, TFilter, TAccessor> : Raldevio.Universe.Core.Udf.Services.Entities.BaseEntityManagerUdf<TEntity, TDataSet, int, TFilter, TAccessor>
+        where TEntity : BaseBaseEntityUdf, IBaseTransferEntity, new()
+        where TDataSet : DataSet, new()
+        where TFilter : BaseTransferFilter, new()
+        where TAccessor : BaseEntityManagerReadOnly<TEntity, TDataSet, int, TFilter, TAccessor>.Accessor, new()
+    {
+        protected object entityWithOccasionalTHP;
+        protected void AddSetupInfo(TEntity instance, string table) { }
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.Specifications
+{
+    public interface ISpecification<T>
+    {
+        bool IsSatisfiedBy(T obj, StringBuilder warnings);
+        ISpecification<T> And(ISpecification<T> other);
+    }
+
+    public class AndSpecification<T> : ISpecification<T>
+    {
+        readonly ISpecification<T> m_A, m_B;
+        public AndSpecification(ISpecification<T> a, ISpecification<T> b) { m_A = a; m_B = b; }
+        /// <summary>Both parts are checked, so the warnings of each are collected.</summary>
+        public bool IsSatisfiedBy(T obj, StringBuilder warnings) { bool a = m_A.IsSatisfiedBy(obj, warnings); bool b = m_B.IsSatisfiedBy(obj, warnings); return a && b; }
+        public ISpecification<T> And(ISpecification<T> other) => new AndSpecification<T>(this, other);
+    }
+
+    /// <summary>A rule over an object; the compound rule is built once by Initialize.</summary>
+    public abstract class Specification<T> : ISpecification<T>
+    {
+        bool m_Initialized;
+        readonly object m_Lock = new object();
+        protected virtual void Initialize() { }
+        protected virtual bool IsSatisfiedByCompound(T obj, StringBuilder warnings) => true;
+        public bool IsSatisfiedBy(T obj, StringBuilder warnings)
+        {
+            lock (m_Lock) { if (!m_Initialized) { Initialize(); m_Initialized = true; } }
+            return IsSatisfiedByCompound(obj, warnings ?? new StringBuilder());
+        }
+        public ISpecification<T> And(ISpecification<T> other) => new AndSpecification<T>(this, other);
+    }
+
+    /// <summary>Checks that the code held in a property of the object exists in a setup manager.</summary>
+    public class CodeExistSpecification<TObj, TManager, TEntity, TKey, TFilter> : ISpecification<TObj> where TManager : class
+    {
+        readonly string m_Property; readonly TManager m_Manager;
+        public CodeExistSpecification(string propertyName, bool mandatory, TManager manager, params object[] securityObjects)
+        { m_Property = propertyName; CodeIsMandatory = mandatory; m_Manager = manager; }
+        public bool CodeIsMandatory { get; set; }
+
+        public bool IsSatisfiedBy(TObj obj, StringBuilder warnings)
+        {
+            PropertyInfo p = obj?.GetType().GetProperty(m_Property, BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic)
+                ?? typeof(TObj).GetProperty(m_Property) ?? typeof(TObj).GetInterfaces().Select(i => i.GetProperty(m_Property)).FirstOrDefault(x => x != null);
+            object code = p?.GetValue(obj);
+            if (code == null || (code is string s && s.Length == 0))
+            {
+                if (!CodeIsMandatory) return true;
+                warnings?.AppendLine(m_Property + " is required");
+                return false;
+            }
+            if (m_Manager is IEntityLookup l && l.FindInstance(code) != null) return true;
+            warnings?.AppendLine(m_Property + " '" + code + "' does not exist");
+            return false;
+        }
+        public ISpecification<TObj> And(ISpecification<TObj> other) => new AndSpecification<TObj>(this, other);
+    }
+}
