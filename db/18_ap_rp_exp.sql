@@ -7,7 +7,3 @@ ALTER TABLE AP_TASK_CAL MODIFY COLUMN STARTDAYHOUR DATETIME NULL;
 
 -- APTASK.ViewTask lists the entity's payment filters by label (COMMONPAY GetFilterPay).
 ALTER TABLE FILTERPAY ADD COLUMN IF NOT EXISTS LIBELLE VARCHAR(100) NULL, ADD COLUMN IF NOT EXISTS VPNAME VARCHAR(35) NULL;
-
--- A batch's import type is the message type text ('vts', 'vdom', ..., 'op'), as the batch creators write it
--- and ImplAPRUN.3 reads it back.
-ALTER TABLE PAYBATCH MODIFY COLUMN IMPTYPE VARCHAR(10) NULL;
