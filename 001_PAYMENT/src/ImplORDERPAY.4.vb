@@ -321,7 +321,7 @@ Partial Public Class ImplORDERPAY
             l_oCmd.ActiveConnection = l_oCn
             '
             '-- Génération de la requete SQL
-            l_strQuery.Append("UPDATE ORDERPAY SET ")
+            l_strQuery.Append("UPDATE ORDERPAYDEF SET ")
             l_oEnum = p_objValues.Keys.GetEnumerator
             While l_oEnum.MoveNext
                 l_strKeyValue = l_oEnum.Current.ToString.Split(" ")
