@@ -580,11 +580,11 @@ Partial Public Class ImplORDERPAY
             ' Creation time is shown month-first for locale 1033, day-first otherwise.
             If GetThreadLocale() = 1033 Then
                 l_rDbDate = CType(l_oRs.Fields("DATE_TIME_CREAT").Value, Date)
-                l_strDate = l_rDbDate.ToString("MM/dd/yyyy hh:mm:ss")
+                l_strDate = l_rDbDate.ToString("MM/dd/yyyy HH:mm:ss")
 
             Else
                 l_rDbDate = CType(l_oRs.Fields("DATE_TIME_CREAT").Value, Date)
-                l_strDate = l_rDbDate.ToString("dd/MM/yyyy hh:mm:ss")
+                l_strDate = l_rDbDate.ToString("dd/MM/yyyy HH:mm:ss")
             End If
             l_oRs.Close()
             l_oRs = Nothing
