@@ -7,3 +7,9 @@ ALTER TABLE AP_TASK_CAL MODIFY COLUMN STARTDAYHOUR DATETIME NULL;
 
 -- APTASK.ViewTask lists the entity's payment filters by label (COMMONPAY GetFilterPay).
 ALTER TABLE FILTERPAY ADD COLUMN IF NOT EXISTS LIBELLE VARCHAR(100) NULL, ADD COLUMN IF NOT EXISTS VPNAME VARCHAR(35) NULL;
+
+-- RPObjectif quota jobs compute each quota over its horizon (1 year, 2 half-year, 3 quarter, 4 month, 5 day).
+ALTER TABLE RP_OBJECTIF_QUOTA ADD COLUMN IF NOT EXISTS HORIZON INT NULL;
+
+-- RPSchema loads a schema's rules in their rank order (MyRPSchema.LoadFromDatabase).
+ALTER TABLE RP_SCHEMA_REGLE ADD COLUMN IF NOT EXISTS RANK INT NULL;
