@@ -17,11 +17,6 @@ namespace Raldevio.Universe.Setup.Services.AccountsID
     public enum BafItemType { Undefined = 0, REGULAR_ACCOUNT = 1, IBAN = 2, IBAN_BIS = 3 }
     public enum AccountIDNotFoundReason { None = 0, NotFound, Ambiguous }
 
-    public static class BafItemTypeExtensions
-    {
-        public static bool IsIn(this BafItemType value, params BafItemType[] values) => values.Contains(value);
-    }
-
     /// <summary>One-off third party (payee) of a transfer.</summary>
     public class OccasionalThirdParty : BaseEntity
     {
@@ -39,6 +34,7 @@ namespace Raldevio.Universe.Setup.Services.AccountsID
     {
         public int BafID { get; set; }
         public string Owner { get; set; }
+        public string BankBicCode { get; set; }
         public string CountryCode { get; set; }
         public BafItemType SelectedItemType { get; set; }
         public BafItemType DefaultItemType { get; set; }

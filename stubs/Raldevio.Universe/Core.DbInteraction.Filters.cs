@@ -19,6 +19,8 @@ namespace Raldevio.Universe.Core.DbInteraction.Filters
         public abstract bool Evaluate(DataRow row);
 
         public static Expression operator &(Expression a, Expression b) => new AndExpression(a, b);
+        /// <summary>A value given where a condition's operand is expected.</summary>
+        public static implicit operator Expression(string value) => new ParamExpression(value);
     }
 
     /// <summary>A value given to a condition.</summary>

@@ -123,6 +123,8 @@ namespace Raldevio.Universe.Kernel.Entities
         public EntityValidationErrorInfo(string propertyName, int code, string message, EntityValidationStatus status)
         { PropertyName = propertyName; Code = code; Message = message; Status = status; }
         public int Code { get; set; }
+        public int propertyErrorCode => Code;
+        public string propertyName => PropertyName;
         public EntityValidationStatus Status { get; set; }
         public string PropertyName { get; set; }
         public string Message { get; set; }

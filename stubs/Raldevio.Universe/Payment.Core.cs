@@ -25,6 +25,7 @@ namespace Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces
     public interface IEntityWithRate
     {
         string CurrencyCode { get; }
+        decimal Amount { get; }
         decimal Rate { get; set; }
     }
 }
@@ -107,20 +108,47 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
     public interface IProfileInfo
     {
         int FormatType { get; set; }
+        int RegimeType { get; set; }
+        int ProtocolType { get; set; }
+        string Correspondence { get; set; }
+        bool AdjustFlag { get; set; }
     }
 
+    /// <summary>A transfer as the framework sees it.</summary>
     public interface IBaseTransferEntity : IBaseBaseEntity, IDisposable
     {
         SEPAaddInfo SEPAaddInfo { get; set; }
+        string TransactionCode { get; set; }
+        string TransactionNumber { get; set; }
+        string Reference { get; set; }
+        string CompanyCode { get; }
+        decimal Amount { get; set; }
+        string CurrencyCode { get; set; }
+        decimal Rate { get; set; }
+        TransferSource Source { get; }
+        TransactionCategories TransactionCategory { get; set; }
+        string BranchBicCode { get; }
+        string BranchCountryCurrencyCode { get; }
+        CurruncyType BranchCountryCurrencyInOutType { get; }
+        string Sealing_Key { get; set; }
+        IProfileInfo SetupProfileInfo { get; }
+        IBaseValidator Validator { get; }
+        EntityValidationStatus IsValid();
+        void SetErrors(List<EntityValidationErrorInfo> errors);
     }
 
     public interface IPropertyValideatedEntity { }
     public interface IBaseTransferWithOccasionalTHP { }
     public interface IBaseTransferTemplate<T> { }
 
+    /// <summary>A transfer manager whatever its kind.</summary>
     public interface IBasePaymentEntityManager
     {
         int GetEntityByReference(string reference, out BaseEntity entity);
+        object GetNewInstance();
+        void SaveInstanceChangesToDataSet(BaseEntity entity);
+        void SaveAllChangesToDB(DataSetHelperUpdateMode updateMode);
+        void Load(BaseFilter filter);
     }
 
     /// <summary>Plain helpers of the transfer rules; each failing check writes a warning on the transfer.</summary>

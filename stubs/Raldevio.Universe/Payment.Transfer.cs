@@ -45,7 +45,7 @@ namespace Raldevio.Universe.Kernel.Entities
 {
     /// <summary>Entity with user-defined fields ZU_01..ZU_10.</summary>
     [Serializable]
-    public class BaseBaseEntityUdf : BaseBaseEntity
+    public class BaseBaseEntityUdf : BaseEntity
     {
         string[] m_Udf = new string[10];
         public string ZU_01 { get => m_Udf[0]; set => m_Udf[0] = value; }
@@ -98,7 +98,7 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
     /// <summary>Base of the transfer entities: UDF fields, warnings, validator and specification hooks,
     /// profile lookup.</summary>
     [Serializable]
-    public class BaseTransferEntity<T> : BaseBaseEntityUdf, IBaseTransferEntity, IEntityValidation where T : class
+    public class BaseTransferEntity<T> : BaseBaseEntityUdf, IEntityValidation where T : class
     {
         public const int AlphaNumericSpaceValidationType = 3;
 
@@ -106,7 +106,6 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
         bool m_IsFormatValid = true;
 
         public virtual SEPAaddInfo SEPAaddInfo { get; set; }
-        public virtual decimal Rate { get; set; }
         protected virtual Specification<T> Specification => null;
 
         /// <summary>Whether the transfer met its format rules at its last validation.</summary>
@@ -127,12 +126,26 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
 
         public virtual void SetValidationStatus(IBaseTransferEntity entity) { }
 
+        /// <summary>Validates the transfer with its validator (general, status and format rules).</summary>
+        public virtual EntityValidationStatus IsValid()
+        {
+            ClearWarnings();
+            Errors.Clear();
+            return Validator == null ? EntityValidationStatus.OK : Validator.Validate(this, IsNew ? EntityChangeType.AddNew : EntityChangeType.UpdateExisting);
+        }
+
+        /// <summary>Adds validation errors to the transfer.</summary>
+        public virtual void SetErrors(List<EntityValidationErrorInfo> errors)
+        {
+            if (errors != null) foreach (var e in errors) AddError(e.PropertyName + ": " + e.Message);
+        }
+
         /// <summary>Runs the transfer's specification against it.</summary>
         public virtual bool IsSatisfiedBy(StringBuilder warnings) => Specification == null || Specification.IsSatisfiedBy(this as T, warnings);
     }
 
     /// <summary>Manager of one kind of transfer over PAYMENT and its child tables.</summary>
-    public abstract class BaseTransferEntityManager<TEntity, TDataSet, TFilter, TAccessor> : Raldevio.Universe.Core.Udf.Services.Entities.BaseEntityManagerUdf<TEntity, TDataSet, int, TFilter, TAccessor>
+    public abstract class BaseTransferEntityManager<TEntity, TDataSet, TFilter, TAccessor> : Raldevio.Universe.Core.Udf.Services.Entities.BaseEntityManagerUdf<TEntity, TDataSet, int, TFilter, TAccessor>, IBasePaymentEntityManager
         where TEntity : BaseBaseEntityUdf, IBaseTransferEntity, new()
         where TDataSet : DataSet, new()
         where TFilter : BaseTransferFilter, new()
@@ -140,6 +153,13 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
     {
         protected object entityWithOccasionalTHP;
         protected void AddSetupInfo(TEntity instance, string table) { }
+
+        int IBasePaymentEntityManager.GetEntityByReference(string reference, out BaseEntity entity) { entity = null; return 0; }
+        object IBasePaymentEntityManager.GetNewInstance() => GetNewInstance();
+        void IBasePaymentEntityManager.SaveInstanceChangesToDataSet(BaseEntity entity) => SaveInstanceChangesToDataSet(entity as TEntity);
+        void IBasePaymentEntityManager.SaveAllChangesToDB(DataSetHelperUpdateMode updateMode)
+            => SaveAllChangesToDB(updateMode, false, DataSetUpdateTarget.All, EntityManagerManagerTransactionMode.Default);
+        void IBasePaymentEntityManager.Load(BaseFilter filter) => Load(filter as TFilter);
     }
 }
 
@@ -182,9 +202,12 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.Specificati
         public CodeExistSpecification(string propertyName, bool mandatory, TManager manager, params object[] securityObjects)
         { m_Property = propertyName; CodeIsMandatory = mandatory; m_Manager = manager; }
         public bool CodeIsMandatory { get; set; }
+        /// <summary>A disabled check is always met.</summary>
+        public bool Enabled { get; set; } = true;
 
         public bool IsSatisfiedBy(TObj obj, StringBuilder warnings)
         {
+            if (!Enabled) return true;
             PropertyInfo p = obj?.GetType().GetProperty(m_Property, BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic)
                 ?? typeof(TObj).GetProperty(m_Property) ?? typeof(TObj).GetInterfaces().Select(i => i.GetProperty(m_Property)).FirstOrDefault(x => x != null);
             object code = p?.GetValue(obj);

@@ -40,6 +40,7 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
         protected Dictionary<int, ValidateProperty> m_propValidationRules;
 
         protected T Entity { get; private set; }
+        public bool ForGUIonly { get; set; }
         public IList<EntityValidationErrorInfo> ValidationErrors => m_Errors;
 
         protected Dictionary<int, ValidateProperty> PropValidationRules => m_propValidationRules ?? (m_propValidationRules = new Dictionary<int, ValidateProperty>());
@@ -191,6 +192,20 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
             return false;
         }
 
+        /// <summary>A failed condition writes its message.</summary>
+        protected bool ConditionValidation(bool failed, string message)
+        {
+            if (!failed) return true;
+            AddWarning(message);
+            return false;
+        }
+
+        /// <summary>A flag the format does not allow must not be set.</summary>
+        public bool FlagValidation(bool flag, string name) => ConditionValidation(flag, name + " is not allowed for this format");
+
+        /// <summary>A set flag needs its text.</summary>
+        public bool FlagAndTextValidation(bool flag, string text, string name) => !flag || StringRequiredValidation(text, name);
+
         protected bool EmptyStringRequiredValidation(string value, string name)
         {
             if (string.IsNullOrEmpty(value)) return true;
@@ -204,7 +219,7 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
             else if (Transfer is BaseBaseEntity b) b.AddWarning(message);
         }
 
-        public static bool IsIn<TV>(TV value, params TV[] values) => values != null && values.Contains(value);
+        public bool IsIn<TV>(TV value, params TV[] values) => values != null && values.Contains(value);
 
         public virtual void Dispose() { }
     }
