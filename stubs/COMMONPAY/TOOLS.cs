@@ -279,7 +279,8 @@ namespace COMMONPAY
                     p_strValue = AmountToSql(v);
                     break;
                 case "DATE":
-                    p_strValue = v.Trim().Length == 0 ? "null" : ParseDate(v).ToString(@"{\t\s \'yyyy-MM-dd HH:mm:ss\'}", Inv);
+                    // A value the import already set as an SQL date ({fn now()}, {ts '...'}) stays as it is.
+                    p_strValue = v.Trim().Length == 0 ? "null" : v.Trim().StartsWith("{") ? v.Trim() : ParseDate(v).ToString(@"{\t\s \'yyyy-MM-dd HH:mm:ss\'}", Inv);
                     break;
                 case "BOOLEAN":
                     p_strValue = v.Trim().Length == 0 ? "null" : (v.Trim() == "1" || v.Trim().Equals("true", StringComparison.OrdinalIgnoreCase) ? "1" : "0");
