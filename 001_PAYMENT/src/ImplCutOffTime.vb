@@ -373,7 +373,7 @@ Public Class ImplCutOffTime
                                                                              System.Globalization.DateTimeFormatInfo. _
                                                                                  InvariantInfo) & " where VIR_TYPE=" & _
                           l_VIR_TYPE & " and CURRENCY_AMOUNT='" & Replace(l_DEVISE, "'", "''") & "' and IDCAT=" & l_IDCAT & " and BANKEMET='" & _
-                          Replace(l_BANK, "'", "''") & "' and " & p_SQLRequestWhere
+                          Replace(l_BANK, "'", "''") & "' and OP_DATE=" & CDate(MyRS.Fields("OP_DATE").Value).ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", System.Globalization.DateTimeFormatInfo.InvariantInfo) & " and " & p_SQLRequestWhere
                     MyCmd.CommandText = Sql
                     MyCmd.Execute()
 
@@ -737,7 +737,7 @@ Public Class ImplCutOffTime
                           "set VAL_DATE =" & l_OP_DATE.ToString("{\t\s \'yyyy-MM-dd 00:00:00\'}", _
                                                                 System.Globalization.DateTimeFormatInfo. _
                                                                     InvariantInfo) & _
-                          " where IDCAT=" & l_IDCAT & " and BANKEMET='" & Replace(l_BANK, "'", "''") & "' and " & p_SQLRequestWhere
+                          " where IDCAT=" & l_IDCAT & " and BANKEMET='" & Replace(l_BANK, "'", "''") & "' and OP_DATE=" & CDate(MyRS.Fields("OP_DATE").Value).ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", System.Globalization.DateTimeFormatInfo.InvariantInfo) & " and " & p_SQLRequestWhere
 
                     MyCmd.CommandText = Sql
                     MyCmd.Execute()
