@@ -13,3 +13,6 @@ ALTER TABLE RP_OBJECTIF_QUOTA ADD COLUMN IF NOT EXISTS HORIZON INT NULL;
 
 -- RPSchema loads a schema's rules in their rank order (MyRPSchema.LoadFromDatabase).
 ALTER TABLE RP_SCHEMA_REGLE ADD COLUMN IF NOT EXISTS RANK INT NULL;
+
+-- TOOLS.DeductBic, ValidIbanIdBank and ValidCombiBicIban find the bank's BICs by country and bank identifier.
+ALTER TABLE BIC ADD COLUMN IF NOT EXISTS COUNTRY VARCHAR(2) NULL, ADD COLUMN IF NOT EXISTS BANKID VARCHAR(35) NULL;
