@@ -1,0 +1,21 @@
+-- Schema additions for the ORDERPAY, CHANGE, CONSTITUTE (CRM) and BENEFICIARY (THIRDPARTY) jobs of 001.
+-- Re-runnable; loaded after 10_payment.sql.
+CREATE DATABASE IF NOT EXISTS payment;
+USE payment;
+
+-- CHANGE.MdfMasse changes the debit account only of transfers whose MODIFIABLE_FLAGS is NULL or has 'Y'
+-- at the place of their type (ImplCHANGE.vb:813-820).
+ALTER TABLE VIR ADD COLUMN IF NOT EXISTS MODIFIABLE_FLAGS VARCHAR(20) NULL;
+
+-- ORDERPAY.TranslatOpToVir copies every column of a payment order into VIR_TMP, its IDTRSVIR as IDTRSOP,
+-- after eight columns it sets itself (ALERTBENEF ... VIR_MODE, ImplORDERPAY.7.vb:237-249, 319-321): a
+-- payment order has none of those nine.
+ALTER TABLE ORDERPAYDATA DROP COLUMN IF EXISTS ALERTBENEF, DROP COLUMN IF EXISTS ALERTBENEFMODE,
+  DROP COLUMN IF EXISTS ALERTBENEFBQ, DROP COLUMN IF EXISTS ALERTBENEFBQMODE, DROP COLUMN IF EXISTS REGCONTRAT,
+  DROP COLUMN IF EXISTS REGEXCLUSIF, DROP COLUMN IF EXISTS IDNECBENEF, DROP COLUMN IF EXISTS VIR_MODE, DROP COLUMN IF EXISTS IDTRSOP;
+
+-- Reference currency of an entity (DEVISE_REF_WEB), as ORDERPAY.AvailOpManuCp compares amounts with the
+-- validation and authorization thresholds for type 3 (ImplORDERPAY.8.vb:117, 162, 204, 239).
+DROP FUNCTION IF EXISTS GETDEVREF;
+CREATE FUNCTION GETDEVREF(p_strVpName VARCHAR(35)) RETURNS VARCHAR(10) READS SQL DATA
+  RETURN (SELECT MAX(DEVISE) FROM DEVISE_REF_WEB WHERE VPNAME = p_strVpName);
