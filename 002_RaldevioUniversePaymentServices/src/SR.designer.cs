@@ -14,6 +14,18 @@ namespace Raldevio.Universe.Payment.Services {
     [global::System.Runtime.CompilerServices.CompilerGeneratedAttribute()]
     public class SR {
         
+        public static string Reject_Desc_AccountNotCorrespodentToCompany {
+            get {
+                return Keys_SR.GetString(Keys_SR.Reject_Desc_AccountNotCorrespodentToCompany);
+            }
+        }
+        
+        public static string Reject_Desc_InconsistantIssuingBranchAndTrxCurr {
+            get {
+                return Keys_SR.GetString(Keys_SR.Reject_Desc_InconsistantIssuingBranchAndTrxCurr);
+            }
+        }
+        
         public static string AccountCode {
             get {
                 return Keys_SR.GetString(Keys_SR.AccountCode);
@@ -1929,6 +1941,10 @@ namespace Raldevio.Universe.Payment.Services {
         }
         
         public class Keys_SR {
+            
+            public const string Reject_Desc_AccountNotCorrespodentToCompany = "Reject_Desc_AccountNotCorrespodentToCompany";
+            
+            public const string Reject_Desc_InconsistantIssuingBranchAndTrxCurr = "Reject_Desc_InconsistantIssuingBranchAndTrxCurr";
             
             public const string AccountCode = "AccountCode";
             

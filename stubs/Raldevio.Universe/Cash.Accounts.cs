@@ -24,7 +24,7 @@ namespace Raldevio.Universe.Setup.Services.AccountsID
         public bool ResidentFlag { get; set; }
         public string AdditionalIdentifier { get; set; }
         public string BankBICCode { get; set; }
-        public int DefaultFormatType { get; set; }
+        public BafItemType DefaultFormatType { get; set; }
         public Address Address { get; set; } = new Address();
         public Address BankAddress { get; set; } = new Address();
     }
@@ -33,7 +33,7 @@ namespace Raldevio.Universe.Setup.Services.AccountsID
     public class AccountIDThirdParty : IDisposable
     {
         public int BafID { get; set; }
-        public string Owner { get; set; }
+        public object Owner { get; set; }
         public string BankBicCode { get; set; }
         public string CountryCode { get; set; }
         public BafItemType SelectedItemType { get; set; }
@@ -45,9 +45,9 @@ namespace Raldevio.Universe.Setup.Services.AccountsID
     public class AccountIDManagerBank
     {
         public static AccountIDManagerBank Instance { get; } = new AccountIDManagerBank();
-        public AccountIDThirdParty GetAccountIDByInstance(int id) => id > 0 ? new AccountIDThirdParty { BafID = id } : null;
+        public AccountIDBank GetAccountIDByInstance(int id) => id > 0 ? new AccountIDBank { BafID = id } : null;
         public int GetIDByItemID(int id) => id;
-        public int? GetDefaultAccountID(string accCode, out AccountIDNotFoundReason reason) { reason = AccountIDNotFoundReason.NotFound; return null; }
+        public AccountIDBank GetDefaultAccountID(string accCode, out AccountIDNotFoundReason reason) { reason = AccountIDNotFoundReason.NotFound; return null; }
     }
 
     /// <summary>Account ids of third parties (plain: ids are the given numbers).</summary>
@@ -58,7 +58,8 @@ namespace Raldevio.Universe.Setup.Services.AccountsID
         public int GetIDByItemID(int id) => id;
         public AccountIDThirdParty GetAccountID(int id) => GetAccountIDByInstance(id);
         public int GetAccountID(string accCode, int accID) => accID;
-        public AccountIDThirdParty GetAccountIDByOwnerIDAndCourencyCode(string owner, string currencyCode) => null;
+        public AccountIDThirdParty GetAccountIDByOwnerIDAndCourencyCode(string owner, string currencyCode, bool useDefault, out AccountIDNotFoundReason reason)
+        { reason = AccountIDNotFoundReason.NotFound; return null; }
     }
 }
 
@@ -121,37 +122,6 @@ namespace Raldevio.Universe.Payment.Core.Services.CommonElements
         public void AddReject(int code, string field) => Rejects.Add(new KeyValuePair<int, string>(code, field));
     }
 
-    /// <summary>Occasional beneficiary kept with a transfer (plain stand-in).</summary>
-    public class BeneficiaryOccasionalThirdParty : BaseEntity
-    {
-        public string Description { get; set; }
-        public string CorpIDCode { get; set; }
-        public int AdditionalIdentifierType { get; set; }
-        public string AdditionalIdentifier { get; set; }
-        public bool ResidentFlag { get; set; }
-        public TransactionCategories TransactionType { get; set; }
-        public string TransactionNumber { get; set; }
-        public int OccasionalThirdPartyID { get; set; }
-        public Address Address { get; set; } = new Address();
-        public bool IsValid => Errors.Count == 0;
-        public void AssignInvalidValue(string property, object value) { }
-        public void ForceAssignSamePropertyValue(string property) { }
-        public List<(string propertyName, int propertyErrorCode)> GetErrors() => new List<(string, int)>();
-    }
-
-    public class BeneficiaryOccasionalThirdPartyManager
-    {
-        readonly List<BeneficiaryOccasionalThirdParty> m_New = new List<BeneficiaryOccasionalThirdParty>();
-        public void Initialize() { }
-        public BeneficiaryOccasionalThirdParty NewInstance() { var e = new BeneficiaryOccasionalThirdParty(); m_New.Add(e); return e; }
-        public BeneficiaryOccasionalThirdParty SearchByTrnNumber(string trnNumber, TransactionCategories trnType, short siteNumber) => null;
-        public void SaveInstanceChangesToDataSet(BeneficiaryOccasionalThirdParty entity) { }
-        public void SaveAllChangesToDB(DataSetHelperUpdateMode updateMode, bool updateOnlyRecordsModifiedInCallingThread, DataSetUpdateTarget updateTarget, EntityManagerManagerTransactionMode transactionMode) { }
-        public void SaveAllChangesToDB() { }
-        public void DeleteInstance(int id) { }
-        public void RejectAllChanges() => m_New.Clear();
-    }
-
     public class OccasionalThirdPartyManager { }
 
     /// <summary>Keeps the occasional payee of a transfer (plain stand-in).</summary>
@@ -160,7 +130,7 @@ namespace Raldevio.Universe.Payment.Core.Services.CommonElements
         public TransferWithOccasionalTHPHelper(object transfer) { }
         public OccasionalThirdPartyManager OccasionalTHPManager { get; } = new OccasionalThirdPartyManager();
         public OccasionalThirdParty OccasionalEntity { get; private set; }
-        public int? OccasionalAccountId { get; set; }
+        public int OccasionalAccountId { get; set; }
         public void SetOccasionalPayeeEntity(OccasionalThirdParty entity) => OccasionalEntity = entity;
         public void DeleteOccasionalEntity() => OccasionalEntity = null;
     }
@@ -277,4 +247,38 @@ namespace Raldevio.Universe.Payment.Core.Services.RemittanceManagement
 {
     public class BaseRemittanceAttributes { }
     public class BaseRemittanceDBFields { }
+}
+
+namespace Raldevio.Universe.Payment.CommonElements
+{
+    using Raldevio.Universe.Payment.Core.Services.CommonElements;
+    using Raldevio.Universe.Setup.Services.AccountsID;
+
+    /// <summary>Occasional beneficiary kept with a transfer (plain stand-in).</summary>
+    public class BeneficiaryOccasionalThirdParty : OccasionalThirdParty
+    {
+        public string CorpIDCode { get; set; }
+        public int AdditionalIdentifierType { get; set; }
+        public TransactionCategories TransactionType { get; set; }
+        public string TransactionNumber { get; set; }
+        public int OccasionalThirdPartyID { get; set; }
+        public bool AssignInvalidValue { get; set; } = true;
+        public bool ForceAssignSamePropertyValue { get; set; }
+        public EntityValidationStatus IsValid() => GetValidationErrors().Count == 0 ? EntityValidationStatus.Valid : EntityValidationStatus.Error;
+        public List<EntityValidationErrorInfo> GetErrors() => GetValidationErrors();
+    }
+
+    public class BeneficiaryOccasionalThirdPartyManager
+    {
+        readonly List<BeneficiaryOccasionalThirdParty> m_New = new List<BeneficiaryOccasionalThirdParty>();
+        public void Initialize() { }
+        public BeneficiaryOccasionalThirdParty NewInstance() { var e = new BeneficiaryOccasionalThirdParty(); m_New.Add(e); return e; }
+        public BeneficiaryOccasionalThirdParty SearchByTrnNumber(string trnNumber, TransactionCategories trnType, short siteNumber) => null;
+        public void SaveInstanceChangesToDataSet(BeneficiaryOccasionalThirdParty entity) { }
+        public void SaveAllChangesToDB(DataSetHelperUpdateMode updateMode, bool updateOnlyRecordsModifiedInCallingThread, DataSetUpdateTarget updateTarget, EntityManagerManagerTransactionMode transactionMode) { }
+        public void SaveAllChangesToDB() { }
+        public void DeleteInstance(BeneficiaryOccasionalThirdParty entity) { }
+        public void RejectAllChanges() => m_New.Clear();
+    }
+
 }

@@ -100,7 +100,8 @@ namespace Raldevio.Universe.Kernel.Entities
         public virtual object ConvertToDb(object value) => value == null ? (object)DBNull.Value : Convert.ChangeType(Convert.ToInt64(value), typeof(TNum));
     }
 
-    public enum EntityChangeType { None = 0, NoChange = 0, AddNew, UpdateExisting, Delete }
+    public enum EntityChangeType { None = 0, NoChange = 0, AddNew, UpdateExisting, Update = UpdateExisting, Delete }
+    public enum EntityValidationErrorType { Error = 1, Warning }
 
     /// <summary>Status of an entity's validation; the names the callers use in pairs share a value.</summary>
     public enum EntityValidationStatus
@@ -155,6 +156,27 @@ namespace Raldevio.Universe.Kernel.Entities
             m_Changed.Add(propertyName);
             OnPropertyChanged(propertyName);
         }
+
+        public delegate EntityValidationStatus PropertyValidator<TV>(TV newValue, EntityChangeType changeType);
+
+        /// <summary>Sets the property when its validator does not answer Error.</summary>
+        protected virtual void SetPropertyValue<T>(string propertyName, ref T field, T value, PropertyValidator<T> validator)
+        {
+            if (validator != null && validator(value, IsNew ? EntityChangeType.AddNew : EntityChangeType.UpdateExisting) == EntityValidationStatus.Error) return;
+            SetPropertyValue(propertyName, ref field, value);
+        }
+
+        protected virtual void SetToUpperPropertyValue(string propertyName, ref string field, string value, PropertyValidator<string> validator)
+            => SetPropertyValue(propertyName, ref field, value == null ? null : value.ToUpperInvariant(), validator);
+
+        /// <summary>Records a validation error of a property.</summary>
+        protected void AddValidationErrorInfo(string propertyName, int code)
+        {
+            m_ValidationErrors.Add(new EntityValidationErrorInfo(propertyName, code, propertyName, EntityValidationStatus.Error));
+            AddError(propertyName + ": error " + code);
+        }
+        readonly List<EntityValidationErrorInfo> m_ValidationErrors = new List<EntityValidationErrorInfo>();
+        public List<EntityValidationErrorInfo> GetValidationErrors() => m_ValidationErrors;
 
         protected virtual void SetToUpperPropertyValue(string propertyName, ref string field, string value)
             => SetPropertyValue(propertyName, ref field, value == null ? null : value.ToUpperInvariant());
@@ -290,6 +312,12 @@ namespace Raldevio.Universe.Kernel.Entities
     [Serializable]
     public class BaseEntity : BaseBaseEntity
     {
+        public BaseEntity() { }
+        /// <summary>An entity that is part of another one.</summary>
+        protected BaseEntity(BaseEntity ownerEntity) { OwnerEntity = ownerEntity; }
+        [NonSerialized] BaseEntity m_Owner;
+        public BaseEntity OwnerEntity { get => m_Owner; private set => m_Owner = value; }
+
         public virtual int ID { get; set; }
         public virtual EntityValidationStatus ValidationStatus { get; set; }
         protected virtual EntityValidationStatus Validate(EntityChangeType changeType)

@@ -298,17 +298,20 @@ namespace Raldevio.Universe.Kernel.Entities
         #endregion
 
         /// <summary>Walks rows of the manager, handing out their entities.</summary>
-        public class Accessor : IEnumerable<TEntity>
+        /// <summary>Walks the rows; before the first MoveNext it stands on the first row.</summary>
+        public class Accessor : IEnumerable<TEntity>, IEnumerator<TEntity>
         {
             internal BaseEntityManagerReadOnly<TEntity, TDataSet, TKey, TFilter, TAccessor> m_Manager;
             internal List<DataRow> m_Rows = new List<DataRow>();
-            int m_Index;
+            int m_Index = -1;
 
             public int Count => m_Rows.Count;
-            public DataRow CurrRow => m_Index < m_Rows.Count ? m_Rows[m_Index] : null;
+            public DataRow CurrRow => m_Index < 0 ? m_Rows.FirstOrDefault() : (m_Index < m_Rows.Count ? m_Rows[m_Index] : null);
             public TEntity Current => CurrRow == null ? null : m_Manager.EntityOf(CurrRow);
-            public void Reset() => m_Index = 0;
+            object IEnumerator.Current => Current;
+            public void Reset() => m_Index = -1;
             public bool MoveNext() { if (m_Index + 1 >= m_Rows.Count) { m_Index = m_Rows.Count; return false; } m_Index++; return true; }
+            public void Dispose() { }
 
             /// <summary>The row of a child table (named by its relation, or as PARENT_CHILD) of the current row.</summary>
             public DataRow GetCurrChildRow(string relationName)

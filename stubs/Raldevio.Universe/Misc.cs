@@ -40,8 +40,10 @@ namespace Raldevio.Universe.Setup.Services.BackOfficeManagement
     [Serializable]
     public class BackOfficeEntity
     {
-        public DateTime Date { get; set; }
-        public string UserID { get; set; }
+        public BackOfficeEntity() { }
+        public BackOfficeEntity(object owner) { }
+        public DateTime? Date { get; set; }
+        public int? UserID { get; set; }
     }
 }
 
@@ -58,9 +60,9 @@ namespace Raldevio.Universe.Core.ComponentManagement
     /// <summary>Localised names of an enum's values (plain: the value names).</summary>
     public abstract class EnumBaseLocalization<TEnum, TNum>
     {
-        protected readonly Dictionary<TEnum, string> m_List = new Dictionary<TEnum, string>();
+        protected readonly Dictionary<TNum, string> Localization = new Dictionary<TNum, string>();
         protected virtual void InitLocalizationList() { }
-        public string GetText(TEnum value) { if (m_List.Count == 0) InitLocalizationList(); return m_List.TryGetValue(value, out string s) ? s : value.ToString(); }
+        public string GetText(TNum value) { if (Localization.Count == 0) InitLocalizationList(); return Localization.TryGetValue(value, out string s) ? s : value.ToString(); }
     }
 }
 
@@ -81,5 +83,14 @@ namespace Raldevio.Universe.Kernel.Data
         public BaseEntityReporitory(TManager manager, BaseTransactionManager transactionManager) { Manager = manager; TransactionManager = transactionManager; }
         public TManager Manager { get; }
         public BaseTransactionManager TransactionManager { get; }
+    }
+}
+
+namespace Raldevio.Universe.Payment.Core.Services.WorkFlow.MatrixManagement
+{
+    /// <summary>Helper of the domestic matrix run (plain stand-in of the matrix engine).</summary>
+    public static class DomesticMatrixProcessorFactory
+    {
+        public static object GetHelper() => new object();
     }
 }

@@ -32,11 +32,14 @@ namespace Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces
 
 namespace Raldevio.Universe.Payment.Core.Services.CommonElements
 {
-    [Serializable] public class StringLines2 { public string Line1 { get; set; } public string Line2 { get; set; } }
-    [Serializable] public class StringLines3 : StringLines2 { public string Line3 { get; set; } }
-    [Serializable] public class StringLines4 : StringLines3 { public string Line4 { get; set; } }
-    [Serializable] public class StringLines6 : StringLines4 { public string Line5 { get; set; } public string Line6 { get; set; } }
-    [Serializable] public class StringLines7 : StringLines6 { public string Line7 { get; set; } }
+    [Serializable] public class StringLines2 { public StringLines2() { } public StringLines2(object owner) { } public string Line1 { get; set; } public string Line2 { get; set; } }
+    [Serializable] public class StringLines3 : StringLines2 { public StringLines3() { } public StringLines3(object owner) { } public string Line3 { get; set; } }
+    [Serializable] public class StringLines4 : StringLines3 { public StringLines4() { } public StringLines4(object owner) { } public string Line4 { get; set; } }
+    [Serializable] public class StringLines6 : StringLines4 { public StringLines6() { } public StringLines6(object owner) { } public string Line5 { get; set; } public string Line6 { get; set; } }
+    [Serializable] public class StringLines7 : StringLines6 { public StringLines7() { } public StringLines7(object owner) { } public string Line7 { get; set; } }
+
+    /// <summary>Entity with user-defined fields of the payment core.</summary>
+    [Serializable] public class BaseEntityUdf : Raldevio.Universe.Kernel.Entities.BaseBaseEntityUdf { }
 }
 
 namespace Raldevio.Universe.Payment.Core.Services.ReSharper
@@ -50,7 +53,7 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
 
     public enum TransferStatus : short { Undefined = 0, New = 1, Inserted = 10, Validated = 20, Sent = 30, Cancelled = 90 }
     public enum TransferSourceType : short { Undefined = 0, BackOffice = 1, NettingProcess = 2, Import = 3, Matrix = 4 }
-    public enum CurruncyType { OutOfCurrency1 = 1, OutOfCurrency2 = 2 }
+    public enum CurruncyType : short { InCurrency = 0, OutOfCurrency1 = 1, OutOfCurrency2 = 2 }
 
     public class TransferStatusPropertyConverter : EnumNumBaseConverter<TransferStatus, short> { }
     public class TransferSourceTypePropertyConverter : EnumNumBaseConverter<TransferSourceType, short> { }
@@ -60,7 +63,7 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
     public class BackOfficeEntity : Raldevio.Universe.Setup.Services.BackOfficeManagement.BackOfficeEntity
     {
         public BackOfficeEntity() { }
-        public BackOfficeEntity(object owner) { Owner = owner; }
+        public BackOfficeEntity(object owner) : base(owner) { Owner = owner; }
         [NonSerialized] object m_Owner;
         public object Owner { get => m_Owner; set => m_Owner = value; }
     }
@@ -121,7 +124,7 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
         string TransactionCode { get; set; }
         string TransactionNumber { get; set; }
         string Reference { get; set; }
-        string CompanyCode { get; }
+        string CompanyCode { get; set; }
         decimal Amount { get; set; }
         string CurrencyCode { get; set; }
         decimal Rate { get; set; }
@@ -168,6 +171,13 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
             => amount <= max || Warn(transfer, name + ": more than " + max);
         public static bool CurrencyValidation(string currencyCode, object transfer, string name)
             => !string.IsNullOrEmpty(currencyCode) || Warn(transfer, name + " is required");
+        /// <summary>The transfer currency must be the branch country's, unless the branch currency is out of the currency zone.</summary>
+        public static bool CurrencyValidation(string branchCountryCurrencyCode, string currencyCode, CurruncyType branchCountryCurrencyInOutType)
+            => string.IsNullOrEmpty(branchCountryCurrencyCode) || string.IsNullOrEmpty(currencyCode)
+               || branchCountryCurrencyInOutType != CurruncyType.InCurrency || string.Equals(branchCountryCurrencyCode, currencyCode, StringComparison.OrdinalIgnoreCase);
+        /// <summary>Of two currencies, the one quotations are made in: the one in the currency zone, else the first.</summary>
+        public static Raldevio.Universe.Setup.Services.CurrencyManagement.Currency GetReferenceCurrency(Raldevio.Universe.Setup.Services.CurrencyManagement.Currency first, Raldevio.Universe.Setup.Services.CurrencyManagement.Currency second)
+            => first == null ? second : (second != null && first.InOutType != CurruncyType.InCurrency && second.InOutType == CurruncyType.InCurrency ? second : first);
         public static bool EnumRequiredValueValidation(object value, object transfer, string name)
             => (value != null && Convert.ToInt64(value) != 0) || Warn(transfer, name + " is required");
         public static string GetReferenceCurrency() => "EUR";
@@ -237,4 +247,16 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces
     using Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces;
 
     public interface ITransferValidatedEntity : IEntityValidation, IPropertyValideatedEntity { }
+}
+
+namespace Raldevio.Universe.Kernel.Data
+{
+    /// <summary>Names of the database objects.</summary>
+    public static class DbObjects
+    {
+        public static class DbObjectConstants
+        {
+            public static class Tables { public const string PAYMENT = "PAYMENT"; }
+        }
+    }
 }

@@ -51,23 +51,23 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationM
     }
 
     /// <summary>Texts of the format rules' warnings.</summary>
-    public static class ValidationMessages
+    public class ValidationMessages
     {
-        public const string AllocationOfCharges = "The allocation of charges is not allowed for this format";
-        public const string AllocationOfChargesIsNotCorrect = "The allocation of charges is not correct";
-        public const string ApplicantAndPayer = "The applicant must be the payer";
-        public const string ApplicantAndPayerInterchangeIssuerFlag = "The applicant and the payer must not both be interchange issuers";
-        public const string CountryCodeMandatory = "The country code is required";
-        public const string CountryIsNotCorrect = "The country is not correct";
-        public const string CreditAccountIDtype = "The credit account id type is not allowed";
-        public const string DebitAccountIDtype = "The debit account id type is not allowed";
-        public const string EconomicTypeMandatory = "The economic type is required";
-        public const string FreeTextShouldBeEmpty = "The free text should be empty";
-        public const string InterestMarginShouldBeZero = "The interest margin should be zero";
-        public const string IssuingBranchAndDebitAccountBranch = "The issuing branch must be the debit account's branch";
-        public const string PaymentMode = "The method of payment is not allowed for this format";
-        public const string PurposeForLargeAmounts = "The purpose is not allowed for large amounts";
-        public const string Reason = "The reason is not correct";
+        public string AllocationOfCharges => "The allocation of charges is not allowed for this format";
+        public string AllocationOfChargesIsNotCorrect => "The allocation of charges is not correct";
+        public string ApplicantAndPayer => "The applicant must be the payer";
+        public string ApplicantAndPayerInterchangeIssuerFlag => "The applicant and the payer must not both be interchange issuers";
+        public string CountryCodeMandatory => "The country code is required";
+        public string CountryIsNotCorrect => "The country is not correct";
+        public string CreditAccountIDtype => "The credit account id type is not allowed";
+        public string DebitAccountIDtype => "The debit account id type is not allowed";
+        public string EconomicTypeMandatory => "The economic type is required";
+        public string FreeTextShouldBeEmpty => "The free text should be empty";
+        public string InterestMarginShouldBeZero => "The interest margin should be zero";
+        public string IssuingBranchAndDebitAccountBranch => "The issuing branch must be the debit account's branch";
+        public string PaymentMode => "The method of payment is not allowed for this format";
+        public string PurposeForLargeAmounts => "The purpose is not allowed for large amounts";
+        public string Reason => "The reason is not correct";
     }
 
     /// <summary>Names of the transfer fields used in the warnings.</summary>

@@ -77,6 +77,8 @@ namespace Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement
     /// <summary>Format, regime, protocol and options of a payment profile.</summary>
     public class PaymentProfileInfo : BaseProfileInfo, IProfileInfo
     {
+        public PaymentProfileInfo() { }
+        public PaymentProfileInfo(object owner) { }
         /// <summary>Property names of the profile info.</summary>
         public static class AttributeNames
         {
@@ -152,6 +154,7 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
         where TAccessor : BaseEntityManagerReadOnly<TEntity, TDataSet, int, TFilter, TAccessor>.Accessor, new()
     {
         protected object entityWithOccasionalTHP;
+        protected static class TransactionStatuses { public const TransferStatus Blank = TransferStatus.Undefined; }
         protected void AddSetupInfo(TEntity instance, string table) { }
 
         int IBasePaymentEntityManager.GetEntityByReference(string reference, out BaseEntity entity) { entity = null; return 0; }

@@ -48,6 +48,7 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
 
         protected void AddValidationRule(short priority, Validate rule) => m_Rules.Add((priority, m_Rules.Count, rule, this));
         protected void AddValidationRule(int priority, Validate rule) => AddValidationRule((short)priority, rule);
+        protected void AddValidationRule(Validate rule) => AddValidationRule((short)ValidationRulePriority.Normal, rule);
 
         /// <summary>Takes the rules of another validator into this one's run.</summary>
         protected void AddValidatorRules<TV>(BaseValidator<TV> other) where TV : class
@@ -70,6 +71,7 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
             m_Sink?.Add(e);
         }
         protected void AddError(string propertyName, string message) => AddError(propertyName, 0, message);
+        protected void AddError(string propertyName, EntityValidationErrorType type, string message) => AddError(propertyName, (int)type, message);
 
         void IErrorSink.Add(EntityValidationErrorInfo e) { m_Errors.Add(e); m_Sink?.Add(e); }
 
@@ -143,6 +145,7 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
     {
         readonly List<(short priority, int order, CheckRule rule)> m_Rules = new List<(short, int, CheckRule)>();
         protected RuleValidator ruleValidator;
+        protected ValidationMessages ValidationMessages { get; } = new ValidationMessages();
         protected bool forGUIonly;
         protected bool doInitialize = true;
 
@@ -242,7 +245,7 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationM
     /// <summary>A rule that applies from a given transfer status on.</summary>
     public class StatusCheck
     {
-        public enum ValidStatus : short { New = 0, Inserted = 10, Validated = 20 }
+        public enum ValidStatus : short { All = 0, New = 0, Inserted = 10, Update = 15, Validated = 20 }
         public StatusCheck(CheckRule rule) { Rule = rule; }
         public CheckRule Rule { get; }
     }
@@ -276,6 +279,25 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
         protected IBaseCustomValidator formatValidator;
 
         public virtual IBaseCustomValidator GetStatusValidator(object transfer) => statusValidator;
+
+        /// <summary>The transfer needs a currency known to the currency setup.</summary>
+        protected EntityValidationStatus CurrencyValidation(EntityChangeType changeType)
+        {
+            var code = Entity?.GetType().GetProperty("CurrencyCode")?.GetValue(Entity) as string;
+            if (!string.IsNullOrEmpty(code) && Raldevio.Universe.Setup.Services.CurrencyManagement.CurrencyManager.Instance.IsExist(code))
+                return EntityValidationStatus.InProcess;
+            AddError("CurrencyCode", (int)ValidationCode.PropertyNotFilled, "The currency is not known");
+            return EntityValidationStatus.Error;
+        }
+
+        /// <summary>The transaction code must exist and be of the transfer's category.</summary>
+        protected EntityValidationStatus TrxCodeValidate(string transactionCode, Raldevio.Universe.Setup.Services.CashFlowModel.TransactionCategories category, string propertyName)
+        {
+            var code = string.IsNullOrEmpty(transactionCode) ? null : Raldevio.Universe.Setup.Services.CashFlowModel.TransactionCodeManager.Instance.GetInstance(transactionCode);
+            if (code != null && code.TransactionType == category) return EntityValidationStatus.InProcess;
+            AddError(propertyName, (int)ValidationCode.PropertyNotFilled, "The transaction code does not exist for this category");
+            return EntityValidationStatus.Error;
+        }
         public virtual IBaseCustomValidator GetFormatValidator(object transfer) => formatValidator;
 
         protected override EntityValidationStatus RunRules(EntityChangeType changeType)

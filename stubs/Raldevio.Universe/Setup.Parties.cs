@@ -17,6 +17,8 @@ namespace Raldevio.Universe.Kernel
     [Serializable]
     public class Address
     {
+        public Address() { }
+        public Address(object owner) { }
         public string StreetAddress1 { get; set; }
         public string StreetAddress2 { get; set; }
         public string CityZip { get; set; }
@@ -89,7 +91,7 @@ namespace Raldevio.Universe.Setup.Services.CurrencyManagement
         [TableBinding("CURRENCY", "CUR_CODE")] public string Code { get; set; }
         [TableBinding("CURRENCY", "DECIMAL_PLACES")] public short DecimalPlaces { get; set; }
         [TableBinding("CURRENCY", "QUOTATION_UNIT")] public int QuotationUnit { get; set; }
-        [TableBinding("CURRENCY", "IN_OUT_TYPE")] public short InOutType { get; set; }
+        [TableBinding("CURRENCY", "IN_OUT_TYPE")] public Raldevio.Universe.Payment.Core.Services.TransferManagement.CurruncyType InOutType { get; set; }
         [TableBinding("CURRENCY", "CALENDAR_CODE")] public string CalendarCode { get; set; }
     }
     public class CurrencyFilter : BaseFilter

@@ -57,7 +57,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             }
             else
             {
-                if (Entity.PayeeReminderMode != ReminderMode.RmdMode_NoReminder)
+                if (Entity.PayeeReminderMode != ReminderMode.RmdMode_None)
                 {
                     AddError("PayeeReminderNumber", (int) ValidationCode.TlxRejectMustBeNoneIfPayeeReminderModeNone,
                              string.Empty);
@@ -91,7 +91,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             }
             else
             {
-                if (Entity.PayeeBankReminderMode != ReminderMode.RmdMode_NoReminder)
+                if (Entity.PayeeBankReminderMode != ReminderMode.RmdMode_None)
                 {
                     // Unlike the payee rule, this error is attached to the mode field rather than
                     // the number field.

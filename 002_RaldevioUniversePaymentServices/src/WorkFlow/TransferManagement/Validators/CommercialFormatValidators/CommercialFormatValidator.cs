@@ -142,7 +142,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
         {
             // Under regime 122, charges must be allocated OUR. Any other regime accepts any
             // allocation here.
-            if (Transfer.SetupProfileInfo.RegimeType == 122 && Transfer.DisbursementFlag != InternationalAllocationOfCharges.OUR)
+            if (Transfer.SetupProfileInfo.RegimeType == 122 && Transfer.DisbursementFlag != InternationalAllocationOfCharges.IntChgMode_Issuer)
             {
                 Transfer.AddWarning(ValidationMessages.AllocationOfChargesIsNotCorrect);
                 return false;

@@ -2,6 +2,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 {
     using Raldevio.Universe.Payment.Core.Services.CommonElements;
     using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
+    using Raldevio.Universe.Payment.Services.CommonElements;
     using Raldevio.Universe.Payment.Services.CommonElements.Formats;
     using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
     using Raldevio.Universe.Payment.WorkFlow.TransferManagement;

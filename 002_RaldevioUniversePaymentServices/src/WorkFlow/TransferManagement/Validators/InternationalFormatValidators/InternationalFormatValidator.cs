@@ -259,7 +259,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
 		protected bool DebitAccountIDIssuingBranchValidation()
 		{
-            return DebitAccountIDIssuingBranchValidation(Transfer);
+            return TypedPaymentBaseValidator<ITypedPaymentBaseEntity>.DebitAccountIDIssuingBranchValidation(Transfer);
 		}
 
 		protected bool EqualIssuingBranchDebitAccountIDBranchValidation()

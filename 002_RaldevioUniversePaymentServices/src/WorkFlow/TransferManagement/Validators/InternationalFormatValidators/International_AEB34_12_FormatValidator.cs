@@ -1,6 +1,7 @@
 using System;
 using Raldevio.Universe.Payment.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
+using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Payment.Services.CommonElements.Formats;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services.AccountsID;

@@ -1,4 +1,5 @@
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
+using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Payment.Services.CommonElements.Formats;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 
