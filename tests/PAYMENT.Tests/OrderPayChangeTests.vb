@@ -67,13 +67,18 @@ Public Class OrderPayChangeTests
         Assert.Contains("<id>BEN2</id>", benef.LstBenefExclu("1", "10", " AND BENEF.SOURCE = 1"))
     End Sub
 
+    ''' <summary>A category of the entity (id one above the highest); returns its id.</summary>
+    Private Function NewCat(ByVal p_strLabel As String, ByVal p_iType As Integer) As String
+        Return Sql("INSERT INTO CAT_TRANS_PAY (IDCAT,VPNAME,LIBELLE,TYPETRANS,RESCP,GENERIC) SELECT COALESCE(MAX(IDCAT),0)+1,'" & m_strEntity & "','" & p_strLabel & "'," & p_iType & ",0,0 FROM CAT_TRANS_PAY",
+                   "SELECT IDCAT FROM CAT_TRANS_PAY WHERE VPNAME='" & m_strEntity & "' AND LIBELLE='" & p_strLabel & "'")
+    End Function
+
     <Fact>
     Public Sub DefaultRulesAndCategoryAccessOfPaymentOrders()
         Dim e As String = m_strEntity, sub1 As String = "S" & e
-        Dim idCat As String = Sql("INSERT INTO CAT_TRANS_PAY (IDCAT,VPNAME,LIBELLE,TYPETRANS,RESCP,GENERIC) SELECT COALESCE(MAX(IDCAT),0)+1,'" & e & "','OPCAT',7,0,0 FROM CAT_TRANS_PAY",
-                                  "SELECT IDCAT FROM CAT_TRANS_PAY WHERE VPNAME='" & e & "'")
-        Sql("INSERT INTO CAT_TRANS_PAY (IDCAT,VPNAME,LIBELLE,TYPETRANS) VALUES (" & idCat & "+1,'" & e & "','VIRCAT',2)",
-            "INSERT INTO ENTITE (VPNAME,NOM,NAME_CP) VALUES ('" & sub1 & "','Subsidiary','" & e & "')")
+        Dim idCat As String = NewCat("OPCAT", 7)
+        Assert.Equal((CLng(idCat) + 1).ToString(), NewCat("VIRCAT", 2))
+        Sql("INSERT INTO ENTITE (VPNAME,NOM,NAME_CP) VALUES ('" & sub1 & "','Subsidiary','" & e & "')")
         Dim op As Object = NewHost().ORDERPAY()
         Assert.Contains("<n><![CDATA[" & sub1 & "]]></n>", op.LstApplicant("1", "10"))
         Assert.Equal("<cat><row><id>" & (CLng(idCat) + 1) & "</id><desc><![CDATA[VIRCAT]]></desc><t>2</t></row></cat>", op.LstCat())
@@ -102,7 +107,7 @@ Public Class OrderPayChangeTests
         For Each l_strField As String In {"DATE_TIME_CREAT:DATE", "RANDOM:INTEGER", "STATUS:INTEGER", "VPNAME:STRING", "VUNAME:STRING", "VIR_TYPE:INTEGER"}
             l_sb.Append("<f v=""0"" rpt=""0"" pk=""0""><db input="""" type=""" & l_strField.Split(":"c)(1) & """ rpt="""">" & l_strField.Split(":"c)(0) & "</db></f>")
         Next
-        For Each l_strField As String In {"ACCT_FROM:OBX_ACCOUNT:STRING", "AMOUNT:AMOUNT:AMOUNT", "CURRENCY_AMOUNT:CURRENCY:STRING", "OP_DATE:OP_DATE:DATE", "REFERENCE:REFERENCE:STRING"}
+        For Each l_strField As String In {"ACCT_FROM:OBX_ACCOUNT:STRING", "AMOUNT:AMOUNT:AMOUNT", "CURRENCY_AMOUNT:CURRENCY:STRING", "OP_DATE:OP_DATE:DATE", "IDCAT:CATEGTRANS:INTEGER", "IDBATCH:IDBATCH:INTEGER", "DONORDRE:DONORDRE:STRING", "REFERENCE:REFERENCE:STRING"}
             Dim l_arr() As String = l_strField.Split(":"c)
             l_sb.Append("<f v=""1"" rpt=""0"" pk=""0""><db input=""" & l_arr(1) & """ type=""" & l_arr(2) & """ rpt="""">" & l_arr(0) & "</db></f>")
         Next
@@ -112,18 +117,135 @@ Public Class OrderPayChangeTests
 
     <Fact>
     Public Sub PaymentOrderIsCreatedDisplayedAndModified()
-        Dim op As Object = NewHost().ORDERPAY()
-        Dim rpt As String = op.CreateOrderPay(Values("OBX_ACCOUNT", "ACC1", "AMOUNT", "125.50", "CURRENCY", "EUR", "OP_DATE", "03/03/2027", "REFERENCE", "OP-1", "NBFACTURE", ""), PageFile())
+        Dim op As Object = NewHost().ORDERPAY(), idCat As String = NewCat("OPCAT", 7)
+        Dim rpt As String = op.CreateOrderPay(Values("OBX_ACCOUNT", "ACC1", "AMOUNT", "125.50", "CURRENCY", "EUR", "OP_DATE", "03/03/2027", "CATEGTRANS", idCat, "REFERENCE", "OP-1", "NBFACTURE", ""), PageFile())
         Dim id As String = Sql("SELECT IDTRSVIR FROM ORDERPAYDATA WHERE VPNAME='" & m_strEntity & "' AND STATUS=1 AND VIR_TYPE=7 AND VUNAME='tester' AND ACCT_FROM='ACC1' AND AMOUNT=125.5 AND OP_DATE='2027-03-03'")
         Assert.Contains("<item i=""IDTRS""><![CDATA[" & id & "]]></item>", rpt)
         Dim view As String = op.DisplayOrderPay(id, PageFile())
         Assert.Contains("<item name=""REFERENCE""><![CDATA[OP-1]]></item>", view)
         Assert.Contains("<item name=""OP_DATE""><![CDATA[03/03/2027]]></item>", view)
+        Assert.Contains("<item name=""CATEGTRANS_LABEL""><![CDATA[OPCAT]]></item>", view)
 
-        op.MdfOrderPay(Values("IDTRS", id, "OBX_ACCOUNT", "ACC1", "AMOUNT", "99", "CURRENCY", "USD", "OP_DATE", "04/04/2027", "REFERENCE", "OP-2", "NBFACTURE", "1", "DATEFACT_1", "02/02/2027", "MONTANTPAYE_1", "99", "REFINTERNE_1", "INV1"), PageFile())
+        op.MdfOrderPay(Values("IDTRS", id, "CATEGTRANS", idCat, "OBX_ACCOUNT", "ACC1", "AMOUNT", "99", "CURRENCY", "USD", "OP_DATE", "04/04/2027", "REFERENCE", "OP-2", "NBFACTURE", "1", "DATEFACT_1", "02/02/2027", "MONTANTPAYE_1", "99", "REFINTERNE_1", "INV1"), PageFile())
         Assert.Equal("OP-2 USD 2027-04-04", Sql("SELECT CONCAT(REFERENCE,' ',CURRENCY_AMOUNT,' ',DATE(OP_DATE)) FROM ORDERPAYDATA WHERE IDTRSVIR=" & id))
         Assert.Equal("INV1", Sql("SELECT REFINTERNE FROM ORDERPAYFACT WHERE IDTRSVIR=" & id & " AND NUMLIGFACT=1"))
         Assert.Equal("2", Sql("SELECT COUNT(*) FROM ORDERPAYSTATUS WHERE IDTRSVIR=" & id & " AND STATUS=1"))
+    End Sub
+
+    Private Function NewOrder(ByVal p_oOrderPay As Object, ByVal p_strCur As String, ByVal p_strCat As String, Optional ByVal p_strBatch As String = "", Optional ByVal p_strApplicant As String = "") As String
+        Dim rpt As String = p_oOrderPay.CreateOrderPay(Values("OBX_ACCOUNT", "A" & m_strEntity, "AMOUNT", "10", "CURRENCY", p_strCur, "OP_DATE", "03/03/2027", "CATEGTRANS", p_strCat, "IDBATCH", p_strBatch, "DONORDRE", p_strApplicant, "REFERENCE", "OP", "NBFACTURE", ""), PageFile())
+        Return rpt.Substring(rpt.IndexOf("IDTRS""><![CDATA[") + 16).Split("]"c)(0)
+    End Function
+
+    <Fact>
+    Public Sub SubsidiaryOrdersReachTheCentralPayerAndBecomeTransfers()
+        Dim cp As String = m_strEntity, sub1 As String = "S" & m_strEntity, idBatch As String = (DateTime.Now.Ticks Mod 100000000).ToString()
+        Dim idCatOp As String = NewCat("OPCAT", 7), idCatVir As String = NewCat("VIRCAT", 2)
+        Sql("INSERT INTO ENTITE (VPNAME,NOM,NAME_CP,IS_CP) VALUES ('" & sub1 & "','Subsidiary','" & cp & "',0),('" & cp & "','Central','" & cp & "',1)",
+            "INSERT INTO AP_EXEC (IDBATCH,IDAP,STATUS) VALUES (" & idBatch & "," & idBatch & ",1)",
+            "INSERT INTO AP_CAT (IDAP,IDCAT) VALUES (" & idBatch & "," & idCatOp & ")")
+        Dim central As Object = NewHost()
+        central.CPType = 1
+        central.ORDERPAY().CreaDefRule(Values("libcat", "OPCAT", "applicant", sub1, "currency", "EUR", "cattrans", idCatVir), "1")
+        Dim subsidiary As Object = NewHost(sub1).ORDERPAY()
+        Dim idEur As String = NewOrder(subsidiary, "EUR", idCatOp, idBatch, sub1), idUsd As String = NewOrder(subsidiary, "USD", idCatOp, idBatch, sub1)
+
+        subsidiary.AvailableOpForCp(CLng(idBatch), "")
+        Assert.Equal("14 14", Sql("SELECT GROUP_CONCAT(STATUS SEPARATOR ' ') FROM ORDERPAYDATA WHERE IDTRSVIR IN (" & idEur & "," & idUsd & ")"))
+        central.ORDERPAY().GetOpFromFiToCp(CLng(idBatch), "")
+        Assert.Equal("2", Sql("SELECT COUNT(*) FROM ORDERPAYDATA WHERE STATUS=15 AND IDBATCHOPCP=" & idBatch))
+        ' Only the order that a rule of its category matches becomes a transfer of the rule's category.
+        central.ORDERPAY().TranslatOpToVir(CLng(idBatch), "", 0S)
+        Assert.Equal("17", Sql("SELECT STATUS FROM ORDERPAYDATA WHERE IDTRSVIR=" & idUsd))
+        Dim idBatchVir As String = Sql("SELECT IDBATCHVIRCP FROM ORDERPAYDATA WHERE STATUS=16 AND IDTRSVIR=" & idEur)
+        Assert.Equal(cp & " 2 12 " & idCatVir & " 10.00000", Sql("SELECT CONCAT_WS(' ',VPNAME,VIR_TYPE,STATUS,IDCAT,AMOUNT) FROM VIR_TMP WHERE IDTRSOP=" & idEur & " AND IDBATCH=" & idBatchVir))
+
+        ' The central payer's own orders are put in a batch of its automatic process.
+        Sql("INSERT INTO AP (IDAP,VPNAME,APLEVEL,STATUS,APTYPE,CP,DATATYPE,LABEL) VALUES (" & idBatch & ",'" & cp & "',0,1,0,1,7,'cp')")
+        Dim idOwn As String = NewOrder(central.ORDERPAY(), "EUR", idCatOp)
+        central.ORDERPAY().AvailOpManuCp(cp, "cpuser")
+        Dim idBatchOwn As String = Sql("SELECT IDBATCH FROM ORDERPAYDATA WHERE IDTRSVIR=" & idOwn)
+        Assert.Equal("$AVAILOPMANUCP$ cpuser", Sql("SELECT CONCAT_WS(' ',FILENAME,VUNAME) FROM PAYBATCH WHERE IDBATCH=" & idBatchOwn))
+        Assert.Equal(idBatch, Sql("SELECT IDAP FROM AP_EXEC WHERE IDBATCH=" & idBatchOwn))
+    End Sub
+
+    Private Function NewTransfer(ByVal p_iStatus As Integer, Optional ByVal p_strBatch As String = "NULL", Optional ByVal p_strFlags As String = "NULL") As String
+        Return Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,IDBATCH,AMOUNT,CURRENCY_AMOUNT,REFERENCE,OP_DATE,ACCT_FROM,IDCAT,BANKEMET,MODIFIABLE_FLAGS) VALUES ('" & m_strEntity & "',1," & p_iStatus & "," & p_strBatch & ",10,'EUR','R','2027-03-03','ACC1',1,'B" & m_strEntity & "'," & p_strFlags & ")",
+                   "SELECT LAST_INSERT_ID()")
+    End Function
+
+    Private Shared Function Transfer(ByVal p_strId As String) As String
+        Return Sql("SELECT CONCAT_WS(' ',STATUS,ACCT_FROM,DATE(OP_DATE),MOTIF) FROM VIR WHERE IDTRSVIR=" & p_strId)
+    End Function
+
+    <Fact>
+    Public Sub TransfersAreCancelledAndModified()
+        Dim change As Object = NewHost().CHANGE()
+        Dim id1 As String = NewTransfer(1), id2 As String = NewTransfer(1, , "'YYYYYN'"), id3 As String = NewTransfer(8)
+        Dim nb As Long = 0
+        change.MdfMasse(Values("NB_REF", "x&" & id1 & "=" & id1 & "&" & id2 & "=" & id2, "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "", "IDBATCH", "0",
+                               "olddate", "0", "newdate", "2", "nd2", "3", "oldcpte", "0", "OBX_ACCOUNT", "ACC2", "bankemet", ""), "1", False, nb, False)
+        ' The account of a transfer whose flags forbid it stays; the dates of both move.
+        Assert.Equal("1 ACC2 2027-03-06", Transfer(id1))
+        Assert.Equal("1 ACC1 2027-03-06", Transfer(id2))
+
+        ' The motif of a transfer in status 8 stays.
+        Assert.True(change.MdfValTrn(Values("MOTIF (s)", "motif"), CLng(id1)))
+        Assert.True(change.MdfValTrn(Values("MOTIF (s)", "motif"), CLng(id3)))
+        Assert.Equal("1 ACC2 2027-03-06 motif", Transfer(id1))
+        Assert.Equal("8 ACC1 2027-03-03", Transfer(id3))
+        Assert.Equal("2", Sql("SELECT IDCAUSE FROM STATUS_VIR WHERE IDTRSVIR=" & id1))
+
+        Dim annul As String = change.AnnulTrn(Values("NB_REF", "x&" & id1 & "=" & id1 & "&" & id3 & "=" & id3, "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "", "IDBATCH", "0", "ANNUL", ""), "1", False, nb, False)
+        Assert.Equal(1L, nb)
+        Assert.Contains("<id>" & id1 & "</id>", annul)
+        Assert.Equal("13", Sql("SELECT STATUS FROM VIR WHERE IDTRSVIR=" & id1))
+        Assert.Equal("13", Sql("SELECT STATUS FROM STATUS_VIR WHERE STATUS=13 AND IDTRSVIR=" & id1))
+
+        ' A remittance's transfers (status 6) of a batch take the new date and motif.
+        Dim idBatch As String = (DateTime.Now.Ticks Mod 100000000).ToString()
+        Dim id4 As String = NewTransfer(6, idBatch)
+        change.MdfMasseRm(Values("olddaterm", "0", "newdaterm", "1", "nd1rm", "05/05/2027", "activemotifrm", "0", "newmotifrm", "rm motif"), CLng(idBatch), nb)
+        Assert.Equal("6 ACC1 2027-05-05 rm motif", Transfer(id4))
+    End Sub
+
+    <Fact>
+    Public Sub PaymentOrdersAreListedForModificationValidationAndAuthorization()
+        Dim idCat As String = NewCat("OPCAT", 7)
+        Sql("INSERT INTO CPTE (COMPTE,VPNAME,LIBELLE,COMPTE_ACTIF) VALUES ('A" & m_strEntity & "','" & m_strEntity & "','Main',1)")
+        Dim id As String = NewOrder(NewHost().ORDERPAY(), "EUR", idCat)
+        Dim change As Object = NewHost().CHANGE()
+        Dim crit As Object = Values("IDBATCH", "", "CURRENTPAGE", "1", "PAGESIZE", "10", "WHERE", " where CAT_TRANS_PAY.IDCAT=VIR.IDCAT and CPTE.COMPTE=VIR.ACCT_FROM")
+        Assert.Contains("<lstmdf i=""7""><row><idtrsvir>" & id & "</idtrsvir>", change.ListPayToBeMdf("7", crit))
+        crit.Item("WHERE") = "SELECT IDTRSVIR FROM ORDERPAYDATA"
+        Assert.Contains("<lstval i=""7""><row><idtrsvir>" & id & "</idtrsvir>", change.ListPayToBeVal("7", crit))
+
+        ' Validated (ValTrn writes UPDATE ... FROM, which MariaDB rejects), the order is not listed for its creator.
+        Sql("UPDATE ORDERPAYDATA SET STATUS=2 WHERE IDTRSVIR=" & id)
+        Assert.Contains("<lstaut i=""7""></lstaut>", change.ListPayToBeAut("7", crit))
+        Dim other As Object = NewHost()
+        other.UserName = "auth2"
+        Assert.Contains("<lstaut i=""7""><row><idtrsvir>" & id & "</idtrsvir>", other.CHANGE().ListPayToBeAut("7", crit))
+    End Sub
+
+    <Fact>
+    Public Sub TransfersAreGroupedIntoARemittanceMadeAvailableForGeneration()
+        Dim idCat As String = NewCat("VTS", 1)
+        Sql("INSERT INTO CPTE (COMPTE,VPNAME,LIBELLE,COMPTE_ACTIF) VALUES ('A" & m_strEntity & "','" & m_strEntity & "','Main',1)",
+            "INSERT INTO PROFIL_PAY (IDPROFIL,PROFORMNAME,VPNAME,TYPETRANS) SELECT COALESCE(MAX(IDPROFIL),0)+1,'FORM','" & m_strEntity & "',1 FROM PROFIL_PAY")
+        Dim idProfil As String = Sql("SELECT IDPROFIL FROM PROFIL_PAY WHERE VPNAME='" & m_strEntity & "'")
+        For Each l_strAmount As String In {"10", "20"}
+            Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,AMOUNT,CURRENCY_AMOUNT,OP_DATE,ACCT_FROM,PAYEUR,DONORDRE,IDPROFIL,BANKEMET,IDCAT) VALUES ('" & m_strEntity & "',1,4," & l_strAmount & ",'EUR','2027-03-03','A" & m_strEntity & "','P1','D1'," & idProfil & ",'BANK1'," & idCat & ")")
+        Next
+        Dim crm As Object = NewHost().CRM()
+        Dim nb As Integer = 0
+        Assert.True(crm.CreateRemise("vts", 0L, "", nb))
+        Assert.Equal(1, nb)
+        Dim idRm As String = Sql("SELECT MAX(IDREMISE) FROM VIR WHERE STATUS=6 AND VPNAME='" & m_strEntity & "' HAVING COUNT(DISTINCT IDREMISE)=1 AND COUNT(*)=2")
+        Assert.Equal("2 1", Sql("SELECT CONCAT_WS(' ',STATUS,VIR_TYPE) FROM REMISE WHERE IDREMISE=" & idRm))
+        crm.AvailableRmForGen("vts", 0L, "", Values("CORRECT_DATE_OF_REM", "1"))
+        Assert.Equal("7", Sql("SELECT STATUS FROM REMISE WHERE IDREMISE=" & idRm))
+        Assert.Equal("7", Sql("SELECT MAX(STATUS) FROM STATUS_REMISE WHERE IDREMISE=" & idRm))
     End Sub
 
 End Class
