@@ -6,3 +6,5 @@ ALTER TABLE BENEF MODIFY ID_NATIONAL VARCHAR(35) NULL;
 ALTER TABLE BENEF_TMP MODIFY ID_NATIONAL VARCHAR(35) NULL;
 -- m_CreateBatchId writes the payment type (vdom, vts...) into PAYBATCH.IMPTYPE, which APRUN reads back as text.
 ALTER TABLE PAYBATCH MODIFY IMPTYPE VARCHAR(10) NULL;
+-- The vdom control (ImplIMP.23.vb, .26.vb) finds the debit account by COMPTE or by its split criterion.
+ALTER TABLE CPTE ADD COLUMN IF NOT EXISTS CRITERE_ECLATEMENT VARCHAR(100) NULL;
