@@ -43,9 +43,9 @@ namespace COMMONPAY
         /// <summary>An exchange rate: up to 12 integer digits, '.' as decimal separator.</summary>
         public bool IsValidRate(string p_strRate) => Regex.IsMatch((p_strRate ?? "").Trim(), @"^\d{1,12}(\.\d{1,8})?$");
 
-        /// <summary>A real date written month first, MM/dd/yyyy or MM-dd-yyyy.</summary>
+        /// <summary>A real date written month first, MM/dd/yyyy or MM-dd-yyyy, with or without the time SetDataToHash adds.</summary>
         public bool IsValidDate(string p_strDate) =>
-            DateTime.TryParseExact((p_strDate ?? "").Trim(), new[] { "MM/dd/yyyy", "MM-dd-yyyy" }, Inv, DateTimeStyles.None, out _);
+            DateTime.TryParseExact((p_strDate ?? "").Trim(), new[] { "MM/dd/yyyy", "MM-dd-yyyy", "MM/dd/yyyy HH:mm:ss", "MM-dd-yyyy HH:mm:ss" }, Inv, DateTimeStyles.None, out _);
 
         /// <summary>Dates as the code writes them: month first (with or without time), ISO, or the framework's invariant form.</summary>
         static DateTime ParseDate(string s)
