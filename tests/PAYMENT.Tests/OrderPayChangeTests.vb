@@ -207,6 +207,12 @@ Public Class OrderPayChangeTests
         Dim id4 As String = NewTransfer(6, idBatch)
         change.MdfMasseRm(Values("olddaterm", "0", "newdaterm", "1", "nd1rm", "05/05/2027", "activemotifrm", "0", "newmotifrm", "rm motif"), CLng(idBatch), nb)
         Assert.Equal("6 ACC1 2027-05-05 rm motif", Transfer(id4))
+
+        ' Cancelling the whole batch cancels the transfers not yet in a remittance and marks the batch.
+        Dim id5 As String = NewTransfer(1, idBatch)
+        change.AnnulTrn(Values("NB_REF", "", "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "", "IDBATCH", idBatch, "ANNUL", "OK"), "1", False, nb, False)
+        Assert.Equal("13 6", Sql("SELECT GROUP_CONCAT(STATUS ORDER BY IDTRSVIR DESC SEPARATOR ' ') FROM VIR WHERE IDTRSVIR IN (" & id4 & "," & id5 & ")"))
+        Assert.Equal("7", Sql("SELECT STATUS FROM STATUS_PAYBATCH WHERE IDBATCH=" & idBatch))
     End Sub
 
     <Fact>
