@@ -157,14 +157,45 @@ namespace Raldevio.Universe.Kernel.Data
             return fallback;
         }
 
-        /// <summary>Child tables of the main table: related through a DataSet relation, else every other table.</summary>
+        /// <summary>Child tables of the main table: every other table of the DataSet.</summary>
         public IEnumerable<DataTable> ChildTables()
         {
             foreach (DataTable t in DataSet.Tables)
                 if (t.TableName != MainTable) yield return t;
         }
 
-        /// <summary>Reads the main rows that the WHERE text selects, and the child rows sharing their key.</summary>
+        /// <summary>How a child table joins the main table: the columns of its DataSet relation, else the
+        /// main key column when the child has it.</summary>
+        public (DataColumn parent, DataColumn child) Link(DataTable child, string mainKey)
+        {
+            foreach (DataRelation r in DataSet.Relations)
+                if (r.ParentTable == Main && r.ChildTable == child && r.ParentColumns.Length == 1)
+                    return (r.ParentColumns[0], r.ChildColumns[0]);
+            if (mainKey != null && Main.Columns.Contains(mainKey) && child.Columns.Contains(mainKey))
+                return (Main.Columns[mainKey], child.Columns[mainKey]);
+            return (null, null);
+        }
+
+        /// <summary>The rows of a child table that belong to a main row.</summary>
+        public IEnumerable<DataRow> ChildRows(DataRow main, DataTable child, string mainKey)
+        {
+            var (pc, cc) = Link(child, mainKey);
+            if (pc == null) return Enumerable.Empty<DataRow>();
+            object v = main.RowState == DataRowState.Deleted ? main[pc, DataRowVersion.Original] : main[pc];
+            return child.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted && Equals(r[cc], v)).ToList();
+        }
+
+        /// <summary>The key a child row is written by: its primary key, its generated column, its unique column.</summary>
+        public static string ChildKey(DataTable t)
+        {
+            if (t.PrimaryKey != null && t.PrimaryKey.Length == 1) return t.PrimaryKey[0].ColumnName;
+            DataColumn auto = t.Columns.Cast<DataColumn>().FirstOrDefault(c => c.AutoIncrement);
+            if (auto != null) return auto.ColumnName;
+            var uc = t.Constraints.OfType<UniqueConstraint>().FirstOrDefault(u => u.Columns.Length == 1);
+            return uc?.Columns[0].ColumnName;
+        }
+
+        /// <summary>Reads the main rows that the WHERE text selects, and the child rows that belong to them.</summary>
         public void Fill(string where, IList<KeyValuePair<string, object>> parameters, string orderBy, string mainKey)
         {
             DataTable main = Main;
@@ -173,20 +204,17 @@ namespace Raldevio.Universe.Kernel.Data
                 sql = "SELECT * FROM (" + sql + ") M WHERE " + where;
             if (!string.IsNullOrEmpty(orderBy)) sql += " ORDER BY " + orderBy;
             Database.Instance.Fill(main, sql, parameters);
-            if (mainKey == null || !main.Columns.Contains(mainKey)) return;
-            var keys = main.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted).Select(r => r[mainKey]).Where(k => k != DBNull.Value).Distinct().ToList();
             foreach (DataTable child in ChildTables())
             {
-                if (keys.Count == 0) break;
+                var (pc, cc) = Link(child, mainKey);
+                if (pc == null) continue;
+                var keys = main.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted).Select(r => r[pc]).Where(k => k != DBNull.Value).Distinct().ToList();
+                var known = new HashSet<object>(child.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted).Select(r => r[cc]));
+                keys = keys.Where(k => !known.Contains(k)).ToList();
                 for (int i = 0; i < keys.Count; i += 500)
                 {
-                    var chunk = keys.Skip(i).Take(500).ToList();
-                    var ps = chunk.Select((k, j) => new KeyValuePair<string, object>("@k" + j, k)).ToList();
-                    try
-                    {
-                        Database.Instance.Fill(child, "SELECT * FROM " + child.TableName + " WHERE " + mainKey + " IN (" + string.Join(",", ps.Select(p => p.Key)) + ")", ps);
-                    }
-                    catch (MySqlException) { break; } // a child table without the main key is not read
+                    var ps = keys.Skip(i).Take(500).Select((k, j) => new KeyValuePair<string, object>("@k" + j, k)).ToList();
+                    Database.Instance.Fill(child, "SELECT * FROM " + child.TableName + " WHERE `" + cc.ColumnName + "` IN (" + string.Join(",", ps.Select(p => p.Key)) + ")", ps);
                 }
             }
         }
@@ -195,26 +223,26 @@ namespace Raldevio.Universe.Kernel.Data
         public void Update(string mainKey)
         {
             DataTable main = Main;
-            var children = ChildTables().ToList();
+            var children = ChildTables().Where(c => Link(c, mainKey).parent != null).ToList();
             // deletes: children first
-            foreach (DataTable t in children.Concat(new[] { main }))
+            foreach (DataTable t in children)
                 foreach (DataRow r in t.Rows.Cast<DataRow>().Where(x => x.RowState == DataRowState.Deleted).ToList())
-                    DeleteRow(t, r, KeyColumn(t, t == main ? mainKey : null) ?? mainKey);
+                    DeleteRow(t, r, ChildKey(t) ?? Link(t, mainKey).child.ColumnName);
+            foreach (DataRow r in main.Rows.Cast<DataRow>().Where(x => x.RowState == DataRowState.Deleted).ToList())
+                DeleteRow(main, r, mainKey);
             foreach (DataRow r in main.Rows.Cast<DataRow>().Where(x => x.RowState == DataRowState.Added || x.RowState == DataRowState.Modified).ToList())
             {
-                object oldKey = r[mainKey];
+                var before = children.ToDictionary(c => c, c => ChildRows(r, c, mainKey).ToList());
                 WriteRow(main, r, mainKey);
-                foreach (DataTable c in children)
-                    if (c.Columns.Contains(mainKey))
-                        foreach (DataRow cr in c.Rows.Cast<DataRow>().Where(x => x.RowState != DataRowState.Deleted && Equals(x[mainKey], oldKey)).ToList())
-                        {
-                            Set(cr, c.Columns[mainKey], r[mainKey]);
-                            WriteRow(c, cr, KeyColumn(c, null));
-                        }
+                foreach (var kv in before)
+                {
+                    var (pc, cc) = Link(kv.Key, mainKey);
+                    foreach (DataRow cr in kv.Value) if (!Equals(cr[cc], r[pc])) Set(cr, cc, r[pc]);
+                }
             }
             foreach (DataTable c in children)
                 foreach (DataRow cr in c.Rows.Cast<DataRow>().Where(x => x.RowState == DataRowState.Added || x.RowState == DataRowState.Modified).ToList())
-                    WriteRow(c, cr, KeyColumn(c, null));
+                    WriteRow(c, cr, ChildKey(c) ?? Link(c, mainKey).child.ColumnName);
             DataSet.AcceptChanges();
         }
 
@@ -228,7 +256,7 @@ namespace Raldevio.Universe.Kernel.Data
             var ps = new List<KeyValuePair<string, object>>();
             if (r.RowState == DataRowState.Added)
             {
-                bool generate = key != null && IsUnsetKey(r[key]);
+                bool generate = key != null && t.Columns[key].DataType != typeof(string) && IsUnsetKey(r[key]);
                 var ins = cols.Where(c => !(generate && c.ColumnName == key)).ToList();
                 for (int i = 0; i < ins.Count; i++) ps.Add(new KeyValuePair<string, object>("@p" + i, r[ins[i]]));
                 Database.Instance.ExecuteNonQuery("INSERT INTO " + t.TableName + " (" + string.Join(",", ins.Select(c => "`" + c.ColumnName + "`")) + ") VALUES (" + string.Join(",", ps.Select(p => p.Key)) + ")", ps);

@@ -118,9 +118,7 @@ namespace Raldevio.Universe.Kernel.Entities
             {
                 if (table == null || table == main.Table.TableName) return main;
                 if (!m_DS.Tables.Contains(table)) return null;
-                DataTable child = m_DS.Tables[table];
-                if (key == null || !child.Columns.Contains(key)) return null;
-                return child.Rows.Cast<DataRow>().FirstOrDefault(r => r.RowState != DataRowState.Deleted && Equals(r[key], main[key]));
+                return m_DSHlpr.ChildRows(main, m_DS.Tables[table], key).FirstOrDefault();
             };
         }
 
@@ -227,11 +225,13 @@ namespace Raldevio.Universe.Kernel.Entities
             foreach (string t in tables)
             {
                 DataTable child = m_DS.Tables[t];
-                if (!child.Columns.Contains(kc)) continue;
+                var (pc, cc) = m_DSHlpr.Link(child, kc);
+                if (pc == null) continue;
                 DataRow cr = RowsOf(row)(t);
                 bool cadd = cr == null;
-                if (cadd) { cr = child.NewRow(); cr[kc] = row[kc]; }
+                if (cadd) { cr = child.NewRow(); }
                 instance.SaveToRows(x => x == t ? cr : null);
+                if (!Equals(cr[cc], row[pc])) { bool ro = cc.ReadOnly; cc.ReadOnly = false; cr[cc] = row[pc]; cc.ReadOnly = ro; }
                 if (cadd)
                 {
                     foreach (DataColumn c in child.Columns)
@@ -287,10 +287,7 @@ namespace Raldevio.Universe.Kernel.Entities
             if (row == null) return;
             object key = row[KeyColumn];
             foreach (DataTable t in m_DSHlpr.ChildTables().ToList())
-            {
-                if (!t.Columns.Contains(KeyColumn)) continue;
-                foreach (DataRow cr in t.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted && Equals(r[KeyColumn], key)).ToList()) cr.Delete();
-            }
+                foreach (DataRow cr in m_DSHlpr.ChildRows(row, t, KeyColumn).ToList()) cr.Delete();
             if (m_Instances.TryGetValue(key, out TEntity e)) { e.IsDeleted = true; m_Instances.Remove(key); }
             row.Delete();
         }
