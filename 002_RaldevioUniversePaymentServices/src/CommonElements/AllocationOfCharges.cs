@@ -1,4 +1,3 @@
-using Raldevio.Universe.Core.Technical.ExtendedLogService;
 using Raldevio.Universe.Core.Technical.EntryPoints.Attributes;
 using Raldevio.Universe.Kernel.Entities;
 

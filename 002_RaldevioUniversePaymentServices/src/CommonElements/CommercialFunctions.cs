@@ -1,6 +1,4 @@
 using System;
-using Raldevio.Universe.Core.DbInteraction;
-using Raldevio.Universe.Core.DbInteraction.Specifications;
 using Raldevio.Universe.Core.Technical.EntryPoints.Attributes;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Core.DbInteraction.Filters;

@@ -1,7 +1,6 @@
 using System;
 using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Core.Technical.EntryPoints.Attributes;
-using Raldevio.Universe.Integration.Services.DocumentsProcessing.Attributes;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;

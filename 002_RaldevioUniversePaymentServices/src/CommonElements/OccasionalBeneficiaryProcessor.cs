@@ -2,8 +2,6 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 {
     using System.Collections.Generic;
     using System.Collections.Specialized;
-    using Raldevio.Universe.Core.Integration;
-    using Raldevio.Universe.Core.Integration.ParserManagement;
     using Raldevio.Universe.Kernel.Entities;
     using Raldevio.Universe.Payment.CommonElements;
     using Raldevio.Universe.Payment.Core.Services.CommonElements;

@@ -2,7 +2,6 @@ using System;
 using Raldevio.Universe.Kernel;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Setup.Services.Parties;
-using Raldevio.Universe.BusinessServices.StaticDataManagement;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 using Raldevio.Universe.Setup.Services.CurrencyManagement;
 using Raldevio.Universe.Setup.Services.CountryManagement;

@@ -1,8 +1,5 @@
-using Raldevio.Universe.Cash.RT.Custom.Services.Constants;
 using Raldevio.Universe.Kernel.Entities;
-using Raldevio.Universe.Kernel.Services;
 using Raldevio.Universe.Payment.Core.Services;
-using Raldevio.Universe.Payment.Internal.Services;
 
 namespace Raldevio.Universe.Payment.Services.PaymentElements
 {

@@ -1,6 +1,5 @@
 #region Using Directives
 using Raldevio.Universe.Core.DbInteraction.Filters;
-using Raldevio.Universe.Core.TaskManagment.Entities;
 using Raldevio.Universe.Kernel.Data;
 
 #endregion

@@ -1,15 +1,9 @@
 #region Using Directives
 
 using System.Data.SqlTypes;
-using Raldevio.Universe.Core.DbInteraction.FromClauses;
-using Raldevio.Universe.Core.DbInteraction.Helpers;
-using Raldevio.Universe.Core.Security;
-using Raldevio.Universe.Core.Technical.Db;
-using Raldevio.Universe.Core.Technical.Entities;
 using Raldevio.Universe.Core.Udf.Services.Entities;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Core.Services;
-using Raldevio.Universe.Payment.Core.Services.Enums;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
 using Raldevio.Universe.Setup.Services;

@@ -1,7 +1,6 @@
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Core.ComponentManagement;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
-using Raldevio.Universe.Setup.Services.GeneralClassifiers;
 using Raldevio.Universe.Setup.Services.VersionManagement;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Payment.Services;

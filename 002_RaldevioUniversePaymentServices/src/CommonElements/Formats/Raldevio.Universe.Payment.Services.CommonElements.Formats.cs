@@ -2,8 +2,6 @@ using Raldevio.Universe.Payment.Core.Services;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services;
-using Raldevio.Universe.Setup.Services.ChargeManagement;
-using Raldevio.Universe.Setup.Services.GeneralTresuryModel;
 
 namespace Raldevio.Universe.Payment.Services.CommonElements.Formats
 {

@@ -4,7 +4,6 @@ using Raldevio.Universe.Setup.Services.CashFlowModel;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Payment.Services;
 using Raldevio.Universe.Payment.Services.CommonElements.DataSets;
-using Raldevio.Universe.Setup.Services.GeneralClassifiers;
 
 namespace Raldevio.Universe.Payment.Services.CommonElements.Formats
 {

@@ -1,6 +1,5 @@
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Core.Services;
-using Raldevio.Universe.Setup.Services.Managers.Company;
 
 namespace Raldevio.Universe.Payment.Services.CommonElements.Validators
 {

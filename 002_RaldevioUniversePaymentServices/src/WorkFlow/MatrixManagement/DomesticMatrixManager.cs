@@ -2,7 +2,6 @@ using System;
 using Raldevio.Universe.Payment.Core.Services.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.MatrixManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces;
-using Raldevio.Universe.Kernel.Data.Entities;
 using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;

@@ -8,7 +8,6 @@ using Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement.DataSets;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.WorkFlow.MatrixManagement;
-using Raldevio.Universe.Kernel.Logging;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
 {

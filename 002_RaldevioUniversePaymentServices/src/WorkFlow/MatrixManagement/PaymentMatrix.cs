@@ -2,17 +2,10 @@
 
 using System;
 
-using Raldevio.Universe.Core.DbInteraction.FromClauses;
-using Raldevio.Universe.Core.DbInteraction.Helpers;
-using Raldevio.Universe.Core.Security;
-using Raldevio.Universe.Core.Technical.Db;
-using Raldevio.Universe.Core.Technical.Entities;
 using Raldevio.Universe.Core.Udf.Services.Entities;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Core.Services;
-using Raldevio.Universe.Payment.Core.Services.Enums;
 using Raldevio.Universe.Setup.Services;
-using Raldevio.Universe.Core.DbInteraction.SqlSelect;
 
 #endregion
 

@@ -1,7 +1,6 @@
 using System;
 using Raldevio.Universe.Payment.Core.Services.MatrixManagement;
 using Raldevio.Universe.Payment.Core.Services.WorkFlow.MatrixManagement;
-using Raldevio.Universe.Kernel.Logging;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
 {

@@ -1,6 +1,5 @@
 using Raldevio.Universe.Payment.Core.Services;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
-using Raldevio.Universe.Kernel.Services;
 using Raldevio.Universe.Kernel.Entities;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;
-using Raldevio.Universe.Kernel.Logging;
 using Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement.DataSets;
 using Raldevio.Universe.Setup.Services.VersionManagement;

@@ -1,6 +1,4 @@
-using Raldevio.Universe.Cash.Services.Cash;
 using Raldevio.Universe.Kernel.Entities;
-using Raldevio.Universe.Payment.Core.Services.WorkFlow;
 using Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using Raldevio.Universe.Kernel.Entities;
-using Raldevio.Universe.Kernel.Library;
 using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;

@@ -3,7 +3,6 @@ using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Payment.Services.CommonElements;
-using Raldevio.Universe.Core.Security.Modules;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement

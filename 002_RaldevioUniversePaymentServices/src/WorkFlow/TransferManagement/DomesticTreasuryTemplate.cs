@@ -1,19 +1,10 @@
 using System;
 using System.Linq;
 
-using Raldevio.Universe.Common;
-using Raldevio.Universe.Kernel.Common;
 using Raldevio.Universe.Kernel.Entities;
-using Raldevio.Universe.Security.Services.Users;
 using Raldevio.Universe.Core.Udf.Services.Entities;
-using Raldevio.Universe.Cash.Services.RouteDefinition;
 using Raldevio.Universe.Setup.Services.Accounts;
-using Raldevio.Universe.Core.Technical.Services.Common;
-using Raldevio.Universe.Core.Technical.Services.Common.Interfaces;
-using Raldevio.Universe.SetupManagement.Configuration;
-using Raldevio.Universe.SetupManagement.Common.Configuration;
 using Raldevio.Universe.Payment.Services.CommonElements;
-using Raldevio.Universe.Payment.Core.Services.Common;
 using Raldevio.Universe.Payment.Core.Services.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces;

@@ -4,9 +4,6 @@ using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Core.Udf.Services.Entities;
 using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Setup.Services.Parties;
-using Raldevio.Universe.Setup.Services.Currencies;
-using Raldevio.Universe.Setup.Services.ModelManagement;
-using Raldevio.Universe.Cash.Services.ModelManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
 

@@ -9,7 +9,6 @@ using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators;
 using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.Specifications;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
-using Raldevio.Universe.Payment.Industry.WorkFlow.TransferManagement.Validators;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Core.Services.CommonElements;

@@ -11,12 +11,6 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
     using Raldevio.Universe.Payment.Core.Services.CommonElements;
     using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
     using Raldevio.Universe.Payment.Services.CommonElements;
-    using Raldevio.Universe.Cash.WorkFlow.CashTransferManagement;
-    using Raldevio.Universe.Cash.Services.CashTransferElements;
-    using Raldevio.Universe.Market.Services.InstrumentProfile;
-    using Raldevio.Universe.Cash.Services.TransferRules.FixedRules;
-    using Raldevio.Universe.Setup.Services.EntityProfile;
-    using Raldevio.Universe.Cash.Core.WorkFlow.CashTransferManagement;
     using Raldevio.Universe.Setup.Services.CashFlowModel;
 
 

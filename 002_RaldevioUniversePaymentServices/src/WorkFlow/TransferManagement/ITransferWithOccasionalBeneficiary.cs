@@ -1,7 +1,6 @@
 using System;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;
-using Raldevio.Universe.Setup.Services.Constants.THP;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
 {

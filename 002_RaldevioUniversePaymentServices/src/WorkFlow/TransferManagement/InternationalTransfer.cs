@@ -1,7 +1,5 @@
 using System;
 using System.Data.SqlTypes;
-using Om.Cash.Services;
-using Raldevio.Universe.Core.Technical;
 using Raldevio.Universe.Core.Udf.Services.Entities;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;

@@ -1,4 +1,3 @@
-using Raldevio.Universe.Kernel.Data.Xml;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement

@@ -1,5 +1,4 @@
 using Raldevio.Universe.Kernel.Entities;
-using Raldevio.Universe.Kernel.Entities.Attr;
 using Raldevio.Universe.Kernel.Data;
 using System.Data;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;

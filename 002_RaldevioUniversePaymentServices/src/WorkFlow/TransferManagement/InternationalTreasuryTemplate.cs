@@ -4,8 +4,6 @@ using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Kernel.Data;
 
 using Raldevio.Universe.Payment.Core.Services.CommonElements;
-using Raldevio.Universe.Payment.Core.Services.Currencies;
-using Raldevio.Universe.Payment.Core.Services.Parties;
 
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces;

@@ -1,4 +1,3 @@
-using Raldevio.Universe.Kernel.Data.Xml;
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
 {
 	/// <summary>

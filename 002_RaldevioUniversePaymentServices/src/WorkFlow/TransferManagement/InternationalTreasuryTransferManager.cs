@@ -2,11 +2,7 @@ using System;
 using System.Data;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Kernel.Data;
-using Raldevio.Universe.Kernel.Transactions;
-using Raldevio.Universe.Kernel.Data.DataSetOptions;
-using Raldevio.Universe.Kernel.Technical;
 
-using Raldevio.Universe.Payment;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Setup.Services.CashFlowModel;

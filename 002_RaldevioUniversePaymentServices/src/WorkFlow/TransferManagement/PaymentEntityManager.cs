@@ -1,21 +1,14 @@
 using System;
 using System.Data;
 using System.Linq;
-using Raldevio.Universe.Core.DbInteraction.Modules;
-using Raldevio.Universe.Core.Security.Modules;
 using Raldevio.Universe.Payment.Core.Services.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Kernel.Data;
-using Raldevio.Universe.Kernel.Diagnostics;
 using Raldevio.Universe.Kernel.Entities;
-using Raldevio.Universe.Kernel.Threading;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces;
-using Raldevio.Universe.Core.Integration.Modules;
-using Raldevio.Universe.Kernel.SessionMngt;
 using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
-using Raldevio.Universe.Setup.Services.GeneralManagement;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 

@@ -1,5 +1,4 @@
 using Raldevio.Universe.Core.DbInteraction.Filters;
-using Raldevio.Universe.Core.DbInteraction.Libs.Parsers;
 using Raldevio.Universe.Payment.Core.Services;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 

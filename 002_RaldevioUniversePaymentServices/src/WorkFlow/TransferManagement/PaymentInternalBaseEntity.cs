@@ -1,15 +1,9 @@
 using System;
 
-using Raldevio.Universe.Cash.Services.CashBatchManagement;
-using Raldevio.Universe.Cash.Internal.Caption;
 using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Core.Security.SecurityManagement;
-using Raldevio.Universe.Core.Setup.Services.Caption.Interfaces;
-using Raldevio.Universe.Core.Technical;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;
-using Raldevio.Universe.Kernel.Localization;
-using Raldevio.Universe.Market.Services.Order;
 using Raldevio.Universe.Payment.Core.Services;
 using Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
@@ -18,17 +12,9 @@ using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Setup.Services;
 using Raldevio.Universe.Setup.Services.Accounts;
 using Raldevio.Universe.Setup.Services.AccountsID;
-using Raldevio.Universe.Setup.Services.Currencies;
-using Raldevio.Universe.Setup.Services.Exchanges;
-using Raldevio.Universe.Setup.Services.Localizations;
 using Raldevio.Universe.Setup.Services.Parties;
-using Raldevio.Universe.Setup.Services.TreasuryManagement;
-using Raldevio.Universe.Core.Integration;
-using Raldevio.Universe.Cash.Services.UniversePlusAdapter.Wrappers;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
-using Raldevio.Universe.Core.TaskManagment;
-using Raldevio.Universe.TaskTypes.Payment.ForeignExchange.Services.WorkFlow;
 using IFormatProvider = System.IFormatProvider;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement

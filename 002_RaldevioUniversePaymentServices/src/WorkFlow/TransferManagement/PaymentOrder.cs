@@ -1,12 +1,7 @@
 using System;
 using System.Collections.Generic;
-using Raldevio.Universe.Data.Delegates;
-using Raldevio.Universe.Data.Attributes;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Kernel.Data;
-using Raldevio.Universe.Kernel.Data.DataSetOptions;
-using Raldevio.Universe.Kernel.Transactions;
-using Raldevio.Universe.Kernel.Technical;
 using Raldevio.Universe.Payment.Core.Services.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
@@ -16,7 +11,6 @@ using Raldevio.Universe.Payment.Core.Services.TransferManagement.Specifications;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.Services.CommonElements;
-using Raldevio.Universe.Payment;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 

@@ -9,12 +9,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
     using Kernel.Entities;
     using Setup.Services.AccountsID;
     using Setup.Services.CashFlowModel;
-    using Setup.Services.PaymentManagement;
     using WorkFlow.TransferManagement.Interfaces;
     using WorkFlow.TransferManagement.Validators;
-    using Raldevio.Universe.Cash.Internal.CashLedgerManagement;
-    using Raldevio.Universe.Cash.Internal.CashTransactionsManagement;
-    using Raldevio.Universe.Cash.Services.CashTransactionsManagement;
     using Raldevio.Universe.Core.DbInteraction.Filters;
     using Raldevio.Universe.Core.Security.SecurityManagement;
     using Raldevio.Universe.Core.Udf.Services.Entities;

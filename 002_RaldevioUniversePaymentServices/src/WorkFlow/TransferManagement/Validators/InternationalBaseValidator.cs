@@ -5,7 +5,6 @@ using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
-using Raldevio.Universe.Setup.Services.CalendarManagement;
 using Raldevio.Universe.Setup.Services.CurrencyManagement;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators

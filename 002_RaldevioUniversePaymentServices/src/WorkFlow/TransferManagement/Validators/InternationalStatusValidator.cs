@@ -1,6 +1,5 @@
 using Raldevio.Universe.Payment.Core.Services.Extentions;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
-using Raldevio.Universe.Payment.Core.Services.Exe.ExeInterfaces;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 

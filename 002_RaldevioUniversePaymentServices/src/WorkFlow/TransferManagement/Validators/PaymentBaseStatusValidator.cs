@@ -2,8 +2,6 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 {
 	using System;
 	using Raldevio.Universe.Kernel.Entities;
-	using Raldevio.Universe.Kernel.Entities.Models;
-	using Raldevio.Universe.Kernel.Logging;
 	using Raldevio.Universe.Payment.Core.Services;
 	using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;
 	using Raldevio.Universe.Payment.Core.Services.TransferManagement;

@@ -11,8 +11,6 @@ using Raldevio.Universe.Setup.Services.CashFlowModel;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
-using Raldevio.Universe.Setup.Services.ChargeManagement;
-using Raldevio.Universe.Setup.Services.GeneralTresuryModel;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators
 {

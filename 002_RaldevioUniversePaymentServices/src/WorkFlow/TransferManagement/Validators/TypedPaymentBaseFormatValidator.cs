@@ -3,7 +3,6 @@ using System.Linq;
 using Raldevio.Universe.Market.Services.CurrencyManagement;
 using Raldevio.Universe.Payment.Core.Services.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces;
-using Raldevio.Universe.Payment.Core.Services.CommonElements.Specifications;
 using Raldevio.Universe.Payment.Core.Services.Extentions;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;

@@ -2,19 +2,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifi
 {
     using System;
     using System.Text;
-    using Raldevio.Universe.Core.Common.Exceptions;
-    using Raldevio.Universe.Core.Common.Utilities.Xml;
-    using Raldevio.Universe.Core.DbInteraction;
-    using Raldevio.Universe.Core.Integration;
-    using Raldevio.Universe.Core.Integration.OutsiderCommon;
-    using Raldevio.Universe.Core.Integration.OutsiderCommon.Security;
     using Raldevio.Universe.Core.Security.SecurityManagement;
-    using Raldevio.Universe.Core.TaskManagment.Logging;
-    using Raldevio.Universe.Core.TaskManagment.Logging.Model;
     using Raldevio.Universe.Kernel.Data;
-    using Raldevio.Universe.Kernel.Entities.Exchange.Data;
-    using Raldevio.Universe.Kernel.Infrastructure.Exchange.Formatter;
-    using Raldevio.Universe.Kernel.Infrastructure.Exchange.Formatter.Adapters;
     using Raldevio.Universe.Payment.Core.Services.CommonElements;
     using Raldevio.Universe.Payment.Core.Services.TransferManagement;
     using Raldevio.Universe.Payment.Core.Services.TransferManagement.Specifications;

@@ -1,6 +1,5 @@
 using System;
 using Raldevio.Universe.Payment.CommonElements;
-using Raldevio.Universe.Payment;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import
 {

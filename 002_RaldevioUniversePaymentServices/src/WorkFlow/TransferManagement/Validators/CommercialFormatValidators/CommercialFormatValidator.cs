@@ -1,8 +1,6 @@
 using System;
-using Raldevio.Universe.Market.Services.CommercialInfoManagement;
 using Raldevio.Universe.Payment.Core.Services.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.CommonElements.Interfaces;
-using Raldevio.Universe.Payment.Core.Services.CommonElements.Specifications;
 using Raldevio.Universe.Payment.Core.Services.Extentions;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;

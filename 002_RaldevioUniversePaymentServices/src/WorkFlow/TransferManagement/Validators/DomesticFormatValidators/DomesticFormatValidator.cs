@@ -1,6 +1,5 @@
 using System;
 
-using Raldevio.Universe.Payment.Core.CommonElements.Objects;
 using Raldevio.Universe.Payment.Core.Services.Extentions;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;

@@ -8,7 +8,6 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
     using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
     using Raldevio.Universe.Setup.Services.AccountsID;
     using Raldevio.Universe.Setup.Services.CountryManagement;
-    using Raldevio.Universe.Setup.Services.ModulePreferenceManagement;
 
     /// <summary>
     /// Validator for the AEB34_12 domestic format: allowed codes come from the AEB34_12 enums, and

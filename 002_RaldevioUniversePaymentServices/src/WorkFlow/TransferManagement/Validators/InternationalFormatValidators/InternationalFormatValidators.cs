@@ -1,7 +1,5 @@
 using System;
-using Raldevio.Universe.Payment.Core.Services.CommonElements.Validations;
 using Raldevio.Universe.Payment.Core.Services.Extentions;
-using Raldevio.Universe.Payment.Core.Services.Internal;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;

@@ -1,7 +1,6 @@
 using System;
 
 using Raldevio.Universe.Core.DbInteraction.Filters;
-using Raldevio.Universe.Core.DbInteraction.DAP;
 using Raldevio.Universe.Kernel.Entities;
 using ManagerAPIAttribute = Raldevio.Universe.Kernel.Data.ManagerAPIAttribute;
 using RecordNotFoundException = Raldevio.Universe.Kernel.Data.RecordNotFoundException;

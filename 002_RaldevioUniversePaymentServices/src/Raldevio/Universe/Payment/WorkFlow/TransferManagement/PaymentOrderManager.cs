@@ -1,7 +1,4 @@
-using Raldevio.Universe.Data;
 using Raldevio.Universe.Kernel.Entities;
-using Raldevio.Universe.Kernel.Data.DataSetOptions;
-using Raldevio.Universe.Kernel.Transactions;
 using Raldevio.Universe.Kernel.Data;
 
 using Raldevio.Universe.Setup.Services.CashFlowModel;

@@ -2,19 +2,10 @@ using System;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Core.DbInteraction.Filters;
-using Raldevio.Universe.Core.TaskManagment;
 using Raldevio.Universe.Payment.Services.CommonElements.DataSets;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
-using Raldevio.Universe.Market.Services;
-using Raldevio.Universe.Cash.Services;
-using Raldevio.Universe.Payment.Core.Services.Utility;
-using Raldevio.Universe.Core.Technical;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
-using Raldevio.Universe.Setup.Services.GeneralClassifiers;
-using Raldevio.Universe.Payment.Core.Services.BankTransfer;
-using Raldevio.Universe.Payment.Core.Services.BankTransfer.Validation;
-using Raldevio.Universe.Payment.Cash.Services.BankTransfer.Decoder;
 
 namespace Raldevio.Universe.Payment.WorkFlow.TransferManagement
 {
