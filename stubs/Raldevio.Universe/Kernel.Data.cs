@@ -256,7 +256,8 @@ namespace Raldevio.Universe.Kernel.Data
             var ps = new List<KeyValuePair<string, object>>();
             if (r.RowState == DataRowState.Added)
             {
-                bool generate = key != null && t.Columns[key].DataType != typeof(string) && IsUnsetKey(r[key]);
+                // a key the DataSet numbers itself, or one not yet set, is numbered by the database
+                bool generate = key != null && t.Columns[key].DataType != typeof(string) && (t.Columns[key].AutoIncrement || IsUnsetKey(r[key]));
                 var ins = cols.Where(c => !(generate && c.ColumnName == key)).ToList();
                 for (int i = 0; i < ins.Count; i++) ps.Add(new KeyValuePair<string, object>("@p" + i, r[ins[i]]));
                 Database.Instance.ExecuteNonQuery("INSERT INTO " + t.TableName + " (" + string.Join(",", ins.Select(c => "`" + c.ColumnName + "`")) + ") VALUES (" + string.Join(",", ps.Select(p => p.Key)) + ")", ps);

@@ -140,16 +140,18 @@ namespace Raldevio.Universe.Kernel.Entities
             return e;
         }
 
-        public TEntity GetInstance(TKey key) => GetInstance(key, false);
+        public TEntity GetInstance(TKey key) => GetInstance(key, true);
 
         object IEntityLookup.FindInstance(object key) => key == null ? null : GetInstance((TKey)Convert.ChangeType(key, typeof(TKey)), false);
 
-        /// <summary>The entity of a key: loaded already, or read from the database.</summary>
-        public virtual TEntity GetInstance(TKey key, bool throwIfNotFound)
+        /// <summary>The entity of a key among the loaded rows, else (when asked) read from the database;
+        /// null when there is none.</summary>
+        public virtual TEntity GetInstance(TKey key, bool loadIfNotLoaded)
         {
             EnsureCreated();
+            if (key == null || (key is string ks && ks.Length == 0)) return null;
             DataRow row = FindRow(key);
-            if (row == null)
+            if (row == null && loadIfNotLoaded)
             {
                 var f = new TFilter();
                 var ps = new List<KeyValuePair<string, object>>();
@@ -157,12 +159,7 @@ namespace Raldevio.Universe.Kernel.Entities
                 m_DSHlpr.Fill(new CompareExpression(kf, "=", key).ToSql(ps), ps, null, KeyColumn);
                 row = FindRow(key);
             }
-            if (row == null)
-            {
-                if (throwIfNotFound) throw new EntityNotFoundException(typeof(TEntity).Name + " " + key + " not found");
-                return null;
-            }
-            return EntityOf(row);
+            return row == null ? null : EntityOf(row);
         }
 
         /// <summary>An accessor over the loaded rows that meet the filter.</summary>
