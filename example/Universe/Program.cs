@@ -12,7 +12,11 @@ using System.Text;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.CommonElements;
+using Raldevio.Universe.Payment.Core.Services.CommonElements;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
+using Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces;
+using Raldevio.Universe.Payment.Core.Services.WorkFlow.ImportExportManagement;
+using Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Payment.Services.WorkFlow;
 using Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement;
@@ -81,7 +85,7 @@ namespace Universe
                     }
                 case "from-netting":
                     {
-                        var source = new Raldevio.Universe.Cash.Services.CashTransactionsManagement.NettingTransaction();
+                        var source = new NettingTransaction();
                         Assign(source, a);
                         bool ok = new TransferCreationService().CreatePaiementFromNettingTransaction(source);
                         Console.WriteLine("Created=" + ok);
@@ -90,17 +94,17 @@ namespace Universe
                     }
                 case "import-beneficiary":
                     {
-                        var structure = new Raldevio.Universe.Core.Integration.IntegrationStructure();
-                        foreach (var kv in Pairs(a.Skip(3))) structure.SetFieldValue(kv.Key, kv.Value);
-                        var processor = new Raldevio.Universe.Core.Integration.BaseBaseImportProcessor();
+                        var structure = new IntegrationStructure();
+                        foreach (var kv in Pairs(a.Skip(3))) structure[kv.Key] = kv.Value;
+                        var processor = new BaseBaseImportProcessor { ImportMode = ImportMode.Create };
                         var properties = new OccasionalBeneficiaryTHPyProperties { TransactionNumber = a[0], TransactionSiteNumber = short.Parse(a[1]), TransactionType = Category(a[2]) };
-                        var manager = new Raldevio.Universe.Payment.Core.Services.CommonElements.BeneficiaryOccasionalThirdPartyManager();
+                        var manager = new BeneficiaryOccasionalThirdPartyManager();
                         var beneficiaryProcessor = new OccasionalBeneficiaryProcessor(processor, structure, properties, manager);
-                        bool ok = beneficiaryProcessor.PerformProcess(Raldevio.Universe.Payment.Core.Services.WorkFlow.ImportExportManagement.ImportMode.Create);
+                        bool ok = beneficiaryProcessor.PerformProcess(ImportMode.Create);
                         beneficiaryProcessor.StoreRejects();
                         if (ok) manager.SaveAllChangesToDB(); else beneficiaryProcessor.RejectAllChanges();
                         Console.WriteLine("Imported=" + ok);
-                        foreach (var reject in processor.Rejects) Console.WriteLine("Reject " + reject);
+                        foreach (var reject in processor.Rejects) Console.WriteLine("Reject " + reject.Key + " " + reject.Value);
                         Print(beneficiaryProcessor.OccasionalBeneficiary);
                         return ok;
                     }
@@ -262,7 +266,7 @@ namespace Universe
                     {
                         transfer = Load(m, a[0]);
                         var warnings = new StringBuilder();
-                        bool ok = ((dynamic)transfer).IsSatisfiedBy(warnings);
+                        bool ok = (bool)transfer.GetType().GetMethod("IsSatisfiedBy", new[] { typeof(StringBuilder) }).Invoke(transfer, new object[] { warnings });
                         Console.WriteLine("Satisfied=" + ok);
                         Console.Write(warnings);
                         return ok;
@@ -325,29 +329,55 @@ namespace Universe
             return System.Convert.ChangeType(s, t, CultureInfo.InvariantCulture);
         }
 
-        /// <summary>Prints the values of an object's public properties of plain types (and their lines); of an
-        /// entity, only the properties bound to its table columns.</summary>
+        /// <summary>Prints the values of an object's properties of plain types, one level into the values that
+        /// hold several (lines, addresses, profile info); of an entity, only the properties bound to its columns.</summary>
         static void Print(object o)
         {
-            if (o == null) { Console.WriteLine("(none)"); return; }
-            Console.WriteLine("[" + o.GetType().Name + "]");
-            var props = o.GetType().GetProperties(BindingFlags.Instance | BindingFlags.Public).Where(x => x.GetIndexParameters().Length == 0).OrderBy(x => x.Name).ToList();
-            if (props.Any(Bound)) props = props.Where(Bound).ToList();
+            Console.WriteLine(o == null ? "(none)" : "[" + o.GetType().Name + "]");
+            if (o != null) PrintValues(o, "  ", true);
+        }
+
+        static void PrintValues(object o, string prefix, bool top)
+        {
+            var props = o.GetType().GetProperties(BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic)
+                .Where(x => x.GetIndexParameters().Length == 0 && x.GetMethod != null).OrderBy(x => x.Name).ToList();
+            props = props.Any(Bound) ? props.Where(Bound).ToList() : props.Where(x => x.GetMethod.IsPublic).ToList();
             foreach (PropertyInfo p in props)
             {
-                Type t = Nullable.GetUnderlyingType(p.PropertyType) ?? p.PropertyType;
-                bool lines = t.Name.StartsWith("StringLines");
-                if (!(t.IsPrimitive || t.IsEnum || t == typeof(string) || t == typeof(decimal) || t == typeof(DateTime) || lines)) continue;
                 object v;
                 try { v = p.GetValue(o); } catch (Exception) { continue; }
-                if (lines && v != null)
-                    v = string.Join("|", v.GetType().GetProperties().OrderBy(x => x.Name).Select(x => x.GetValue(v)));
-                Console.WriteLine("  " + p.Name + "=" + (v is IFormattable f ? f.ToString(null, CultureInfo.InvariantCulture) : v));
+                Type t = Nullable.GetUnderlyingType(p.PropertyType) ?? p.PropertyType;
+                if (t.IsPrimitive || t.IsEnum || t == typeof(string) || t == typeof(decimal) || t == typeof(DateTime))
+                    Console.WriteLine(prefix + p.Name + "=" + (v is IFormattable f ? f.ToString(null, CultureInfo.InvariantCulture) : v));
+                else if (top && v != null && !(v is System.Collections.IEnumerable))
+                    PrintValues(v, prefix + p.Name + ".", false);
             }
         }
 
         static bool Bound(PropertyInfo p) => Attribute.IsDefined(p, typeof(TableBindingAttribute), true);
 
         #endregion
+    }
+
+    /// <summary>A netting transaction as the platform's netting module hands it in to be posted as a transfer.</summary>
+    public class NettingTransaction : IPaymentTrnNettingExternalPostSource
+    {
+        public string TransactionCode { get; set; }
+        public string TransactionNumber { get; set; }
+        public string PostedTransactionCode { get; set; }
+        public string Reference { get; set; }
+        public DateTime TransactionDate { get; set; }
+        public string DebitAccountCode { get; set; }
+        public string CreditAccountCode { get; set; }
+        public string CurrencyCode { get; set; }
+        public string Description { get; set; }
+        public decimal TransactionAmount { get; set; }
+        public decimal Rate { get; set; }
+        public string Source { get; set; }
+        public int DebitAccountId { get; set; }
+        public int CreditAccountId { get; set; }
+        public string Applicant { get; set; }
+        public string THPPayeeCode { get; set; }
+        public string THPAccountCurrency { get; set; }
     }
 }
