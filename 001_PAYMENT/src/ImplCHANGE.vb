@@ -1963,7 +1963,7 @@ Public Class ImplCHANGE
                 strSqlVirsNew.Append(" VIR.VIR_TYPE = ")
                 strSqlVirsNew.Append(p_strVirType)
 
-                strSqlVirsNew.Append("and (VIR.STATUS <2 or VIR.STATUS = 3 or VIR.STATUS = 5 or VIR.STATUS = 7) and VIR.VPNAME='")
+                strSqlVirsNew.Append(" and (VIR.STATUS <2 or VIR.STATUS = 3 or VIR.STATUS = 5 or VIR.STATUS = 7) and VIR.VPNAME='")
                 strSqlVirsNew.Append(Entity_Name)
                 strSqlVirsNew.Append("'")
                 strSqlVirsNew.Append(strFilter)
