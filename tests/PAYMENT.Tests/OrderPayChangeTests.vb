@@ -222,7 +222,11 @@ Public Class OrderPayChangeTests
         Dim id As String = NewOrder(NewHost().ORDERPAY(), "EUR", idCat)
         Dim change As Object = NewHost().CHANGE()
         Dim crit As Object = Values("IDBATCH", "", "CURRENTPAGE", "1", "PAGESIZE", "10", "WHERE", " where CAT_TRANS_PAY.IDCAT=VIR.IDCAT and CPTE.COMPTE=VIR.ACCT_FROM")
-        Assert.Contains("<lstmdf i=""7""><row><idtrsvir>" & id & "</idtrsvir>", change.ListPayToBeMdf("7", crit))
+        Dim lst As String = change.ListPayToBeMdf("7", crit)
+        Assert.Contains("<lstmdf i=""7""><row><idtrsvir>" & id & "</idtrsvir>", lst)
+        ' The request handed back for a selection of every row finds the same orders.
+        Dim rq As String = lst.Substring(lst.IndexOf("<nb_ref_rq><![CDATA[") + 20).Split("]"c)(0)
+        Assert.Equal(id, Sql(Text.Encoding.UTF8.GetString(Convert.FromBase64String(rq))))
         crit.Item("WHERE") = "SELECT IDTRSVIR FROM ORDERPAYDATA"
         Assert.Contains("<lstval i=""7""><row><idtrsvir>" & id & "</idtrsvir>", change.ListPayToBeVal("7", crit))
 
