@@ -1,0 +1,345 @@
+// Part 002's jobs, each through the part's own classes as the platform (example/Universe) calls them, on the
+// `universe` database of the project's MariaDB (env MARIADB_PORT, default 3307). Reference rows are made once
+// through the setup managers; every transfer a test needs is made by the test through the part's managers.
+using System;
+using System.Data;
+using System.Linq;
+using System.Text;
+using Raldevio.Universe.Core.DbInteraction.Filters;
+using Raldevio.Universe.Kernel.Data;
+using Raldevio.Universe.Kernel.Entities;
+using Raldevio.Universe.Payment.CommonElements;
+using Raldevio.Universe.Payment.Core.Services.TransferManagement;
+using Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement;
+using Raldevio.Universe.Payment.Services.CommonElements;
+using Raldevio.Universe.Payment.Services.PaymentElements;
+using Raldevio.Universe.Payment.Services.WorkFlow;
+using Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement;
+using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;
+using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
+using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
+using Raldevio.Universe.Setup.Services.Accounts;
+using Raldevio.Universe.Setup.Services.CashFlowModel;
+using Raldevio.Universe.Setup.Services.CompanyManagement;
+using Raldevio.Universe.Setup.Services.CurrencyManagement;
+using Raldevio.Universe.Setup.Services.CountryManagement;
+using Raldevio.Universe.Setup.Services.Parties;
+using Xunit;
+
+namespace Universe.Tests
+{
+    public class UniverseJobsTests
+    {
+        /// <summary>Marks what one run makes, so runs against the same database do not meet.</summary>
+        static readonly string Run = (DateTime.UtcNow.Ticks / 10000000 % 1048576).ToString("X5");
+        static int s_Number;
+
+        static UniverseJobsTests()
+        {
+            Database.ConnectionString = "Server=127.0.0.1;Port=" + (Environment.GetEnvironmentVariable("MARIADB_PORT") ?? "3307")
+                + ";User ID=pay;Password=pay;Database=universe";
+            Ensure(CurrencyManager.Instance, "EUR", c => { c.Code = "EUR"; c.DecimalPlaces = 2; });
+            Ensure(CountryManager.Instance, "FR", c => { c.Code = "FR"; c.CurrencyCode = "EUR"; c.IsSEPA = true; });
+            Ensure(CompanyManager.Instance, "C16", c => { c.Code = "C16"; c.Description = "Company 16"; });
+            Ensure(BranchManager.Instance, "B16", b => { b.Code = "B16"; b.BicCode = "BANKFRPP"; });
+            Ensure(ThirdPartyManager.Instance, "T16", t => { t.Code = "T16"; t.Description = "Supplier 16"; });
+            foreach (string acc in new[] { "A16", "A16B" })
+                Ensure(BankAccountManager.Instance, acc, a => { a.Code = acc; a.CompanyCode = "C16"; a.BranchCode = "B16"; a.CurrencyCode = "EUR"; a.CountryCode = "FR"; });
+            foreach (var kv in Codes)
+                Ensure(TransactionCodeManager.Instance, kv.Item1, t => { t.Code = kv.Item1; t.Description = kv.Item2.ToString(); t.TransactionType = kv.Item2; });
+        }
+
+        static readonly (string, TransactionCategories)[] Codes =
+        {
+            ("D16", TransactionCategories.Domestic), ("I16", TransactionCategories.International), ("M16", TransactionCategories.Commercial),
+            ("Y16", TransactionCategories.DomesticTreasury), ("Z16", TransactionCategories.InternationalTreasury), ("O16", TransactionCategories.PaymentsOrder),
+        };
+
+        static void Ensure<TE, TF>(BaseEntityManagerWithDefAccessor<TE, DataSet, string, TF> m, string code, Action<TE> fill)
+            where TE : BaseBaseEntity, new() where TF : BaseFilter, new()
+        {
+            if (m.GetInstance(code) != null) return;
+            TE e = m.GetNewInstance();
+            fill(e);
+            m.SaveInstanceChangesToDataSet(e);
+            m.SaveAllChangesToDB();
+        }
+
+        static TE Save<TE, TD, TF, TA>(PaymentEntityManager<TE, TD, TF, TA> m, TE transfer)
+            where TF : PaymentFilter, new() where TD : DataSet, new() where TE : BaseBaseEntityUdf, IBaseTransferEntity, new()
+            where TA : BaseEntityManagerReadOnly<TE, TD, int, TF, TA>.Accessor, new()
+        {
+            m.SaveInstanceChangesToDataSet(transfer);
+            m.SaveAllChangesToDB();
+            return transfer;
+        }
+
+        static TE Load<TE, TD, TF, TA>(PaymentEntityManager<TE, TD, TF, TA> m, int id)
+            where TF : PaymentFilter, new() where TD : DataSet, new() where TE : BaseBaseEntityUdf, IBaseTransferEntity, new()
+            where TA : BaseEntityManagerReadOnly<TE, TD, int, TF, TA>.Accessor, new()
+        {
+            var f = new TF();
+            f.AddExpression(f.KeyFilter == id);
+            m.Load(f);
+            return m.GetInstance(id);
+        }
+
+        /// <summary>A new transfer of the code's category with the values every kind has.</summary>
+        static TE New<TE, TD, TF, TA>(PaymentEntityManager<TE, TD, TF, TA> m, string code, string reference, decimal amount)
+            where TF : PaymentFilter, new() where TD : DataSet, new() where TE : BaseBaseEntityUdf, IBaseTransferEntity, new()
+            where TA : BaseEntityManagerReadOnly<TE, TD, int, TF, TA>.Accessor, new()
+        {
+            TE e = m.GetNewInstance();
+            var t = (IPaymentBaseEntity)e;
+            t.TransactionCode = code;
+            t.TransactionNumber = code + Run + (++s_Number).ToString("00");
+            t.Reference = reference;
+            t.CompanyCode = "C16";
+            t.DebitAccount = "A16";
+            t.DebitAccountID = 1;
+            t.CurrencyCode = "EUR";
+            t.Amount = amount;
+            t.TransactionDate = t.ValueDate = new DateTime(2026, 12, 1);
+            if (e is ITypedPaymentBaseEntity typed) { typed.IssuingBranch = "B16"; typed.ApplicantCode = "C16"; }
+            if (e is IPOInternalBaseEntity i) { i.CmpPayeeCode = "C16"; i.CmpPayeeAccount = "A16B"; }
+            if (e is IPaymentExternalBaseEntity x) { x.THPPayeeCode = "T16"; x.THPPayeeCurrencyCode = "EUR"; }
+            return e;
+        }
+
+        static int Count(string sql, object key) =>
+            Convert.ToInt32(Database.Instance.ExecuteScalar(sql, new[] { new System.Collections.Generic.KeyValuePair<string, object>("@k", key) }));
+
+        // Job 1: create, load, save and delete a transfer of each kind, through a manager of that kind.
+        [Theory]
+        [InlineData("domestic"), InlineData("international"), InlineData("commercial"), InlineData("domestic-treasury"), InlineData("international-treasury"), InlineData("order")]
+        public void TransferOfEachKind_IsCreatedLoadedSavedAndDeleted(string kind)
+        {
+            switch (kind)
+            {
+                case "domestic": Crud(() => new DomesticTransferManager(), "D16", "DOMESTIC_TRANSFER"); break;
+                case "international": Crud(() => new InternationalTransferManager(), "I16", "INTERNAT_TRANSFER"); break;
+                case "commercial": Crud(() => new CommercialTransferManager(), "M16", "COMMERC_TRANSFER"); break;
+                case "domestic-treasury": Crud(() => new DomesticTreasuryTransferManager(), "Y16", "CASH_TRANSFER"); break;
+                case "international-treasury": Crud(() => new InternationalTreasuryTransferManager(), "Z16", "INTRAGRP_TRANSFER"); break;
+                default: Crud(() => new PaymentOrderManager(), "O16", null); break;
+            }
+        }
+
+        static void Crud<TE, TD, TF, TA>(Func<PaymentEntityManager<TE, TD, TF, TA>> manager, string code, string childTable)
+            where TF : PaymentFilter, new() where TD : DataSet, new() where TE : BaseBaseEntityUdf, IBaseTransferEntity, new()
+            where TA : BaseEntityManagerReadOnly<TE, TD, int, TF, TA>.Accessor, new()
+        {
+            var m = manager();
+            var saved = (IPaymentBaseEntity)Save(m, New(m, code, "CRUD" + Run, 125.5m));
+            int id = saved.PaymentID;
+            Assert.True(id > 0);
+            if (childTable != null) Assert.Equal(1, Count("SELECT COUNT(*) FROM " + childTable + " WHERE PAYMENT_CODE = @k", saved.TransactionNumber));
+
+            var m2 = manager();
+            var loaded = (IPaymentBaseEntity)Load(m2, id);
+            Assert.Equal(new object[] { "CRUD" + Run, 125.5m, "EUR", code }, new object[] { loaded.Reference, loaded.Amount, loaded.CurrencyCode, loaded.TransactionCode });
+            loaded.Amount = 99m;
+            Save(m2, (TE)loaded);
+            Assert.Equal(99m, ((IPaymentBaseEntity)Load(manager(), id)).Amount);
+
+            var m3 = manager();
+            Load(m3, id);
+            m3.DeleteInstance(id);
+            m3.SaveAllChangesToDB();
+            Assert.Null(Load(manager(), id));
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM PAYMENT WHERE PAYMENT_ID = @k", id));
+        }
+
+        // Job 1 (commercial): the invoices of a commercial transfer, receipts counted against payments.
+        [Fact]
+        public void CommercialTransfer_TotalsItsInvoices()
+        {
+            var m = new CommercialTransferManager();
+            var transfer = Save(m, New(m, "M16", "INV" + Run, 70m));
+            var invoices = new CommecialInvoicesManager();
+            invoices.Load(new CommecialInvoicesFilter());
+            foreach (var (direction, amount) in new[] { (InvoiceDirection.Disbursement, 100m), (InvoiceDirection.Receipts, 30m) })
+            {
+                var invoice = invoices.GetNewInstance();
+                invoice.TransactionNumber = transfer.TransactionNumber;
+                invoice.SiteNumber = transfer.SiteNumber;
+                invoice.Type = "INV";
+                invoice.Direction = direction;
+                invoice.PaymentAmount = invoice.InvoiceAmount = amount;
+                invoices.SaveInstanceChangesToDataSet(invoice);
+            }
+            invoices.SaveAllChangesToDB();
+            Assert.Equal(70m, Load(new CommercialTransferManager(), transfer.PaymentID).GetInvoicesTotal());
+        }
+
+        // Job 2: a transfer found by its reference, from the database; an unknown reference finds nothing.
+        [Fact]
+        public void GetEntityByReference_FindsTheSavedTransfer()
+        {
+            var m = new DomesticTransferManager();
+            int id = Save(m, New(m, "D16", "FIND" + Run, 10m)).PaymentID;
+            IBasePaymentEntityManager fresh = new DomesticTransferManager();
+            BaseEntity found;
+            Assert.Equal(1, fresh.GetEntityByReference("FIND" + Run, out found));
+            Assert.Equal(id, ((DomesticTransfer)found).PaymentID);
+            Assert.Equal(0, fresh.GetEntityByReference("NONE" + Run, out found));
+            Assert.Null(found);
+        }
+
+        // Job 4: a transfer's validator runs the general, status and format rules; the AFB160 format
+        // allows a reference of 12 characters.
+        [Fact]
+        public void Validator_AcceptsAValidTransferAndRejectsOneBreakingItsFormat()
+        {
+            var m = new DomesticTransferManager();
+            var valid = New(m, "D16", "VAL" + Run, 10m);
+            var tooLong = New(m, "D16", "REFERENCE-OF-20CHARS", 10m);
+            foreach (var t in new[] { valid, tooLong })
+            {
+                t.Status = TransferStatus.Inserted;
+                t.MethodOfPayment = DomesticMethodOfPayment.Standard;
+                t.ProfileInfo.FormatType = (int)DomTransFormat.AFB160;
+            }
+            Assert.Equal(EntityValidationStatus.OK, valid.IsValid());
+            Assert.True(valid.IsFormatValid());
+            Assert.NotEqual(EntityValidationStatus.OK, tooLong.IsValid());
+            Assert.False(tooLong.IsFormatValid());
+            Assert.Contains("Reference", tooLong.Warnings);
+        }
+
+        // Job 5: an imported transfer checked against the reference data; an unknown code is named.
+        [Fact]
+        public void Specification_ChecksTheCodesOfAnImportedTransfer()
+        {
+            var m = new DomesticTransferManager();
+            var transfer = New(m, "D16", "SPEC" + Run, 10m);
+            var warnings = new StringBuilder();
+            Assert.True(transfer.IsSatisfiedBy(warnings), warnings.ToString());
+            transfer.CurrencyCode = "XQX";
+            Assert.False(transfer.IsSatisfiedBy(warnings = new StringBuilder()));
+            Assert.Contains("XQX", warnings.ToString());
+        }
+
+        // Job 6: import options of a transaction code (exact code and type first, then the type alone);
+        // an archived occasional third party by its transaction.
+        [Fact]
+        public void ImportOptions_AndArchivedThirdParty_AreFound()
+        {
+            var options = ImportOptionsManager.Instance;
+            options.Load();
+            var option = options.GetNewInstance();
+            option.TransactionCode = "D16";
+            option.TransactionType = (int)TransactionCategories.Domestic;
+            option.LevelFlag = ImportLevelFlag.Validated;
+            options.SaveInstanceChangesToDataSet(option);
+            options.SaveAllChangesToDB();
+            Assert.Equal(ImportLevelFlag.Validated, options.FindImportOptions(TransactionCodeManager.Instance.GetInstance("D16")).LevelFlag);
+
+            var archive = OccasionalThirdPartyArchManager.Instance;
+            archive.Load();
+            var thp = archive.GetNewInstance();
+            thp.TransactionNumber = "ARCH" + Run;
+            thp.SiteNumber = 1;
+            thp.TransactionType = TransactionCategories.Domestic;
+            thp.Description = "One-off payee";
+            archive.SaveInstanceChangesToDataSet(thp);
+            archive.SaveAllChangesToDB();
+            Assert.Equal("One-off payee", archive.SearchByTrnNumber("ARCH" + Run, TransactionCategories.Domestic, 1).Description);
+            Assert.Null(archive.SearchByTrnNumber("NONE" + Run, TransactionCategories.Domestic, 1));
+        }
+
+        // Job 7: the template of a transaction code, from the most to the least specific link; a treasury
+        // template applied to a new transfer.
+        [Fact]
+        public void TemplateLink_IsFoundAndTheTemplateFillsATransfer()
+        {
+            var templates = new DomesticTreasuryTemplateManager();
+            templates.Load(new DomesticTreasuryTemplateFilter());
+            var template = templates.GetNewInstance();
+            template.TemplateCode = "TPL" + Run;
+            template.TransactionCode = "Y16";
+            template.CurrencyCode = "EUR";
+            template.DebitAccount = "A16";
+            template.CmpPayeeAccount = "A16B";
+            template.Reasons.Line1 = "Rent " + Run;
+            templates.SaveInstanceChangesToDataSet(template);
+            templates.SaveAllChangesToDB();
+
+            var links = TransferModelLinkManager.Instance;
+            var link = links.GetNewInstance();
+            link.TransactionType = TransactionCategories.DomesticTreasury;
+            link.TransactionCode = Run.Substring(1);
+            link.CompanyCode = "C16";
+            link.TemplateCode = "TPL" + Run;
+            links.SaveInstanceChangesToDataSet(link);
+            links.SaveAllChangesToDB();
+
+            string code;
+            Assert.True(links.TryGetTemplateCode(TransactionCategories.DomesticTreasury, Run.Substring(1), "C16", "B16", "A16", out code));
+            Assert.Equal("TPL" + Run, code);
+            Assert.False(links.TryGetTemplateCode(TransactionCategories.International, Run.Substring(1), "C16", null, null, out code));
+
+            var loaded = new DomesticTreasuryTemplateManager();
+            var f = new DomesticTreasuryTemplateFilter();
+            f.AddExpression(f.TemplateCodeFilter == "TPL" + Run);
+            loaded.Load(f);
+            var transfer = new DomesticTreasuryTransferManager().GetNewInstance();
+            loaded.GetInstance("TPL" + Run, true).InitializeTransfer(transfer);
+            Assert.Equal(new[] { "Y16", "A16", "A16B", "Rent " + Run }, new[] { transfer.TransactionCode, transfer.DebitAccount, transfer.CmpPayeeAccount, transfer.Reasons.Line1 });
+        }
+
+        // Job 8: the payment matrix runs for transaction 515 only.
+        [Fact]
+        public void PaymentMatrix_RunsForTransaction515Only()
+        {
+            var processor = new PaymentMatrixProcessor();
+            Assert.True(processor.ExecMatrix("515", "MAT" + Run));
+            Assert.False(processor.ExecMatrix("516", "MAT" + Run));
+        }
+
+        // Job 9: the profile of a company and of a third party; a payee without a profile of its own
+        // falls back, its conditions dropped one by one, to the company's.
+        [Fact]
+        public void PaymentProfile_IsResolvedForACompanyAndAThirdParty()
+        {
+            var profiles = PaymentProfileManager.Instance;
+            foreach (var (payee, format) in new[] { ((string)null, 11), ("T16", 12) })
+            {
+                var p = profiles.GetNewInstance();
+                p.TransactionCode = "D16";
+                p.BranchCode = "B" + Run;
+                p.PayerCode = "C16";
+                p.ThpPayeeCode = payee;
+                p.ProfileInfo.FormatType = format;
+                profiles.SaveInstanceChangesToDataSet(p);
+            }
+            profiles.SaveAllChangesToDB();
+            var company = new CompanyProfileParams { TransactionCode = "D16", BranchCode = "B" + Run, PayerCode = "C16" };
+            Assert.Equal(11, profiles.GetCompanyProfileInfo(company).FormatType);
+            Func<string, ThpProfileParams> thp = payee => new ThpProfileParams { TransactionCode = "D16", BranchCode = "B" + Run, PayerCode = "C16", ThpPayeeCode = payee };
+            Assert.Equal(12, profiles.GetThpProfileInfo(thp("T16")).FormatType);
+            Assert.Equal(11, profiles.GetThpProfileInfo(thp("T99")).FormatType);
+        }
+
+        // Job 10: the setup lists, with a company suffix written and found through its manager.
+        [Fact]
+        public void SetupLists_AreReadAndASuffixIsFound()
+        {
+            var suffixes = CompanySuffixManager.Instance;
+            var suffix = suffixes.GetNewInstance();
+            suffix.CompanyCode = "C16";
+            suffix.Suffix = Run.Substring(2);
+            suffix.Description = "Suffix " + Run;
+            suffixes.SaveInstanceChangesToDataSet(suffix);
+            suffixes.SaveAllChangesToDB();
+            Assert.Equal("Suffix " + Run, suffixes.GetCompanySuffixByCompanySuffixCodes("C16", Run.Substring(2)).Description);
+            Assert.True(suffixes.IsSuffixesForCompanyExist("C16"));
+            Assert.True(suffixes.IsSuffixAlreadyExists(0, "C16", Run.Substring(2)));
+            Assert.NotNull(CommercialFunctionManager.Instance.GetAccessorForAllInstances());
+            Assert.NotNull(FormatManager.Instanse.GetAccessorForAllInstances());
+            Assert.NotNull(InvoiceTypeManager.Instance.GetAccessorForAllInstances());
+            Assert.NotNull(ConstitutionRuleManager.Instance.GetAccessorForAllInstances());
+        }
+    }
+}
