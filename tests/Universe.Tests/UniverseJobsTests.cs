@@ -9,6 +9,8 @@ using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.CommonElements;
+using Raldevio.Universe.Payment.Core.Services.CommonElements;
+using Raldevio.Universe.Payment.Core.Services.WorkFlow.ImportExportManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;
@@ -25,6 +27,7 @@ using Raldevio.Universe.Setup.Services.CompanyManagement;
 using Raldevio.Universe.Setup.Services.CurrencyManagement;
 using Raldevio.Universe.Setup.Services.CountryManagement;
 using Raldevio.Universe.Setup.Services.Parties;
+using Universe;
 using Xunit;
 
 namespace Universe.Tests
@@ -185,6 +188,78 @@ namespace Universe.Tests
             Assert.Equal(id, ((DomesticTransfer)found).PaymentID);
             Assert.Equal(0, fresh.GetEntityByReference("NONE" + Run, out found));
             Assert.Null(found);
+        }
+
+        // Job 3: treasury transfers posted from a cash transaction (value date from its ledger entry) and from
+        // a netting transaction; a cash transaction of a non-treasury code posts nothing.
+        [Fact]
+        public void TransferCreationService_PostsCashAndNettingTransactions()
+        {
+            var cash = new CashTransactionsManager();
+            cash.Load(new CashTransactionFilter());
+            foreach (string trn in new[] { "Y16", "D16" })
+            {
+                var ct = cash.GetNewInstance();
+                ct.CashTransactionCode = trn + Run;
+                ct.SiteNumber = 1;
+                ct.TransactionCode = trn;
+                ct.Reference = "CASH" + Run;
+                ct.TransactionDate = new DateTime(2026, 12, 1);
+                ct.DebitAccountCode = "A16";
+                ct.CreditAccountCode = "A16B";
+                ct.CurrencyCode = "EUR";
+                ct.TransactionAmount = 250m;
+                cash.SaveInstanceChangesToDataSet(ct);
+            }
+            cash.SaveAllChangesToDB();
+            var ledger = CashLedgerManager.Instance;
+            ledger.Load();
+            var entry = ledger.GetNewInstance();
+            entry.SiteNumber = 1;
+            entry.AccountCode = "A16";
+            entry.ExtKey = "CPY16" + Run;
+            entry.ValueDate = new DateTime(2026, 12, 3);
+            ledger.SaveInstanceChangesToDataSet(entry);
+            ledger.SaveAllChangesToDB();
+
+            string code = "Y16" + Run, other = "D16" + Run;
+            Assert.True(new TransferCreationService().CreatePaiementFromCash(ref code, 1));
+            Assert.False(new TransferCreationService().CreatePaiementFromCash(ref other, 1));
+            var netting = new NettingTransaction
+            {
+                TransactionCode = "Y16", TransactionNumber = "NET" + Run, Reference = "NET" + Run, TransactionDate = new DateTime(2026, 12, 5),
+                DebitAccountCode = "A16", CreditAccountCode = "A16B", DebitAccountId = 1, CreditAccountId = 2, CurrencyCode = "EUR", TransactionAmount = 300m,
+            };
+            Assert.True(new TransferCreationService().CreatePaiementFromNettingTransaction(netting));
+            Assert.Equal("NET" + Run, netting.TransactionNumber);
+
+            var m = new DomesticTreasuryTransferManager();
+            var f = new DomesticTreasuryTransferFilter();
+            f.AddExpression(f.TransactionNumberFilter.In(code, netting.PostedTransactionCode));
+            m.Load(f);
+            var posted = m.GetAccessorForAllInstances().OrderBy(t => t.Amount).ToList();
+            Assert.Equal(new object[] { 250m, new DateTime(2026, 12, 3), "A16B", 300m, new DateTime(2026, 12, 5) },
+                new object[] { posted[0].Amount, posted[0].ValueDate, posted[0].CmpPayeeAccount, posted[1].Amount, posted[1].ValueDate });
+            Assert.False(string.IsNullOrEmpty(posted[0].Sealing_Key));
+        }
+
+        // Job 6: an occasional beneficiary read from an import record; a record without its mandatory
+        // description is rejected on that field.
+        [Fact]
+        public void OccasionalBeneficiary_IsImportedOrRejected()
+        {
+            foreach (var description in new[] { "One-off payee", null })
+            {
+                var record = new IntegrationStructure();
+                record["ImpExp_OccasionalBeneficiaryDescription"] = description;
+                record["ImpExp_OccasionalBeneficiaryCountryCode"] = "FR";
+                var import = new BaseBaseImportProcessor { ImportMode = ImportMode.Create };
+                var properties = new OccasionalBeneficiaryTHPyProperties { TransactionNumber = "OCC" + Run, TransactionSiteNumber = 1, TransactionType = TransactionCategories.Domestic };
+                var processor = new OccasionalBeneficiaryProcessor(import, record, properties, new BeneficiaryOccasionalThirdPartyManager());
+                processor.PerformProcess(ImportMode.Create);
+                Assert.Equal(new object[] { description, "FR", "OCC" + Run }, new object[] { processor.OccasionalBeneficiary.Description, processor.OccasionalBeneficiary.Address.CountryCode, processor.OccasionalBeneficiary.TransactionNumber });
+                Assert.Equal(description == null, import.Rejects.Any(r => r.Value == "ImpExp_OccasionalBeneficiaryDescription"));
+            }
         }
 
         // Job 4: a transfer's validator runs the general, status and format rules; the AFB160 format
