@@ -54,6 +54,19 @@ Public Class ImpTests
     End Sub
 
     <Fact>
+    Public Sub AnAccountSwitchReportMovesTheBeneficiaryToItsNewIban()
+        Dim l_iMod, l_iRej As Integer
+        Dim imp As Object = NewHost().IMPORTATION()
+        imp.Benef(IO.Path.Combine(m_strDir, "rej.xml"), IO.Path.Combine(m_strDir, "suc.xml"), 0, 0, 0, 0, File("benef.xml", "<beneficiary_list>" & Benef("SUP1", "FR", "FR1420041010050500013M02606") & "</beneficiary_list>"))
+        imp.BenefFromRCD(IO.Path.Combine(m_strDir, "rej.xml"), IO.Path.Combine(m_strDir, "suc.xml"), l_iMod, l_iRej, File("rcd.xml", vbLf & "<Document>" & vbLf &
+            "<Assgnmt><MsgId>M" & m_strEntity & "</MsgId><Assgne><Pty><Id><OrgId><Othr><Id>ACC1</Id></Othr></OrgId></Id></Pty></Assgne></Assgnmt>" & vbLf &
+            "<Mod><Id>MOD1</Id><OrgnlPtyAndAcctId><Acct><IBAN>FR1420041010050500013M02606</IBAN></Acct></OrgnlPtyAndAcctId>" & vbLf &
+            "<UpdtdPtyAndAcctId><Pty><Nm>SUP1</Nm></Pty><Acct><IBAN>FR7630001007941234567890185</IBAN></Acct><Agt><FinInstnId><BICFI>BDFEFRPP</BICFI></FinInstnId></Agt></UpdtdPtyAndAcctId></Mod>" & vbLf & "</Document>"))
+        Assert.Equal({1, 0}, {l_iMod, l_iRej})
+        Assert.Contains("<b_rib><![CDATA[30001007941234567890185]]></b_rib>", IO.File.ReadAllText(IO.Path.Combine(m_strDir, "suc.xml")))
+    End Sub
+
+    <Fact>
     Public Sub ImportedPaymentsMakeABatchThatTheCheckPutsInTheBatchList()
         Dim e As String = m_strEntity, idCat As String = e.Substring(1)
         Sql("payment", "INSERT INTO ENTITE (VPNAME,TYPE_PARTENAIRE) VALUES ('" & e & "',0),('B" & e & "',1)",
