@@ -109,6 +109,7 @@ namespace Universe
                         return ok;
                     }
                 case "import-options":
+                    ImportOptionsManager.Instance.Load();
                     Print(ImportOptionsManager.Instance.FindImportOptions(TransactionCodeManager.Instance.GetInstance(a[0], true)));
                     return true;
                 case "archived-thp":
@@ -341,7 +342,7 @@ namespace Universe
         {
             var props = o.GetType().GetProperties(BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic)
                 .Where(x => x.GetIndexParameters().Length == 0 && x.GetMethod != null).OrderBy(x => x.Name).ToList();
-            props = props.Any(Bound) ? props.Where(Bound).ToList() : props.Where(x => x.GetMethod.IsPublic).ToList();
+            props = props.Any(Bound) ? props.Where(Bound).ToList() : props.Where(x => x.GetMethod.IsPublic && (top || typeof(BaseEntity).GetProperty(x.Name) == null)).ToList();
             foreach (PropertyInfo p in props)
             {
                 object v;

@@ -59,8 +59,8 @@ namespace Universe.Tests
             ("Y16", TransactionCategories.DomesticTreasury), ("Z16", TransactionCategories.InternationalTreasury), ("O16", TransactionCategories.PaymentsOrder),
         };
 
-        static void Ensure<TE, TF>(BaseEntityManagerWithDefAccessor<TE, DataSet, string, TF> m, string code, Action<TE> fill)
-            where TE : BaseBaseEntity, new() where TF : BaseFilter, new()
+        static void Ensure<TE, TD, TF>(BaseEntityManagerWithDefAccessor<TE, TD, string, TF> m, string code, Action<TE> fill)
+            where TE : BaseBaseEntity, new() where TD : DataSet, new() where TF : BaseFilter, new()
         {
             if (m.GetInstance(code) != null) return;
             TE e = m.GetNewInstance();
@@ -244,21 +244,25 @@ namespace Universe.Tests
         }
 
         // Job 6: an occasional beneficiary read from an import record; a record without its mandatory
-        // description is rejected on that field.
+        // description, or with an identifier type and no identifier, is rejected on those fields.
         [Fact]
         public void OccasionalBeneficiary_IsImportedOrRejected()
         {
-            foreach (var description in new[] { "One-off payee", null })
+            foreach (var (description, identifier) in new[] { ("One-off payee", "ID123"), ((string)null, (string)null) })
             {
                 var record = new IntegrationStructure();
                 record["ImpExp_OccasionalBeneficiaryDescription"] = description;
+                record["ImpExp_OccasionalBeneficiaryIdentifierType"] = 1;
+                record["ImpExp_OccasionalBeneficiaryIdentifier"] = identifier;
                 record["ImpExp_OccasionalBeneficiaryCountryCode"] = "FR";
                 var import = new BaseBaseImportProcessor { ImportMode = ImportMode.Create };
                 var properties = new OccasionalBeneficiaryTHPyProperties { TransactionNumber = "OCC" + Run, TransactionSiteNumber = 1, TransactionType = TransactionCategories.Domestic };
                 var processor = new OccasionalBeneficiaryProcessor(import, record, properties, new BeneficiaryOccasionalThirdPartyManager());
                 processor.PerformProcess(ImportMode.Create);
-                Assert.Equal(new object[] { description, "FR", "OCC" + Run }, new object[] { processor.OccasionalBeneficiary.Description, processor.OccasionalBeneficiary.Address.CountryCode, processor.OccasionalBeneficiary.TransactionNumber });
-                Assert.Equal(description == null, import.Rejects.Any(r => r.Value == "ImpExp_OccasionalBeneficiaryDescription"));
+                var beneficiary = processor.OccasionalBeneficiary;
+                Assert.Equal(new object[] { description, identifier, "FR", "OCC" + Run }, new object[] { beneficiary.Description, beneficiary.AdditionalIdentifier, beneficiary.Address.CountryCode, beneficiary.TransactionNumber });
+                Assert.Equal(description == null ? new[] { "ImpExp_OccasionalBeneficiaryDescription", "ImpExp_OccasionalBeneficiaryIdentifier" } : new string[0],
+                    import.Rejects.Select(r => r.Value).Distinct().OrderBy(v => v).ToArray());
             }
         }
 
@@ -397,9 +401,10 @@ namespace Universe.Tests
             Assert.Equal(11, profiles.GetThpProfileInfo(thp("T99")).FormatType);
         }
 
-        // Job 10: the setup lists, with a company suffix written and found through its manager.
+        // Job 10: the setup lists as their managers read them, against their tables; a company suffix found by
+        // its codes, a duplicate only for another record than itself.
         [Fact]
-        public void SetupLists_AreReadAndASuffixIsFound()
+        public void SetupLists_MatchTheirTables_AndASuffixIsFoundByItsCodes()
         {
             var suffixes = CompanySuffixManager.Instance;
             var suffix = suffixes.GetNewInstance();
@@ -411,10 +416,22 @@ namespace Universe.Tests
             Assert.Equal("Suffix " + Run, suffixes.GetCompanySuffixByCompanySuffixCodes("C16", Run.Substring(2)).Description);
             Assert.True(suffixes.IsSuffixesForCompanyExist("C16"));
             Assert.True(suffixes.IsSuffixAlreadyExists(0, "C16", Run.Substring(2)));
-            Assert.NotNull(CommercialFunctionManager.Instance.GetAccessorForAllInstances());
-            Assert.NotNull(FormatManager.Instanse.GetAccessorForAllInstances());
-            Assert.NotNull(InvoiceTypeManager.Instance.GetAccessorForAllInstances());
-            Assert.NotNull(ConstitutionRuleManager.Instance.GetAccessorForAllInstances());
+            Assert.False(suffixes.IsSuffixAlreadyExists(suffix.SuffixID, "C16", Run.Substring(2)));
+
+            Ensure(InvoiceTypeManager.Instance, "V16", t => { t.Code = "V16"; t.Description = "Invoice 16"; });
+            if (Count("SELECT COUNT(*) FROM GRP_RULES_TRANSFER WHERE CMP_CODE = @k", "C16") == 0)
+                Database.Instance.ExecuteNonQuery("INSERT INTO GRP_RULES_TRANSFER (TRANSACTION_CODE, CMP_CODE, MAX_LIGNES) VALUES ('D16', @k, 50)",
+                    new[] { new System.Collections.Generic.KeyValuePair<string, object>("@k", "C16") });
+            CompanySuffixManager.Instance.Load();
+            CommercialFunctionManager.Instance.Load();
+            FormatManager.Instanse.Load();
+            InvoiceTypeManager.Instance.Load();
+            ConstitutionRuleManager.Instance.Load();
+            Assert.Equal(
+                new[] { "PAY_SUFFIXES", "TRADING_FUNCTIONS", "PAY_FORMATS", "INVOICE_TYPES", "GRP_RULES_TRANSFER" }.Select(t => Count("SELECT COUNT(*) FROM " + t + " WHERE @k = 1", 1)),
+                new[] { CompanySuffixManager.Instance.GetAccessorForAllInstances().Count, CommercialFunctionManager.Instance.GetAccessorForAllInstances().Count,
+                    FormatManager.Instanse.GetAccessorForAllInstances().Count, InvoiceTypeManager.Instance.GetAccessorForAllInstances().Count,
+                    ConstitutionRuleManager.Instance.GetAccessorForAllInstances().Count });
         }
     }
 }
