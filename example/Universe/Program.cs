@@ -153,11 +153,11 @@ namespace Universe
             IEnumerable<object> rows;
             switch (list)
             {
-                case "suffixes": CompanySuffixManager.Instance.Load(); rows = CompanySuffixManager.Instance.GetAccessorForAllInstances(); break;
+                case "suffixes": rows = CompanySuffixManager.Instance.GetAccessorForAllInstances(); break;
                 case "functions": rows = CommercialFunctionManager.Instance.GetAccessorForAllInstances(); break;
                 case "formats": rows = FormatManager.Instanse.GetAccessorForAllInstances(); break;
                 case "invoice-types": rows = InvoiceTypeManager.Instance.GetAccessorForAllInstances(); break;
-                case "rules": ConstitutionRuleManager.Instance.Load(); rows = ConstitutionRuleManager.Instance.GetAccessorForAllInstances(); break;
+                case "rules": rows = ConstitutionRuleManager.Instance.GetAccessorForAllInstances(); break;
                 default: Console.WriteLine(Usage); return false;
             }
             foreach (object row in rows) Print(row);
