@@ -300,20 +300,25 @@ namespace Universe.Tests
             Assert.Contains("XQX", warnings.ToString());
         }
 
-        // Job 6: import options of a transaction code (exact code and type first, then the type alone);
-        // an archived occasional third party by its transaction.
+        // Job 6: import options of a transaction code (code and type, then the code alone, else a default
+        // option); an archived occasional third party by its transaction.
         [Fact]
         public void ImportOptions_AndArchivedThirdParty_AreFound()
         {
             var options = ImportOptionsManager.Instance;
             options.Load();
-            var option = options.GetNewInstance();
-            option.TransactionCode = "D16";
-            option.TransactionType = (int)TransactionCategories.Domestic;
-            option.LevelFlag = ImportLevelFlag.Validated;
-            options.SaveInstanceChangesToDataSet(option);
+            foreach (var (code, type) in new[] { ("D16", TransactionCategories.Domestic), ("I16", TransactionCategories.None) })
+            {
+                var option = options.GetNewInstance();
+                option.TransactionCode = code;
+                option.TransactionType = (int)type;
+                option.LevelFlag = ImportLevelFlag.Validated;
+                options.SaveInstanceChangesToDataSet(option);
+            }
             options.SaveAllChangesToDB();
-            Assert.Equal(ImportLevelFlag.Validated, options.FindImportOptions(TransactionCodeManager.Instance.GetInstance("D16")).LevelFlag);
+            Func<string, ImportOption> find = code => options.FindImportOptions(TransactionCodeManager.Instance.GetInstance(code));
+            Assert.Equal(new[] { "D16", "I16", "" }, new[] { find("D16").TransactionCode, find("I16").TransactionCode, find("Z16").TransactionCode });
+            Assert.Equal(ImportLevelFlag.Validated, find("D16").LevelFlag);
 
             var archive = OccasionalThirdPartyArchManager.Instance;
             archive.Load();
