@@ -1,6 +1,6 @@
 ' The web front end's part, and no more: creates a component by its ProgId, sets its settings,
 ' walks its accessors and calls one method late-bound, then prints the result and every argument.
-' Usage: Host ProgId [Name=Value ...] [Accessor. ...]Method [argument ...]
+' Usage: Host ProgId [[Accessor.]Name=Value ...] [Accessor. ...]Method [argument ...]
 ' An argument written ProgId{Key=Value;Key=Value} is a created object filled with Add(Key, Value),
 ' as the host hands a PAYMENT.REQUESTDATA to the jobs that take one.
 Imports Microsoft.VisualBasic.CompilerServices
@@ -17,7 +17,12 @@ Module Host
         Dim i As Integer = 1
         Do While i < args.Length AndAlso args(i).Contains("=")
             Dim setting As String() = args(i).Split(New Char() {"="c}, 2)
-            NewLateBinding.LateSet(target, Nothing, setting(0), New Object() {setting(1)}, Nothing, Nothing)
+            Dim names As String() = setting(0).Split("."c)
+            Dim owner As Object = target
+            For Each accessor As String In names.Take(names.Length - 1)
+                owner = NewLateBinding.LateGet(owner, Nothing, accessor, New Object() {}, Nothing, Nothing, Nothing)
+            Next
+            NewLateBinding.LateSet(owner, Nothing, names(names.Length - 1), New Object() {setting(1)}, Nothing, Nothing)
             i += 1
         Loop
         Dim path As String() = args(i).Split("."c)
