@@ -26,7 +26,10 @@ using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators;
 using Raldevio.Universe.Payment.Services.PaymentElements;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
+using Raldevio.Universe.Setup.Services.Accounts;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
+using Raldevio.Universe.Setup.Services.CompanyManagement;
+using Raldevio.Universe.Setup.Services.Parties;
 
 namespace Universe
 {
@@ -43,7 +46,9 @@ namespace Universe
   template-apply <domestic-treasury|international-treasury> <template code>
   matrix <trx id> <matrix code>...
   profile <company|thp> Prop=value...
-  setup <suffixes|functions|formats|invoice-types|rules>";
+  setup <suffixes|functions|formats|invoice-types|rules>
+  add <company|branch|account|third-party|transaction-code|cash-transaction|cash-ledger|suffix|function|invoice-type|
+       format|option|archived-thp|link|profile|domestic-template|international-template|matrix> Prop=value...";
 
         static int Main(string[] args)
         {
@@ -143,6 +148,8 @@ namespace Universe
                     }
                 case "setup":
                     return Setup(a[0]);
+                case "add":
+                    return Add(a[0], a.Skip(1).ToArray());
             }
             Console.WriteLine(Usage);
             return false;
@@ -161,6 +168,46 @@ namespace Universe
                 default: Console.WriteLine(Usage); return false;
             }
             foreach (object row in rows) Print(row);
+            return true;
+        }
+
+        /// <summary>A row of a list the jobs read, made through the list's manager.</summary>
+        static bool Add(string list, string[] a)
+        {
+            switch (list)
+            {
+                case "company": return Add(CompanyManager.Instance, a);
+                case "branch": return Add(BranchManager.Instance, a);
+                case "account": return Add(BankAccountManager.Instance, a);
+                case "third-party": return Add(ThirdPartyManager.Instance, a);
+                case "transaction-code": return Add(TransactionCodeManager.Instance, a);
+                case "cash-transaction": { var m = new CashTransactionsManager(); m.Load(new CashTransactionFilter()); return Add(m, a); }
+                case "cash-ledger": CashLedgerManager.Instance.Load(); return Add(CashLedgerManager.Instance, a);
+                case "suffix": return Add(CompanySuffixManager.Instance, a);
+                case "function": return Add(CommercialFunctionManager.Instance, a);
+                case "invoice-type": return Add(InvoiceTypeManager.Instance, a);
+                case "format": return Add(FormatManager.Instanse, a);
+                case "option": ImportOptionsManager.Instance.Load(); return Add(ImportOptionsManager.Instance, a);
+                case "archived-thp": OccasionalThirdPartyArchManager.Instance.Load(); return Add(OccasionalThirdPartyArchManager.Instance, a);
+                case "link": return Add(TransferModelLinkManager.Instance, a);
+                case "profile": return Add(PaymentProfileManager.Instance, a);
+                case "domestic-template": { var m = new DomesticTreasuryTemplateManager(); m.Load(new DomesticTreasuryTemplateFilter()); return Add(m, a); }
+                case "international-template": { var m = new InternationalTreasuryTemplateManager(); m.Load(new InternationalTreasuryTemplateFilter()); return Add(m, a); }
+                case "matrix": return Add(PaymentMatrixManager.Instance, a);
+            }
+            Console.WriteLine(Usage);
+            return false;
+        }
+
+        static bool Add<TE, TD, TK, TF, TA>(BaseEntityManagerReadOnly<TE, TD, TK, TF, TA> m, string[] a)
+            where TE : BaseBaseEntity, new() where TD : DataSet, new() where TF : Raldevio.Universe.Core.DbInteraction.Filters.BaseFilter, new()
+            where TA : BaseEntityManagerReadOnly<TE, TD, TK, TF, TA>.Accessor, new()
+        {
+            TE row = m.GetNewInstance();
+            Assign(row, a);
+            m.SaveInstanceChangesToDataSet(row);
+            m.SaveAllChangesToDB();
+            Print(row);
             return true;
         }
 
