@@ -19,7 +19,7 @@ dbdir=$(bash db/start.sh | tail -1) || { echo "database did not start"; exit 1; 
 trap 'bash db/stop.sh "$dbdir"' EXIT
 dotnet build PaymentBackOffice.sln -v q -clp:ErrorsOnly -nologo || { echo "build failed"; exit 1; }
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-passed=0; failed=0; status=0
+passed=0; failed=0; skipped=0; status=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   [ -e "$dll" ] || continue
   out=$(mono "$runner" "$dll" -noshadow 2>&1); rc=$?
@@ -27,9 +27,9 @@ for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   line=$(echo "$out" | grep -E 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+' | tail -1)
   t=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/'); f=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/'); e=$(echo "$line" | sed -E 's/.*Errors: ([0-9]+).*/\1/'); s=$(echo "$line" | sed -E 's/.*Skipped: ([0-9]+).*/\1/')
   if [ -z "$line" ]; then status=1; failed=$((failed + 1)); continue; fi
-  passed=$((passed + t - f - s)); failed=$((failed + f + e))
+  passed=$((passed + t - f - s)); failed=$((failed + f + e)); skipped=$((skipped + s))
   [ "$rc" -eq 0 ] || status=1
 done
-echo "$passed passed, $failed failed"
+echo "$passed passed, $failed failed, $skipped skipped"
 [ "$passed" -gt 0 ] || status=1
 exit $status

@@ -63,9 +63,9 @@ namespace Raldevio.Universe.Payment.Core.Services.CommonElements
     /// <summary>Checks the identifier of an imported third party.</summary>
     public static class TransferThirdPartyImportProcessor
     {
-        /// <summary>0 when the identifier suits its type, else a reject code.</summary>
+        /// <summary>Negative when the identifier suits its type, else a reject code.</summary>
         public static int CheckIdentifier(int idType, string identifier)
-            => idType != 0 && string.IsNullOrEmpty(identifier) ? (int)CoreRejectCode.MandatoryFieldValueMissing : 0;
+            => idType != 0 && string.IsNullOrEmpty(identifier) ? (int)CoreRejectCode.MandatoryFieldValueMissing : -1;
     }
 }
 
