@@ -1,6 +1,7 @@
 -- Part 002 (Raldevio Universe payment services): reference (setup) tables that the framework stand-in
--- (stubs/Raldevio.Universe) reads through its setup managers, and the cash transaction / ledger tables of
--- the cash module, in database universe. Re-runnable.
+-- (stubs/Raldevio.Universe) reads through its setup managers, the cash transaction / ledger tables of
+-- the cash module, the occasional third parties of live transfers and the transaction number sequence,
+-- in database universe. Re-runnable.
 CREATE DATABASE IF NOT EXISTS universe;
 USE universe;
 
@@ -52,7 +53,9 @@ CREATE TABLE IF NOT EXISTS BANK_ACCOUNT (
   COUNTRY_CODE VARCHAR(3),
   BIC_CODE VARCHAR(11),
   CUR_CODE VARCHAR(3),
-  PRIMARY KEY (ACC_CODE)
+  R_ACCOUNT_ID INT NOT NULL AUTO_INCREMENT, -- the account's default account id (the R_ACCOUNT_ID transfers hold)
+  PRIMARY KEY (ACC_CODE),
+  UNIQUE KEY UX_BANK_ACCOUNT_R_ACCOUNT_ID (R_ACCOUNT_ID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS TRANSACTION_CODE (
@@ -98,6 +101,26 @@ CREATE TABLE IF NOT EXISTS CASH_LEDGER (
   VALUE_DATE DATETIME,
   PRIMARY KEY (CASH_LEDGER_ID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- Occasional (one-off) third parties of live transfers, by transfer; THP_EXTRAS_ARCH is their archive.
+CREATE TABLE IF NOT EXISTS THP_EXTRAS (
+  THP_EXTRAS_ID INT NOT NULL AUTO_INCREMENT,
+  DESCRIPTION VARCHAR(255),
+  THP_LEGAL_CODE VARCHAR(255),
+  THP_ID_TYPE SMALLINT,
+  THP_ID VARCHAR(255),
+  THP_RESID_FLAG SMALLINT,
+  ADDRESS_1 VARCHAR(255), ADDRESS_2 VARCHAR(255), ADDRESS_3 VARCHAR(255), AREA VARCHAR(255), COUNTRY_CODE VARCHAR(3),
+  BANK_BIC_CODE VARCHAR(255),
+  BANK_COUNTRY_CODE VARCHAR(255),
+  PAYMENT_CODE VARCHAR(13),
+  PAYMENT_TYPE SMALLINT,
+  PRIMARY KEY (THP_EXTRAS_ID),
+  KEY IX_THP_EXTRAS_PAYMENT_CODE (PAYMENT_CODE)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- Numbers of the transactions the framework generates (TransactionCodeManager.GenerateTransactionNumber).
+CREATE SEQUENCE IF NOT EXISTS TRANSACTION_NUMBER_SEQ;
 
 -- The euro, the currency the payment rules test for (CurrencyManager.IsEUR).
 INSERT IGNORE INTO CURRENCY (CUR_CODE, DECIMAL_PLACES, QUOTATION_UNIT, IN_OUT_TYPE) VALUES ('EUR', 2, 1, 0);

@@ -1,6 +1,7 @@
-// Stand-in for further parts of the Raldevio Universe framework that part 002 names: account ids and
-// occasional third parties (Setup.Services.AccountsID), posting sources and the cash transactions and
-// ledger read from their tables, import plumbing and matrices (plain stand-ins).
+// Stand-in for further parts of the Raldevio Universe framework that part 002 names: account ids of bank
+// accounts (read from BANK_ACCOUNT; third-party ids plain) and occasional third parties (THP_EXTRAS)
+// (Setup.Services.AccountsID), posting sources, the cash transactions and ledger read from their tables,
+// and the matrix run that makes transfers from matrix lines; import plumbing is a plain stand-in.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -41,13 +42,35 @@ namespace Raldevio.Universe.Setup.Services.AccountsID
         public void Dispose() { }
     }
 
-    /// <summary>Account ids of the group's bank accounts (plain: ids are the given numbers).</summary>
+    /// <summary>Account ids of the group's bank accounts: each bank account has one, its only item, numbered by
+    /// the database (BANK_ACCOUNT.R_ACCOUNT_ID).</summary>
     public class AccountIDManagerBank
     {
         public static AccountIDManagerBank Instance { get; } = new AccountIDManagerBank();
-        public AccountIDBank GetAccountIDByInstance(int id) => id > 0 ? new AccountIDBank { BafID = id } : null;
+
+        /// <summary>The account id of the bank account whose column holds the value; null when there is none.</summary>
+        static AccountIDBank Read(string column, object value)
+        {
+            var t = new DataTable();
+            Database.Instance.Fill(t, "SELECT R_ACCOUNT_ID, COUNTRY_CODE, BIC_CODE FROM BANK_ACCOUNT WHERE " + column + " = @v", new[] { new KeyValuePair<string, object>("@v", value) });
+            if (t.Rows.Count == 0) return null;
+            DataRow r = t.Rows[0];
+            string country = Database.GetStringValue(r["COUNTRY_CODE"]);
+            return new AccountIDBank
+            {
+                BafID = BafManager.Instance.GetFormatDefaultForCountry(country)?.ID ?? 0, CountryCode = country, BankBicCode = Database.GetStringValue(r["BIC_CODE"]),
+                DefaultItem = new AccountIDItem { ItemID = Database.GetInt32Value(r["R_ACCOUNT_ID"]) },
+            };
+        }
+
+        public AccountIDBank GetAccountIDByInstance(int id) => id > 0 ? Read("R_ACCOUNT_ID", id) : null;
         public int GetIDByItemID(int id) => id;
-        public AccountIDBank GetDefaultAccountID(string accCode, out AccountIDNotFoundReason reason) { reason = AccountIDNotFoundReason.NotFound; return null; }
+        public AccountIDBank GetDefaultAccountID(string accCode, out AccountIDNotFoundReason reason)
+        {
+            AccountIDBank id = string.IsNullOrEmpty(accCode) ? null : Read("ACC_CODE", accCode);
+            reason = id == null ? AccountIDNotFoundReason.NotFound : AccountIDNotFoundReason.None;
+            return id;
+        }
     }
 
     /// <summary>Account ids of third parties (plain: ids are the given numbers).</summary>

@@ -1,6 +1,7 @@
 // Stand-in for the Raldevio Universe setup services (companies, branches, currencies, countries, third
 // parties, bank accounts, account ids, security): each manager reads its table of the `universe` database
-// (db/30_universe_setup.sql); security, calendars and sealing are plain stand-ins.
+// (db/30_universe_setup.sql), transaction numbers come from its sequence; security, calendars and sealing are
+// plain stand-ins.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -185,10 +186,13 @@ namespace Raldevio.Universe.Setup.Services.CashFlowModel
 {
     public class TransactionCodeManager : SetupManager<TransactionCode, TransactionCodeFilter, TransactionCodeManager>
     {
-        static int s_Counter;
-        /// <summary>A new transaction number: company, code and a counter.</summary>
+        /// <summary>A new transaction number of 13 characters (PAYMENT.PAYMENT_CODE): the transaction code's first
+        /// four characters, then the next value of the database's TRANSACTION_NUMBER_SEQ, zero-padded.</summary>
         public static string GenerateTransactionNumber(string companyCode, string transactionCode)
-            => companyCode + "-" + transactionCode + "-" + System.Threading.Interlocked.Increment(ref s_Counter).ToString("0000000000");
+        {
+            string prefix = (transactionCode ?? "").Length > 4 ? transactionCode.Substring(0, 4) : transactionCode ?? "";
+            return prefix + Convert.ToInt64(Database.Instance.ExecuteScalar("SELECT NEXTVAL(TRANSACTION_NUMBER_SEQ)")).ToString().PadLeft(13 - prefix.Length, '0');
+        }
     }
 
     [TableBinding("BUDGET_CODE", "BUDGET_CODE")]

@@ -192,7 +192,7 @@ namespace Universe.Tests
 
         // Job 3: treasury transfers posted from a cash transaction (value date from its ledger entry) and from
         // a netting transaction; a cash transaction of a non-treasury code posts nothing.
-        [Fact(Skip = "waits on the framework stand-in: default account ids and a 13-character transaction number (issue 16)")]
+        [Fact]
         public void TransferCreationService_PostsCashAndNettingTransactions()
         {
             var cash = new CashTransactionsManager();
