@@ -107,7 +107,7 @@ namespace Universe
                         var beneficiaryProcessor = new OccasionalBeneficiaryProcessor(processor, structure, properties, manager);
                         bool ok = beneficiaryProcessor.PerformProcess(ImportMode.Create);
                         beneficiaryProcessor.StoreRejects();
-                        if (ok) manager.SaveAllChangesToDB(); else beneficiaryProcessor.RejectAllChanges();
+                        if (ok) { manager.SaveInstanceChangesToDataSet(beneficiaryProcessor.OccasionalBeneficiary); manager.SaveAllChangesToDB(); } else beneficiaryProcessor.RejectAllChanges();
                         Console.WriteLine("Imported=" + ok);
                         foreach (var reject in processor.Rejects) Console.WriteLine("Reject " + reject.Key + " " + reject.Value);
                         Print(beneficiaryProcessor.OccasionalBeneficiary);

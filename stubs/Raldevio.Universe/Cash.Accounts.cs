@@ -18,15 +18,17 @@ namespace Raldevio.Universe.Setup.Services.AccountsID
     public enum BafItemType { Undefined = 0, REGULAR_ACCOUNT = 1, IBAN = 2, IBAN_BIS = 3 }
     public enum AccountIDNotFoundReason { None = 0, NotFound, Ambiguous }
 
-    /// <summary>One-off third party (payee) of a transfer.</summary>
+    /// <summary>One-off third party (payee) of a transfer, kept in THP_EXTRAS.</summary>
     public class OccasionalThirdParty : BaseEntity
     {
-        public string Description { get; set; }
-        public bool ResidentFlag { get; set; }
-        public string AdditionalIdentifier { get; set; }
-        public string BankBICCode { get; set; }
+        [TableBinding("THP_EXTRAS", "DESCRIPTION")] public string Description { get; set; }
+        [TableBinding("THP_EXTRAS", "THP_RESID_FLAG")] public bool ResidentFlag { get; set; }
+        [TableBinding("THP_EXTRAS", "THP_ID")] public string AdditionalIdentifier { get; set; }
+        [TableBinding("THP_EXTRAS", "BANK_BIC_CODE")] public string BankBICCode { get; set; }
         public BafItemType DefaultFormatType { get; set; }
+        [TableBinding("THP_EXTRAS", "ADDRESS_1", "StreetAddress1"), TableBinding("THP_EXTRAS", "ADDRESS_2", "StreetAddress2"), TableBinding("THP_EXTRAS", "ADDRESS_3", "CityZip"), TableBinding("THP_EXTRAS", "AREA", "Area"), TableBinding("THP_EXTRAS", "COUNTRY_CODE", "CountryCode")]
         public Address Address { get; set; } = new Address();
+        [TableBinding("THP_EXTRAS", "BANK_COUNTRY_CODE", "CountryCode")]
         public Address BankAddress { get; set; } = new Address();
     }
 
@@ -277,31 +279,59 @@ namespace Raldevio.Universe.Payment.CommonElements
     using Raldevio.Universe.Payment.Core.Services.CommonElements;
     using Raldevio.Universe.Setup.Services.AccountsID;
 
-    /// <summary>Occasional beneficiary kept with a transfer (plain stand-in).</summary>
+    /// <summary>Occasional beneficiary of a transfer (table THP_EXTRAS, by the transfer's number and category).</summary>
+    [TableBinding("THP_EXTRAS", "THP_EXTRAS_ID")]
     public class BeneficiaryOccasionalThirdParty : OccasionalThirdParty
     {
-        public string CorpIDCode { get; set; }
-        public int AdditionalIdentifierType { get; set; }
-        public TransactionCategories TransactionType { get; set; }
-        public string TransactionNumber { get; set; }
-        public int OccasionalThirdPartyID { get; set; }
+        [TableBinding("THP_EXTRAS", "THP_LEGAL_CODE")] public string CorpIDCode { get; set; }
+        [TableBinding("THP_EXTRAS", "THP_ID_TYPE")] public int AdditionalIdentifierType { get; set; }
+        [TableBinding("THP_EXTRAS", "PAYMENT_TYPE")] public TransactionCategories TransactionType { get; set; }
+        [TableBinding("THP_EXTRAS", "PAYMENT_CODE")] public string TransactionNumber { get; set; }
+        [TableBinding("THP_EXTRAS", "THP_EXTRAS_ID")] public int OccasionalThirdPartyID { get; set; }
         public bool AssignInvalidValue { get; set; } = true;
         public bool ForceAssignSamePropertyValue { get; set; }
         public EntityValidationStatus IsValid() => GetValidationErrors().Count == 0 ? EntityValidationStatus.Valid : EntityValidationStatus.Error;
         public List<EntityValidationErrorInfo> GetErrors() => GetValidationErrors();
     }
 
-    public class BeneficiaryOccasionalThirdPartyManager
+    public class BeneficiaryOccasionalThirdPartyFilter : BaseFilter
     {
-        readonly List<BeneficiaryOccasionalThirdParty> m_New = new List<BeneficiaryOccasionalThirdParty>();
-        public void Initialize() { }
-        public BeneficiaryOccasionalThirdParty NewInstance() { var e = new BeneficiaryOccasionalThirdParty(); m_New.Add(e); return e; }
-        public BeneficiaryOccasionalThirdParty SearchByTrnNumber(string trnNumber, TransactionCategories trnType, short siteNumber) => null;
-        public void SaveInstanceChangesToDataSet(BeneficiaryOccasionalThirdParty entity) { }
-        public void SaveAllChangesToDB(DataSetHelperUpdateMode updateMode, bool updateOnlyRecordsModifiedInCallingThread, DataSetUpdateTarget updateTarget, EntityManagerManagerTransactionMode transactionMode) { }
-        public void SaveAllChangesToDB() { }
-        public void DeleteInstance(BeneficiaryOccasionalThirdParty entity) { }
-        public void RejectAllChanges() => m_New.Clear();
+        public readonly FieldExpression KeyFilter, TransactionNumberFilter, TransactionTypeFilter;
+        public BeneficiaryOccasionalThirdPartyFilter()
+        {
+            KeyFilter = CreateFieldExpression(TypeDescriptor.Integer, "THP_EXTRAS", "THP_EXTRAS_ID", "KeyFilter");
+            TransactionNumberFilter = CreateFieldExpression(TypeDescriptor.String, "THP_EXTRAS", "PAYMENT_CODE", "TransactionNumberFilter");
+            TransactionTypeFilter = CreateFieldExpression(TypeDescriptor.Integer, "THP_EXTRAS", "PAYMENT_TYPE", "TransactionTypeFilter");
+        }
+        public override Expression PK_Filter => KeyFilter;
+    }
+
+    public class BeneficiaryOccasionalThirdPartyManager : BaseEntityManagerWithDefAccessor<BeneficiaryOccasionalThirdParty, DataSet, int, BeneficiaryOccasionalThirdPartyFilter>
+    {
+        /// <summary>Readies the manager's table (its columns, no rows) for new instances.</summary>
+        public void Initialize()
+        {
+            var f = new BeneficiaryOccasionalThirdPartyFilter();
+            f.AddExpression(f.KeyFilter == -1);
+            Load(f);
+        }
+
+        public BeneficiaryOccasionalThirdParty NewInstance() => GetNewInstance();
+
+        /// <summary>The beneficiary of a transfer, read by the transfer's number and category (no caller gives
+        /// a beneficiary its site, so the site is not compared); null when there is none.</summary>
+        public BeneficiaryOccasionalThirdParty SearchByTrnNumber(string trnNumber, TransactionCategories trnType, short siteNumber)
+        {
+            var f = new BeneficiaryOccasionalThirdPartyFilter();
+            f.AddExpression(f.TransactionNumberFilter == trnNumber);
+            f.AddExpression(f.TransactionTypeFilter == trnType);
+            Load(f);
+            var acc = SearchLoaded(f);
+            return acc.Count > 0 ? acc.Current : null;
+        }
+
+        public void DeleteInstance(BeneficiaryOccasionalThirdParty entity) { if (entity != null && !entity.IsNew) DeleteInstance(entity.OccasionalThirdPartyID); }
+        public void RejectAllChanges() => DataSet.RejectChanges();
     }
 
 }

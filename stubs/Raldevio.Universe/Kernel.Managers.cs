@@ -188,10 +188,10 @@ namespace Raldevio.Universe.Kernel.Entities
 
         public void SaveInstanceChangesToDataSet(TEntity instance) { using (RWLock.WaitToWrite()) DoSaveInstanceChangesToDataSet(instance); }
 
-        /// <summary>Writes the entity's bound values into its rows, adding the rows of a new entity.</summary>
+        /// <summary>Writes the entity's bound values into its rows, adding the rows of a new entity (a deleted one has none).</summary>
         protected virtual void DoSaveInstanceChangesToDataSet(TEntity instance)
         {
-            if (instance == null) return;
+            if (instance == null || instance.IsDeleted) return;
             EnsureCreated();
             DataTable main = MainTable;
             string kc = KeyColumn;

@@ -243,11 +243,13 @@ namespace Universe.Tests
             Assert.False(string.IsNullOrEmpty(posted[0].Sealing_Key));
         }
 
-        // Job 6: an occasional beneficiary read from an import record; a record without its mandatory
-        // description, or with an identifier type and no identifier, is rejected on those fields.
+        // Job 6: an occasional beneficiary read from an import record and stored; a record without its mandatory
+        // description, or with an identifier type and no identifier, is rejected on those fields; an update
+        // record changes the stored beneficiary of the transaction.
         [Fact]
         public void OccasionalBeneficiary_IsImportedOrRejected()
         {
+            var properties = new OccasionalBeneficiaryTHPyProperties { TransactionNumber = "OCC" + Run, TransactionSiteNumber = 1, TransactionType = TransactionCategories.Domestic };
             foreach (var (description, identifier) in new[] { ("One-off payee", "ID123"), ((string)null, (string)null) })
             {
                 var record = new IntegrationStructure();
@@ -256,14 +258,22 @@ namespace Universe.Tests
                 record["ImpExp_OccasionalBeneficiaryIdentifier"] = identifier;
                 record["ImpExp_OccasionalBeneficiaryCountryCode"] = "FR";
                 var import = new BaseBaseImportProcessor { ImportMode = ImportMode.Create };
-                var properties = new OccasionalBeneficiaryTHPyProperties { TransactionNumber = "OCC" + Run, TransactionSiteNumber = 1, TransactionType = TransactionCategories.Domestic };
-                var processor = new OccasionalBeneficiaryProcessor(import, record, properties, new BeneficiaryOccasionalThirdPartyManager());
+                var manager = new BeneficiaryOccasionalThirdPartyManager();
+                var processor = new OccasionalBeneficiaryProcessor(import, record, properties, manager);
                 processor.PerformProcess(ImportMode.Create);
                 var beneficiary = processor.OccasionalBeneficiary;
                 Assert.Equal(new object[] { description, identifier, "FR", "OCC" + Run }, new object[] { beneficiary.Description, beneficiary.AdditionalIdentifier, beneficiary.Address.CountryCode, beneficiary.TransactionNumber });
                 Assert.Equal(description == null ? new[] { "ImpExp_OccasionalBeneficiaryDescription", "ImpExp_OccasionalBeneficiaryIdentifier" } : new string[0],
                     import.Rejects.Select(r => r.Value).Distinct().OrderBy(v => v).ToArray());
+                if (description == null) continue;
+                manager.SaveInstanceChangesToDataSet(beneficiary);
+                manager.SaveAllChangesToDB();
             }
+            var update = new IntegrationStructure();
+            update["ImpExp_OccasionalBeneficiaryDescription"] = "Renamed payee";
+            var updater = new OccasionalBeneficiaryProcessor(new BaseBaseImportProcessor { ImportMode = ImportMode.Update }, update, properties, new BeneficiaryOccasionalThirdPartyManager());
+            Assert.True(updater.PerformProcess(ImportMode.Update));
+            Assert.Equal(new object[] { "Renamed payee", "ID123", "FR" }, new object[] { updater.OccasionalBeneficiary.Description, updater.OccasionalBeneficiary.AdditionalIdentifier, updater.OccasionalBeneficiary.Address.CountryCode });
         }
 
         // Job 4: a transfer's validator runs the general, status and format rules; the AFB160 format
