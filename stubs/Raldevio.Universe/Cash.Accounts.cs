@@ -255,16 +255,89 @@ namespace Raldevio.Universe.Payment.Core.Services.CommonElements
 
 namespace Raldevio.Universe.Payment.Core.Services.MatrixManagement
 {
+    using Raldevio.Universe.Payment.Core.Services.CommonElements;
+
     public interface IMatrixProccesor
     {
         bool ExecMatrix(string trxID, string matrixID);
         bool ExecMatrix(string trxID, string[] listMatrix);
     }
 
-    /// <summary>Runs matrices through a helper (plain stand-in of the matrix engine: nothing is generated).</summary>
+    /// <summary>What a run of one kind of matrix makes: the matrices' table and key column, the tables a
+    /// transfer is written to, and the transfer's category.</summary>
+    public class MatrixProcessorHelper
+    {
+        public string MatrixTable { get; set; }
+        public string MatrixKey { get; set; }
+        public string[] TransferTables { get; set; }
+        public TransactionCategories Category { get; set; }
+    }
+
+    /// <summary>Runs matrices (recurring-payment templates) into transfers.</summary>
     public static class MatrixProcessorFactory
     {
-        public static bool Process(object helper, string[] matrixIds) => helper != null && matrixIds != null;
+        /// <summary>For each listed matrix whose expiry (its next expiry, at first its start date), less its days
+        /// of anticipation, is reached and not past its deadline: writes a transfer of the helper's category whose
+        /// columns take the matrix line's columns of the same name, valued at the expiry, and moves the next expiry
+        /// on by its gap of frequency periods. A matrix without frequency is not run. False when a listed matrix
+        /// does not exist.</summary>
+        public static bool Process(MatrixProcessorHelper helper, string[] matrixIds)
+        {
+            if (helper == null || matrixIds == null) return false;
+            bool own = Database.Instance.CurrentTransaction == null;
+            if (own) Database.Instance.BeginNewTransaction();
+            try
+            {
+                bool found = true;
+                foreach (string id in matrixIds) found &= Run(helper, id);
+                if (own) Database.Instance.CommitTransaction();
+                return found;
+            }
+            catch
+            {
+                if (own) Database.Instance.RollbackTransaction();
+                throw;
+            }
+        }
+
+        static bool Run(MatrixProcessorHelper h, string id)
+        {
+            var matrix = new DataTable();
+            Database.Instance.Fill(matrix, "SELECT * FROM " + h.MatrixTable + " WHERE " + h.MatrixKey + " = @id", new[] { new KeyValuePair<string, object>("@id", id) });
+            if (matrix.Rows.Count == 0) return false;
+            DataRow m = matrix.Rows[0];
+            var frequency = (FrequencyType)Database.GetInt16Value(m["PERIODICITY"]);
+            DateTime expiry = Database.GetDateTimeValue(m["NEXT_EXPIRY"] == DBNull.Value ? m["BEGINNING_DATE"] : m["NEXT_EXPIRY"]);
+            if (frequency == FrequencyType.None || expiry == Database.DATETIME_DEF_VALUE_FOR_DBNULL || expiry.AddDays(-Database.GetInt16Value(m["EXPIRY_ANTICIP"])) > DateTime.Today
+                || (m["DEADLINE"] != DBNull.Value && expiry > Database.GetDateTimeValue(m["DEADLINE"])))
+                return true;
+
+            var own = new Dictionary<string, object>
+            {
+                ["PAYMENT_CODE"] = TransactionCodeManager.GenerateTransactionNumber(Database.GetStringValue(m["CMP_CODE"]), Database.GetStringValue(m["TRANSACTION_CODE"])),
+                ["TYPE"] = (short)h.Category, ["CASH_FLAG"] = (short)0,
+                ["ORIGIN"] = (short)Raldevio.Universe.Payment.Core.Services.TransferManagement.TransferSourceType.Matrix, ["ORIGIN_TEXT"] = id,
+                ["BOOK_DATE"] = DateTime.Today, ["SELL_BY_DATE"] = expiry,
+                ["CREATION_DATE"] = DateTime.Now, ["CREATION_USER_ID"] = Raldevio.Universe.Core.Security.UserManagement.UserManager.Instance.CurrentUserId,
+                ["UPDATE_DATE"] = null, ["UPDATE_USER_ID"] = null,
+            };
+            foreach (string table in h.TransferTables)
+            {
+                var columns = new DataTable();
+                Database.Instance.Fill(columns, "SELECT * FROM " + table + " WHERE 1 = 0");
+                var names = columns.Columns.Cast<DataColumn>().Select(c => c.ColumnName).Where(c => own.ContainsKey(c) || matrix.Columns.Contains(c)).ToList();
+                var ps = names.Select((c, i) => new KeyValuePair<string, object>("@p" + i, own.TryGetValue(c, out object v) ? v : m[c])).ToList();
+                Database.Instance.ExecuteNonQuery("INSERT INTO " + table + " (" + string.Join(",", names.Select(c => "`" + c + "`")) + ") VALUES (" + string.Join(",", ps.Select(p => p.Key)) + ")", ps);
+            }
+
+            int gap = Math.Max(1, (int)Database.GetInt16Value(m["GAP"]));
+            DateTime next = frequency == FrequencyType.Daily ? expiry.AddDays(gap) : frequency == FrequencyType.Weekly ? expiry.AddDays(7 * gap)
+                : frequency == FrequencyType.Monthly ? expiry.AddMonths(gap) : frequency == FrequencyType.Quarterly ? expiry.AddMonths(3 * gap)
+                : frequency == FrequencyType.HalfYearly ? expiry.AddMonths(6 * gap) : expiry.AddYears(gap);
+            Database.Instance.ExecuteNonQuery("UPDATE " + h.MatrixTable + " SET NEXT_EXPIRY = @next WHERE " + h.MatrixKey + " = @id",
+                new[] { new KeyValuePair<string, object>("@next", next), new KeyValuePair<string, object>("@id", id) });
+            return true;
+        }
     }
 }
 

@@ -1,6 +1,6 @@
 // Stand-in for smaller parts of the Raldevio Universe framework that part 002 names: security (plain:
-// every feature allowed), cash transactions and ledger (read from their tables), posting sources,
-// occasional third parties, import plumbing, matrices, localisation and module enums (plain).
+// every feature allowed), the sealing key (a hash of the key values), back-office values, the import mode,
+// module enums and localisation (plain), repository plumbing (plain) and the tables of the domestic matrix run.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -88,9 +88,15 @@ namespace Raldevio.Universe.Kernel.Data
 
 namespace Raldevio.Universe.Payment.Core.Services.WorkFlow.MatrixManagement
 {
-    /// <summary>Helper of the domestic matrix run (plain stand-in of the matrix engine).</summary>
+    using Raldevio.Universe.Payment.Core.Services.MatrixManagement;
+
+    /// <summary>The domestic matrix run: DOMESTIC_MOULD lines make domestic transfers (PAYMENT, DOMESTIC_TRANSFER).</summary>
     public static class DomesticMatrixProcessorFactory
     {
-        public static object GetHelper() => new object();
+        public static MatrixProcessorHelper GetHelper() => new MatrixProcessorHelper
+        {
+            MatrixTable = "DOMESTIC_MOULD", MatrixKey = "MOULD_CODE", TransferTables = new[] { "PAYMENT", "DOMESTIC_TRANSFER" },
+            Category = Raldevio.Universe.Setup.Services.CashFlowModel.TransactionCategories.Domestic,
+        };
     }
 }

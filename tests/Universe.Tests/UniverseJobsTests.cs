@@ -383,13 +383,40 @@ namespace Universe.Tests
             Assert.Equal(new[] { "Y16", "A16", "A16B", "Rent " + Run }, new[] { transfer.TransactionCode, transfer.DebitAccount, transfer.CmpPayeeAccount, transfer.Reasons.Line1 });
         }
 
-        // Job 8: the payment matrix runs for transaction 515 only.
+        // Job 8: the payment matrix runs for transaction 515 only: a due matrix line becomes a domestic transfer
+        // valued at its expiry and the next expiry moves on a period, so a second run makes nothing.
         [Fact]
         public void PaymentMatrix_RunsForTransaction515Only()
         {
+            var matrices = PaymentMatrixManager.Instance;
+            var matrix = matrices.GetNewInstance();
+            matrix.MatrixCode = matrix.Reference = "MAT" + Run;
+            matrix.TransactionCode = "D16";
+            matrix.PayerCode = matrix.ApplicantCode = "C16";
+            matrix.DebitAccount = "A16";
+            matrix.IssuingBranch = "B16";
+            matrix.THPPayeeCode = "T16";
+            matrix.CurrencyCode = "EUR";
+            matrix.TransactionAmount = 42m;
+            matrix.StartDate = DateTime.Today;
+            matrix.Frequency = FrequencyType.Monthly;
+            matrix.Gap = 1;
+            matrices.SaveInstanceChangesToDataSet(matrix);
+            matrices.SaveAllChangesToDB();
+
             var processor = new PaymentMatrixProcessor();
-            Assert.True(processor.ExecMatrix("515", "MAT" + Run));
             Assert.False(processor.ExecMatrix("516", "MAT" + Run));
+            Assert.True(processor.ExecMatrix("515", "MAT" + Run));
+            Assert.True(processor.ExecMatrix("515", "MAT" + Run));
+            var m = new DomesticTransferManager();
+            var f = new DomesticTransferFilter();
+            f.AddExpression(f.ReferenceFilter == "MAT" + Run);
+            m.Load(f);
+            var made = m.GetAccessorForAllInstances().ToList();
+            Assert.Equal(new object[] { 1, 42m, DateTime.Today, "A16", "T16", "B16", TransferSourceType.Matrix },
+                new object[] { made.Count, made[0].Amount, made[0].ValueDate, made[0].DebitAccount, made[0].THPPayeeCode, made[0].IssuingBranch, made[0].Source.Type });
+            matrices.Load();
+            Assert.Equal(DateTime.Today.AddMonths(1), matrices.GetInstance("MAT" + Run).NextExpiry);
         }
 
         // Job 9: the profile of a company and of a third party; a payee without a profile of its own
