@@ -114,7 +114,6 @@ namespace Universe
                         return ok;
                     }
                 case "import-options":
-                    ImportOptionsManager.Instance.Load();
                     Print(ImportOptionsManager.Instance.FindImportOptions(TransactionCodeManager.Instance.GetInstance(a[0], true)));
                     return true;
                 case "archived-thp":

@@ -90,8 +90,11 @@ namespace Raldevio.Universe.Kernel.Entities
         public virtual void Load(TFilter filter, SortExpression sortExpr)
         {
             EnsureCreated();
+            IsLoaded = true;
             DoLoad(filter, sortExpr);
         }
+        /// <summary>Whether the manager has loaded rows (through any filter) yet.</summary>
+        protected bool IsLoaded { get; private set; }
         public void ReLoad() => Load();
 
         /// <summary>Replaces the loaded rows with those the filter selects from the database.</summary>
@@ -338,6 +341,13 @@ namespace Raldevio.Universe.Kernel.Entities
         where TDataSet : DataSet, new()
         where TFilter : BaseFilter, new()
     {
+        /// <summary>A reference list is read whole at its first search when nothing has loaded it before.</summary>
+        public override AnAccessor SearchLoaded(TFilter filter)
+        {
+            if (!IsLoaded) Load();
+            return base.SearchLoaded(filter);
+        }
+
         public class AnAccessor : Accessor { }
     }
 }
