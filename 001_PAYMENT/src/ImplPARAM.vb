@@ -8,39 +8,6 @@ Imports ADODB
 Public Class ImplPARAM
     Inherits BASE
 
-    ''' <summary>
-    ''' A command on p_oConn for p_strSQL, with one "?" parameter per value: Long as adBigInt,
-    ''' anything else as text.
-    ''' </summary>
-    Private Function m_NewCmd(ByRef p_oConn As ADODB.Connection, ByVal p_strSQL As String, ByVal ParamArray p_arrValues() As Object) As ADODB.Command
-        Dim l_oCmd As ADODB.Command = New ADODB.Command
-        InitCommand(l_oCmd, True)
-        l_oCmd.ActiveConnection = p_oConn
-        l_oCmd.CommandText = p_strSQL
-        For Each l_oVal As Object In p_arrValues
-            If TypeOf l_oVal Is Long Then
-                l_oCmd.Parameters.Append(l_oCmd.CreateParameter("", DataTypeEnum.adBigInt, ParameterDirectionEnum.adParamInput, 0, l_oVal))
-            Else
-                l_oCmd.Parameters.Append(l_oCmd.CreateParameter("", DataTypeEnum.adVarWChar, ParameterDirectionEnum.adParamInput, Math.Max(1, Len(l_oVal)), l_oVal))
-            End If
-        Next
-        Return l_oCmd
-    End Function
-
-    ''' <summary>
-    ''' The pagination of a count that takes values: GetPagination runs its count SQL without the
-    ''' command's parameters, so the count runs here and is handed on as a number.
-    ''' </summary>
-    Private Function m_GetPagination(ByVal p_strCurrentPage As String, ByVal p_strPageSize As String, ByVal p_strCountSQL As String, ByRef p_oCmd As ADODB.Command) As String
-        Dim l_oRs As ADODB.Recordset
-        Dim l_lngNb As Long
-        p_oCmd.CommandText = p_strCountSQL
-        l_oRs = p_oCmd.Execute()
-        l_lngNb = CLng(l_oRs.Fields("NUMELMNT").Value)
-        l_oRs.Close()
-        Return GetPagination(p_strCurrentPage, p_strPageSize, "SELECT " & l_lngNb.ToString() & " AS NUMELMNT" & If(Dsn_FiType = 1, "", " FROM DUAL"), p_oCmd, "")
-    End Function
-
 #Region "List Base URL"
     Public Function ImplLstBaseUrl(ByVal p_strCurrentPage As String, ByVal p_strPageSize As String) As String
         Dim l_strXml As New StringBuilder("", 4096)

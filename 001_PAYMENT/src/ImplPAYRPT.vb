@@ -10,25 +10,6 @@ Imports ADODB
 Public Class ImplPAYRPT
     Inherits BASE
 
-    ''' <summary>
-    ''' A command on p_oConn for p_strSQL, with one "?" parameter per value: Long as adBigInt,
-    ''' anything else as text.
-    ''' </summary>
-    Private Function m_NewCmd(ByRef p_oConn As ADODB.Connection, ByVal p_strSQL As String, ByVal ParamArray p_arrValues() As Object) As ADODB.Command
-        Dim l_oCmd As ADODB.Command = New ADODB.Command
-        InitCommand(l_oCmd, True)
-        l_oCmd.ActiveConnection = p_oConn
-        l_oCmd.CommandText = p_strSQL
-        For Each l_oVal As Object In p_arrValues
-            If TypeOf l_oVal Is Long Then
-                l_oCmd.Parameters.Append(l_oCmd.CreateParameter("", DataTypeEnum.adBigInt, ParameterDirectionEnum.adParamInput, 0, l_oVal))
-            Else
-                l_oCmd.Parameters.Append(l_oCmd.CreateParameter("", DataTypeEnum.adVarWChar, ParameterDirectionEnum.adParamInput, Math.Max(1, Len(l_oVal)), l_oVal))
-            End If
-        Next
-        Return l_oCmd
-    End Function
-
 #Region "Chart data"
     ''' <summary>
     ''' p_strType is the transfer type (VIR.VIR_TYPE; 7 reads the payment orders ORDERPAYDATA).
