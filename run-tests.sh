@@ -15,8 +15,9 @@ export MONO_IOMAP=all
 port=${MARIADB_PORT:-3307}
 while (exec 3<>/dev/tcp/127.0.0.1/$port) 2>/dev/null; do port=$((port + 1)); done
 export MARIADB_PORT=$port
-dbdir=$(bash db/start.sh | tail -1) || { echo "database did not start"; exit 1; }
-trap 'bash db/stop.sh "$dbdir"' EXIT
+export MARIADB_DIR=$(mktemp -d /tmp/paydb.XXXXXX)
+trap 'bash db/stop.sh "$MARIADB_DIR"; rm -rf "$MARIADB_DIR" "/tmp/paydb.$port.current"' EXIT
+bash db/start.sh >/dev/null || { tail -n 20 "$MARIADB_DIR"/*.log; echo "database did not start"; exit 1; }
 dotnet build PaymentBackOffice.sln -v q -clp:ErrorsOnly -nologo || { echo "build failed"; exit 1; }
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 passed=0; failed=0; skipped=0; status=0
