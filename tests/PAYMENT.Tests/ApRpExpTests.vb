@@ -3,60 +3,13 @@
 ' write (pending transfers, batches, run states, mandates, objectives) are written here with plain SQL.
 Public Class ApRpExpTests
 
-    Private Shared ReadOnly Cs As String = "Server=127.0.0.1;Port=" & If(Environment.GetEnvironmentVariable("MARIADB_PORT"), "3307") & ";User ID=pay;Password=pay;Database="
     Private ReadOnly m_strEntity As String = "R" & (DateTime.Now.Ticks Mod 10000000).ToString("0000000")
     ' Ids for tables without a generator, and categories no other test uses.
     Private ReadOnly m_iId As Integer = CInt(DateTime.Now.Ticks \ 10 Mod 100000000)
 
-    Private Function NewHost() As Object
-        Dim host As Object = CreateObject("PAYMENT.PAYMENT")
-        host.EntityName = m_strEntity
-        host.UserName = "tester"
-        host.FullUserName = "Test User"
-        host.DsnFi = Cs & "payment"
-        host.DsnFiType = 3
-        host.Dsn = Cs & "payapp"
-        Return host
-    End Function
-
-    Private Shared Function Values(ParamArray p_arrPairs() As String) As Object
-        Dim l_oValues As Object = CreateObject("PAYMENT.REQUESTDATA")
-        For i As Integer = 0 To p_arrPairs.Length - 1 Step 2
-            l_oValues.Add(p_arrPairs(i), p_arrPairs(i + 1))
-        Next
-        Return l_oValues
-    End Function
-
-    ''' <summary>Runs the statements on payment (E stands for the test's entity); returns the last generated id.</summary>
+    ''' <summary>TestDb.Sql, 'E' standing for the test's entity.</summary>
     Private Function Sql(ParamArray p_arrSql() As String) As String
-        Dim l_oCnx As New ADODB.Connection
-        l_oCnx.Open(Cs & "payment")
-        Try
-            For Each l_strSql As String In p_arrSql
-                l_oCnx.Execute(l_strSql.Replace("'E'", "'" & m_strEntity & "'"))
-            Next
-            Return l_oCnx.Execute("SELECT LAST_INSERT_ID() AS ID").Fields("ID").Value.ToString()
-        Finally
-            l_oCnx.Close()
-        End Try
-    End Function
-
-    Private Function Scalar(ByVal p_strSql As String) As String
-        Dim l_oCnx As New ADODB.Connection
-        l_oCnx.Open(Cs & "payment")
-        Try
-            Dim l_oRs As ADODB.Recordset = l_oCnx.Execute(p_strSql.Replace("'E'", "'" & m_strEntity & "'"))
-            Return If(l_oRs.EOF, Nothing, l_oRs.Fields(0).Value.ToString())
-        Finally
-            l_oCnx.Close()
-        End Try
-    End Function
-
-    Private Shared Function Tag(ByVal p_strXml As String, ByVal p_strTag As String) As String
-        Dim l_iStart As Integer = p_strXml.IndexOf("<" & p_strTag & ">")
-        If l_iStart < 0 Then Return Nothing
-        l_iStart += p_strTag.Length + 2
-        Return p_strXml.Substring(l_iStart, p_strXml.IndexOf("</" & p_strTag & ">", l_iStart) - l_iStart).Replace("<![CDATA[", "").Replace("]]>", "")
+        Return TestDb.Sql(p_arrSql.Select(Function(s) s.Replace("'E'", "'" & m_strEntity & "'")).ToArray())
     End Function
 
     Private Shared Function Selected(ByVal p_strId As String) As Object
@@ -65,13 +18,13 @@ Public Class ApRpExpTests
 
     <Fact>
     Public Sub SeriesAreViewedChangedAndOnlyInactiveOnesDeleted()
-        Dim series As Object = NewHost().AP().APSERIES()
+        Dim series As Object = NewHost(m_strEntity).AP().APSERIES()
         Dim id As String = series.CreateSerie(Values("APLABEL", "s1", "DATATYPE", "1", "APLEVEL", "0", "APSTATUS", "1", "IDCATLST", "11,12")).ToString()
         Assert.Equal(id, Tag(series.LstSeries("1", "10"), "id"))
         Assert.False(series.ModSerie(Values("IDAP", id, "APLABEL", "s2", "DATATYPE", "2", "APLEVEL", "1", "RESTART", "1", "IDCATLST", "13"), 1S))
         Dim view As String = series.ViewSerie("MOD", id)
         Assert.Equal({"s2", "2", "1", "0", "1"}, {Tag(view, "label"), Tag(view, "datatype"), Tag(view, "level"), Tag(view, "status"), Tag(view, "restart")})
-        Assert.Equal("13", Scalar("SELECT GROUP_CONCAT(IDCAT) FROM AP_CAT WHERE IDAP = " & id))
+        Assert.Equal("13", Sql("SELECT GROUP_CONCAT(IDCAT) FROM AP_CAT WHERE IDAP = " & id))
 
         Assert.False(series.ChgStatusSerie(Selected(id), 1))
         Assert.False(series.DelSerie(Selected(id)))
@@ -83,7 +36,7 @@ Public Class ApRpExpTests
 
     <Fact>
     Public Sub TasksArePlannedSortedChangedAndDeleted()
-        Dim ap As Object = NewHost().AP()
+        Dim ap As Object = NewHost(m_strEntity).AP()
         Dim idAp As String = ap.APSERIES().CreateSerie(Values("APLABEL", "s", "DATATYPE", "1", "APLEVEL", "0")).ToString()
         Dim tasks As Object = ap.APTASK()
         Dim idCtrl As String = tasks.CreateTask(Values("IDAP", idAp, "TASKRANK", "1", "TASKLABEL", "ctrl", "TASKTYPE", "2", "RUNTASK", "0",
@@ -91,13 +44,13 @@ Public Class ApRpExpTests
         Dim idExp As String = tasks.CreateTask(Values("IDAP", idAp, "TASKRANK", "2", "TASKLABEL", "exp", "TASKTYPE", "5", "RUNTASK", "1")).ToString()
         Dim view As String = tasks.ViewTask("MODTASK", Values("IDAP", idAp, "IDTASK", idCtrl, "DATATYPE", "1", "APLEVEL", "0"))
         Assert.Equal({"05/05/2030", "10:30", "2", "1"}, {Tag(view, "startdate"), Tag(view, "starthour"), Tag(view, "p1_week"), Tag(view, "ctrlrpt")})
-        Assert.Equal("2030-05-05 10:30:00", Scalar("SELECT DATE_FORMAT(STARTDAYHOUR, '%Y-%m-%d %H:%i:%s') FROM AP_TASK_CAL WHERE IDTASK = " & idCtrl))
+        Assert.Equal("2030-05-05 10:30:00", Sql("SELECT DATE_FORMAT(STARTDAYHOUR, '%Y-%m-%d %H:%i:%s') FROM AP_TASK_CAL WHERE IDTASK = " & idCtrl))
 
         Assert.False(tasks.SortTask(idAp, "1", "DOWN"))
         Assert.Equal(idExp, Tag(tasks.LstTasks("1", "10", idAp), "id"))
         Assert.False(tasks.ModTask(Values("IDAP", idAp, "IDTASK", idCtrl, "TASKTYPE", "2", "RUNTASK", "1", "ctrlrpt", "0")))
         Assert.Equal("0", Tag(tasks.ViewTask("MODTASK", Values("IDAP", idAp, "IDTASK", idCtrl, "DATATYPE", "1", "APLEVEL", "0")), "ctrlrpt"))
-        Assert.Equal("0", Scalar("SELECT COUNT(*) FROM AP_TASK_CAL WHERE IDTASK = " & idCtrl))
+        Assert.Equal("0", Sql("SELECT COUNT(*) FROM AP_TASK_CAL WHERE IDTASK = " & idCtrl))
 
         Assert.False(tasks.DelTask(Values("IDAP", idAp, "NB_REF", "x&id=" & idExp)))
         Dim lst As String = tasks.LstTasks("1", "10", idAp)
@@ -106,7 +59,7 @@ Public Class ApRpExpTests
 
     <Fact>
     Public Sub PurgesArePlannedChangedAndOnlyInactiveOnesDeleted()
-        Dim purges As Object = NewHost().AP().APPURGE()
+        Dim purges As Object = NewHost(m_strEntity).AP().APPURGE()
         Dim id As String = purges.CreatePurge(Values("APLABEL", "p", "DATATYPE", "2", "APSTATUS", "1", "IDCATLST", "21", "STARTDATE", "05/05/2030",
                                                     "STARTHOUR", "08:15", "PERIOD", "0", "P0_DAYS", "1", "trncreanum", "30", "trncreasel", "0")).ToString()
         Assert.Equal(id, Tag(purges.LstPurge("1", "10"), "id"))
@@ -127,7 +80,7 @@ Public Class ApRpExpTests
 
     <Fact>
     Public Sub RunAssociatesPendingTransfersWithTheirSeriesAndQueuesTheTasks()
-        Dim ap As Object = NewHost().AP()
+        Dim ap As Object = NewHost(m_strEntity).AP()
         Dim idAp As String = ap.APSERIES().CreateSerie(Values("APLABEL", "run", "DATATYPE", "2", "APLEVEL", "0", "APSTATUS", "1", "IDCATLST", m_iId.ToString())).ToString()
         Dim idTask As String = ap.APTASK().CreateTask(Values("IDAP", idAp, "TASKRANK", "1", "TASKLABEL", "ctrl", "TASKTYPE", "2", "RUNTASK", "1")).ToString()
         Sql("INSERT INTO VIR_TMP (VPNAME,IDCAT,VIR_TYPE,VUNAME) VALUES ('E'," & m_iId & ",2,'u1'),('E'," & m_iId & ",2,'u1')")
@@ -136,14 +89,14 @@ Public Class ApRpExpTests
         Dim nb As Integer = 0
         Assert.False(run.AssoBatchWithAp(nb))
         Assert.Equal(1, nb)
-        Dim idBatch As String = Scalar("SELECT IDBATCH FROM AP_EXEC WHERE IDAP = " & idAp)
-        Assert.Equal("2 vdom", Scalar("SELECT CONCAT(COUNT(*), ' ', MAX(PAYBATCH.IMPTYPE)) FROM VIR_TMP, PAYBATCH WHERE PAYBATCH.IDBATCH = VIR_TMP.IDBATCH AND VIR_TMP.IDBATCH = " & idBatch))
+        Dim idBatch As String = Sql("SELECT IDBATCH FROM AP_EXEC WHERE IDAP = " & idAp)
+        Assert.Equal("2 vdom", Sql("SELECT CONCAT(COUNT(*), ' ', MAX(PAYBATCH.IMPTYPE)) FROM VIR_TMP, PAYBATCH WHERE PAYBATCH.IDBATCH = VIR_TMP.IDBATCH AND VIR_TMP.IDBATCH = " & idBatch))
 
         Dim warning As String = Nothing
         Assert.False(run.RunApSeries("http://localhost:8080/pay", warning))
         Assert.Equal("", warning)
         Assert.Equal(":/APTFRFRS?IDBATCH=" & idBatch & "&TASKTYPE=2&IDTASK=" & idTask & "&TRANSPORT_PROTOCOL=http&SERVER_PORT=8080&SERVER_NAME=localhost u1",
-                     Scalar("SELECT CONCAT(HTTPREQUEST, ' ', VUNAME) FROM JOBASYNC WHERE VPNAME = 'E'"))
+                     Sql("SELECT CONCAT(HTTPREQUEST, ' ', VUNAME) FROM JOBASYNC WHERE VPNAME = 'E'"))
         Assert.Equal(idBatch, Tag(ap.APSERIES().LstHstSeries("1", "10"), "idbatch"))
         Dim hst As String = ap.APSERIES().EditHstSeries(idAp, idBatch, "1", "10")
         Assert.Equal({"ctrl", "0", idTask}, {Tag(hst, "label"), Tag(hst, "s"), Tag(hst, "idtask")})
@@ -151,7 +104,7 @@ Public Class ApRpExpTests
 
     <Fact>
     Public Sub StoppedRunIsStoppedAndItsFailedTaskRestarted()
-        Dim series As Object = NewHost().AP().APSERIES()
+        Dim series As Object = NewHost(m_strEntity).AP().APSERIES()
         Dim idAp As String = series.CreateSerie(Values("APLABEL", "s", "DATATYPE", "1", "APLEVEL", "0", "APSTATUS", "1")).ToString()
         ' A run the task runner left waiting (AP_EXEC 5) on a failed task (history 3) of a held batch (3).
         Dim idBatch As String = Sql("INSERT INTO PAYBATCH (STATUS,IMPLEVEL) VALUES (3,0)")
@@ -160,17 +113,17 @@ Public Class ApRpExpTests
         Dim state As String = "SELECT CONCAT(E.STATUS, ' ', B.STATUS, ' ', H.STATUS) FROM AP_EXEC E, PAYBATCH B, AP_EXEC_HST H WHERE E.IDBATCH = B.IDBATCH AND H.IDBATCH = B.IDBATCH AND B.IDBATCH = " & idBatch
 
         series.StopSerieNow(idAp, idBatch)
-        Assert.Equal("7 2 3", Scalar(state))
-        Assert.Equal("6 tester", Scalar("SELECT CONCAT(STATUS, ' ', STATUS_VUNAME) FROM STATUS_PAYBATCH WHERE IDBATCH = " & idBatch))
+        Assert.Equal("7 2 3", Sql(state))
+        Assert.Equal("6 tester", Sql("SELECT CONCAT(STATUS, ' ', STATUS_VUNAME) FROM STATUS_PAYBATCH WHERE IDBATCH = " & idBatch))
 
         Sql("UPDATE AP_EXEC SET STATUS = 5 WHERE IDBATCH = " & idBatch, "UPDATE PAYBATCH SET STATUS = 3 WHERE IDBATCH = " & idBatch)
         series.StartTaskNow(idAp, idBatch, "77")
-        Assert.Equal("6 1 0", Scalar(state))
+        Assert.Equal("6 1 0", Sql(state))
     End Sub
 
     <Fact>
     Public Sub PurgeRunDeletesWhatEachActivePurgeSelects()
-        Dim ap As Object = NewHost().AP()
+        Dim ap As Object = NewHost(m_strEntity).AP()
         Dim planned() As String = {"APSTATUS", "1", "STARTDATE", "01/01/2020", "STARTHOUR", "00:00", "PERIOD", "0"}
         ap.APPURGE().CreatePurge(Values(planned.Concat({"APLABEL", "vir", "DATATYPE", "2", "IDCATLST", m_iId.ToString(), "trncreanum", "10", "trncreasel", "0"}).ToArray()))
         ap.APPURGE().CreatePurge(Values(planned.Concat({"APLABEL", "benef", "DATATYPE", "0", "benefinactnum", "5", "benefinactsel", "0"}).ToArray()))
@@ -186,14 +139,14 @@ Public Class ApRpExpTests
         For Each level As String In {"VIR", "BENEF", "MANDAT"}
             Assert.False(run.RunApPurges(level))
         Next
-        Assert.Equal("NEW,OTHERCAT", Scalar("SELECT GROUP_CONCAT(REFERENCE ORDER BY REFERENCE) FROM VIR WHERE VIR_TYPE = 2 AND VPNAME = 'E'"))
-        Assert.Equal("NEW,USED", Scalar("SELECT GROUP_CONCAT(BENEF_NAME ORDER BY BENEF_NAME) FROM BENEF WHERE VPNAME = 'E'"))
-        Assert.Equal("NEW", Scalar("SELECT GROUP_CONCAT(REFERENCE) FROM MANDAT WHERE VPNAME = 'E'"))
+        Assert.Equal("NEW,OTHERCAT", Sql("SELECT GROUP_CONCAT(REFERENCE ORDER BY REFERENCE) FROM VIR WHERE VIR_TYPE = 2 AND VPNAME = 'E'"))
+        Assert.Equal("NEW,USED", Sql("SELECT GROUP_CONCAT(BENEF_NAME ORDER BY BENEF_NAME) FROM BENEF WHERE VPNAME = 'E'"))
+        Assert.Equal("NEW", Sql("SELECT GROUP_CONCAT(REFERENCE) FROM MANDAT WHERE VPNAME = 'E'"))
     End Sub
 
     <Fact>
     Public Sub PaymentCentreGetsABatchPerSeriesWithWaitingOrders()
-        Dim host As Object = NewHost()
+        Dim host As Object = NewHost(m_strEntity)
         Dim subsidiary As String = "S" & m_strEntity.Substring(1)
         Sql("INSERT INTO ENTITE (VPNAME,IS_CP,NAME_CP) VALUES ('E',1,NULL),('" & subsidiary & "',0,'E')",
             "INSERT INTO ORDERPAYDATA (VPNAME,STATUS,IDCAT) VALUES ('" & subsidiary & "',14," & m_iId & ")")
@@ -202,8 +155,8 @@ Public Class ApRpExpTests
         Dim run As Object = host.AP().APRUN()
         Dim idBatch As String = Nothing
         run.GenIdBatch(m_strEntity, "cpuser", idBatch)
-        Assert.Equal(Scalar("SELECT IDBATCH FROM AP_EXEC WHERE IDAP = " & idAp), idBatch)
-        Assert.Equal("op cpuser 0", Scalar("SELECT CONCAT(IMPTYPE, ' ', VUNAME, ' ', STATUS) FROM PAYBATCH WHERE IDBATCH = " & idBatch))
+        Assert.Equal(Sql("SELECT IDBATCH FROM AP_EXEC WHERE IDAP = " & idAp), idBatch)
+        Assert.Equal("op cpuser 0", Sql("SELECT CONCAT(IMPTYPE, ' ', VUNAME, ' ', STATUS) FROM PAYBATCH WHERE IDBATCH = " & idBatch))
         ' An entity that is no payment centre gets none.
         run.GenIdBatch(subsidiary, "u", idBatch)
         Assert.Equal("", idBatch)
@@ -213,9 +166,9 @@ Public Class ApRpExpTests
     Public Sub MandatesPastTheirTermAreClosedAndNotified()
         Sql("INSERT INTO MANDAT (VPNAME,REFERENCE,STATUS,DATE_SIGN) VALUES ('E','RUM-OLD',1,'1971-01-01'),('E','RUM-NEW',1,NOW())")
         Dim notif As Object = Values()
-        NewHost().AP().APRUN().RunCloseMandat(600, 0, notif)
+        NewHost(m_strEntity).AP().APRUN().RunCloseMandat(600, 0, notif)
         Assert.Equal("RUM-OLD" & Environment.NewLine, notif.Item(m_strEntity))
-        Assert.Equal("RUM-NEW 1,RUM-OLD 5 7", Scalar("SELECT GROUP_CONCAT(CONCAT_WS(' ', REFERENCE, STATUS, ID_LAST_ACTION) ORDER BY REFERENCE) FROM MANDAT WHERE VPNAME = 'E'"))
+        Assert.Equal("RUM-NEW 1,RUM-OLD 5 7", Sql("SELECT GROUP_CONCAT(CONCAT_WS(' ', REFERENCE, STATUS, ID_LAST_ACTION) ORDER BY REFERENCE) FROM MANDAT WHERE VPNAME = 'E'"))
     End Sub
 
     <Fact>
@@ -229,9 +182,9 @@ Public Class ApRpExpTests
                              String.Format(payment, "C1", "", "USD", "X") & String.Format(payment, "C1", "", "EUR", "X") & "</payment_list>")
         Sql("INSERT INTO ENTITE (VPNAME,IS_CP) VALUES ('E',0)")
 
-        Dim run As Object = NewHost().AP().APRUN()
+        Dim run As Object = NewHost(m_strEntity).AP().APRUN()
         Dim files() As String = run.SplitXmlFile(dir, input, "NYNN", "").ToString().Split("?"c)
-        Dim idFile As String = Scalar("SELECT MAX(IDFILE) FROM PAYORIFILE WHERE FILENAME = '" & input & "'")
+        Dim idFile As String = Sql("SELECT MAX(IDFILE) FROM PAYORIFILE WHERE FILENAME = '" & input & "'")
         Assert.Equal({"[" & m_strEntity & "][tester]", "[OTHER][bob]", "[" & m_strEntity & "][tester]"}, files.Select(Function(f) f.Substring(dir.Length, f.LastIndexOf("]"c) + 1 - dir.Length)).ToArray())
         Dim first As New Xml.XmlDocument
         first.Load(files(0))
@@ -255,18 +208,18 @@ Public Class ApRpExpTests
         Dim lastPool As String = "SELECT GROUP_CONCAT(CONCAT(ROUND(POURCENT), ' ', ROUND(TOTAL_CIBLE)) ORDER BY IDCPTEPOOL SEPARATOR '|') FROM RP_OBJECTIF_JOB_POOL WHERE IDJOB = (SELECT MAX(IDJOB) FROM RP_OBJECTIF_JOB WHERE IDOBJ = " & pool & ")"
         Dim lastQuota As String = "SELECT GROUP_CONCAT(ROUND(QUOTA) ORDER BY IDCPTEQUOTA SEPARATOR '|') FROM RP_OBJECTIF_JOB_QUOTA WHERE IDJOB = (SELECT MAX(IDJOB) FROM RP_OBJECTIF_JOB WHERE IDOBJ = " & quota & ")"
 
-        Dim rp As Object = NewHost().RP().RPObjectif()
+        Dim rp As Object = NewHost(m_strEntity).RP().RPObjectif()
         Assert.True(rp.RunPool(pool))
-        Assert.Equal("25 240|75 160", Scalar(lastPool))
+        Assert.Equal("25 240|75 160", Sql(lastPool))
         Assert.True(rp.RunQuota(quota))
-        Assert.Equal("1|100", Scalar(lastQuota))
+        Assert.Equal("1|100", Sql(lastQuota))
         ' The daily task calculates only the objectives not yet calculated today.
         Assert.True(rp.RunObjectifTask())
-        Assert.Equal("1 1 1", Scalar("SELECT GROUP_CONCAT(N ORDER BY IDOBJ SEPARATOR ' ') FROM (SELECT IDOBJ, COUNT(*) AS N FROM RP_OBJECTIF_JOB WHERE IDOBJ IN (" & pool & "," & quota & "," & fresh & ") GROUP BY IDOBJ) J"))
+        Assert.Equal("1 1 1", Sql("SELECT GROUP_CONCAT(N ORDER BY IDOBJ SEPARATOR ' ') FROM (SELECT IDOBJ, COUNT(*) AS N FROM RP_OBJECTIF_JOB WHERE IDOBJ IN (" & pool & "," & quota & "," & fresh & ") GROUP BY IDOBJ) J"))
         Assert.True(rp.RunAllPools())
-        Assert.Equal("25 240|75 160", Scalar(lastPool))
+        Assert.Equal("25 240|75 160", Sql(lastPool))
         Assert.True(rp.RunAllQuotas())
-        Assert.Equal("1|100", Scalar(lastQuota))
+        Assert.Equal("1|100", Sql(lastQuota))
     End Sub
 
     <Fact>
@@ -281,16 +234,16 @@ Public Class ApRpExpTests
             "INSERT INTO RP_SCHEMA_REGLE_AFF (IDAFF,IDREG,PAYEUR,BANQUE,CPTE,IDNUM) VALUES (1," & idSch & ",'P1','B9','C9',5)")
         Dim rows As String = "SELECT GROUP_CONCAT(CONCAT_WS(' ', STATUS, ACCT_FROM, BANKEMET) ORDER BY IDCAT SEPARATOR '|') FROM VIR_TMP WHERE IDBATCH = " & idBatch
 
-        Dim rp As Object = NewHost().RP().RPSchema()
+        Dim rp As Object = NewHost(m_strEntity).RP().RPSchema()
         Dim xml As String = ""
         Assert.True(rp.RunSimulations(idSch.ToString(), idBatch, xml))
         Assert.Equal({"by category", "1", "100", "C9"}, {Tag(xml, "libelle"), Tag(xml, "vir_rep"), Tag(xml, "mnt_rep"), xml.Split("'"c)(5)})
-        Assert.Equal("12 " & acct & "|12 " & acct, Scalar(rows))
+        Assert.Equal("12 " & acct & "|12 " & acct, Sql(rows))
 
         xml = ""
         Assert.True(rp.RunSchema(idSch, idBatch, xml))
         Assert.Equal("1", Tag(xml, "vir_rep"))
-        Assert.Equal("1 C9 B9|11 " & acct, Scalar(rows))
+        Assert.Equal("1 C9 B9|11 " & acct, Sql(rows))
         ' Nothing is left waiting for allocation in the batch now.
         xml = ""
         Assert.True(rp.RunSimulations(idSch.ToString(), idBatch, xml))
@@ -299,13 +252,13 @@ Public Class ApRpExpTests
 
     <Fact>
     Public Sub ExportModelsAreKeptAndTheIntermediateFileWrittenWithOne()
-        Dim exp As Object = NewHost().EXPORTATION()
+        Dim exp As Object = NewHost(m_strEntity).EXPORTATION()
         Assert.Equal(0, exp.CreateModel("mdt", "1", "-2", "701:724", "YESBYUSER"))
         Assert.Equal(2, exp.CreateModel("mdt", "1", "-2", "701"))
         Assert.Equal(1, exp.CreateModel("", "1", "-2", "701"))
-        Dim pid As String = Scalar("SELECT PID FROM PATTERNEXP WHERE DEFAULTPATTERN = 1 AND VPNAME = 'E'")
+        Dim pid As String = Sql("SELECT PID FROM PATTERNEXP WHERE DEFAULTPATTERN = 1 AND VPNAME = 'E'")
         exp.UpdateModel(pid, "701:723", "NOBYUSER")
-        Assert.Equal("0 MANDAT.REFERENCE,MANDAT.PAYE", Scalar("SELECT CONCAT(DEFAULTPATTERN, ' ', GROUP_CONCAT(FIELDNAME ORDER BY XMLID)) FROM PATTERNEXP, PATTERNEXPELMNT WHERE PATTERNEXPELMNT.PID = PATTERNEXP.PID AND PATTERNEXP.PID = " & pid & " GROUP BY DEFAULTPATTERN"))
+        Assert.Equal("0 MANDAT.REFERENCE,MANDAT.PAYE", Sql("SELECT CONCAT(DEFAULTPATTERN, ' ', GROUP_CONCAT(FIELDNAME ORDER BY XMLID)) FROM PATTERNEXP, PATTERNEXPELMNT WHERE PATTERNEXPELMNT.PID = PATTERNEXP.PID AND PATTERNEXP.PID = " & pid & " GROUP BY DEFAULTPATTERN"))
 
         Sql("INSERT INTO MANDAT (VPNAME,REFERENCE,PAYE,STATUS) VALUES ('E','RUM-1','CRED',1)")
         Dim file As String = IO.Path.GetTempFileName()
@@ -326,11 +279,11 @@ Public Class ApRpExpTests
         Environment.SetEnvironmentVariable("TRANSCODAGE_FILE", transco)
         Try
             IO.File.WriteAllText(transco, "<transcodage><table name=""CATTRNFLUX""><code in=""0""/></table></transcodage>")
-            Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() NewHost().EXPORTATION().GenXuPrevFile(xu, Values("TYPETRANS", "VTS")))
+            Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() NewHost(m_strEntity).EXPORTATION().GenXuPrevFile(xu, Values("TYPETRANS", "VTS")))
             Assert.Contains("Translation of Transaction category (" & m_iId & ") not found", ex.GetBaseException().Message)
 
             IO.File.WriteAllText(transco, "<transcodage><table name=""CATTRNFLUX""><code in=""" & m_iId & """ out=""FLUXA""/></table></transcodage>")
-            NewHost().EXPORTATION().GenXuPrevFile(xu, Values("TYPETRANS", "VTS"))
+            NewHost(m_strEntity).EXPORTATION().GenXuPrevFile(xu, Values("TYPETRANS", "VTS"))
             Assert.Equal({acct.PadRight(30) & "FLUXA     " & "12,50000".PadRight(15) & "EUR06052030" & id.PadRight(35) & "MANUAL    "}, IO.File.ReadAllLines(xu))
         Finally
             Environment.SetEnvironmentVariable("TRANSCODAGE_FILE", Nothing)
@@ -342,7 +295,7 @@ Public Class ApRpExpTests
         Dim id As String = Sql("INSERT INTO MANDAT (VPNAME,REFERENCE,PAYEUR,PAYE,STATUS,RECURRENCE,IDCREAN,DATE_SIGN) VALUES ('E','RUM-X','DEB1','CRED',1,0,'FR12ZZZ123456','2026-03-01')")
         Sql("INSERT INTO BENEF (VPNAME,BENEF_NAME,BENEF_BANK_COUNTRY,BENEF_RIB) VALUES ('E','DEB1','FR','30001007941234567890185')")
         Dim file As String = IO.Path.GetTempFileName()
-        Dim exp As Object = NewHost().EXPORTATION()
+        Dim exp As Object = NewHost(m_strEntity).EXPORTATION()
         exp.GenMdteExternFile(file, Values("FORMAT", "4", "TYPE", "MANDAT"))
         Assert.Equal({"1" & Space(9) & "CRED    " & "RUM-X".PadRight(35) & "FR12ZZZ" & "123456".PadRight(28) & "DEB1      " & "FR7630001007941234567890185".PadRight(35) & "1" & "01032026" & Space(35) &
                       "RUM-X".PadRight(35) & "123456".PadRight(35) & id.PadRight(35)}, IO.File.ReadAllLines(file))
@@ -351,7 +304,7 @@ Public Class ApRpExpTests
 
     <Fact>
     Public Sub IbanKeyTakesTheCountryOfTheSecondBicFirst()
-        Dim tools As Object = NewHost().TOOLS()
+        Dim tools As Object = NewHost(m_strEntity).TOOLS()
         Assert.Equal("76", tools.IBANKey("30001007941234567890185", "", "DEUTDEFF", "BDFEFRPP"))
         Assert.Equal("36", tools.IBANKey("30001007941234567890185", "", "DEUTDEFF", ""))
     End Sub

@@ -3,38 +3,8 @@
 ' calendars, categories, models, profiles, transfers) are written with plain SQL.
 Public Class CoverageTests
 
-    Private Shared ReadOnly Cs As String = "Server=127.0.0.1;Port=" & If(Environment.GetEnvironmentVariable("MARIADB_PORT"), "3307") & ";User ID=pay;Password=pay;Database="
     Private ReadOnly m_lngId As Long = DateTime.Now.Ticks Mod 10000000
     Private ReadOnly m_strEntity As String = "V" & m_lngId.ToString("0000000")
-
-    Private Function NewHost() As Object
-        Dim host As Object = CreateObject("PAYMENT.PAYMENT")
-        host.EntityName = m_strEntity
-        host.FullEntityName = "Test Entity"
-        host.UserName = "tester"
-        host.FullUserName = "Test User"
-        host.DsnFi = Cs & "payment"
-        host.DsnFiType = 3
-        host.Dsn = Cs & "payapp"
-        host.InstallPath = IO.Path.GetDirectoryName(GetType(Global.PAYMENT.PAYMENT).Assembly.Location)
-        Return host
-    End Function
-
-    ''' <summary>Runs the statements on payment; returns the first column of the last one's first row, else the last generated id.</summary>
-    Private Shared Function Sql(ParamArray p_arrSql() As String) As String
-        Dim l_oCnx As New ADODB.Connection
-        l_oCnx.Open(Cs & "payment")
-        Try
-            Dim l_oRs As ADODB.Recordset = Nothing
-            For Each l_strSql As String In p_arrSql
-                l_oRs = l_oCnx.Execute(l_strSql)
-            Next
-            If l_oRs IsNot Nothing AndAlso l_oRs.State = 1 AndAlso Not l_oRs.EOF Then Return l_oRs.Fields(0).Value.ToString()
-            Return l_oCnx.Execute("SELECT LAST_INSERT_ID() AS ID").Fields("ID").Value.ToString()
-        Finally
-            l_oCnx.Close()
-        End Try
-    End Function
 
     <Fact>
     Public Sub EnrichmentFillsTheEmptyFieldsOfABatchFromItsImportModel()
@@ -42,7 +12,7 @@ Public Class CoverageTests
         Sql("INSERT INTO CAT_TRANS_PAY (IDCAT,VPNAME,TYPETRANS,LIBELLE) VALUES (" & m_lngId & ",'" & e & "',2,'Suppliers')",
             "INSERT INTO VIR_TEMPLATE (VPNAME,VIR_TYPE,AS_IMPORT,TEMPLATE_NAME,IDCAT,DONORDRE,REFERENCE,MOTIF,IMP_FRAIS) VALUES ('" & e & "',2,1,'M1'," & m_lngId & ",'D1','TPLREF','model',2)",
             "INSERT INTO VIR_TMP (VPNAME,VIR_TYPE,IDBATCH,IDCAT,BANKEMET,DONORDRE,ACCT_FROM,PAYE,MOTIF) VALUES ('" & e & "',2," & m_lngId & "," & m_lngId & ",'B1','D1','A1','P1','own')")
-        Dim imp As Object = NewHost().IMPORTATION()
+        Dim imp As Object = NewHost(m_strEntity).IMPORTATION()
         Assert.True(imp.Enrichment("vdom", m_lngId, "0", "", "0", "1", ""))
         Assert.Equal("TPLREF|own|2", Sql("SELECT CONCAT_WS('|',REFERENCE,MOTIF,IMP_FRAIS) FROM VIR_TMP WHERE IDBATCH = " & m_lngId))
         Sql("UPDATE VIR_TMP SET DONORDRE = 'D2' WHERE IDBATCH = " & m_lngId)
@@ -53,7 +23,7 @@ Public Class CoverageTests
     Public Sub CheckErrCountsThePaymentsOfARejectFile()
         Dim file As String = IO.Path.GetTempFileName()
         IO.File.WriteAllText(file, "<?xml version=""1.0"" encoding=""UTF-8""?><root origin_application=""XBE""><payment><id>1</id></payment><payment><id>2</id></payment></root>")
-        Assert.Equal(2, NewHost().IMPORTATION().CheckErr(file))
+        Assert.Equal(2, NewHost(m_strEntity).IMPORTATION().CheckErr(file))
     End Sub
 
     <Fact>
@@ -73,7 +43,7 @@ Public Class CoverageTests
             ids(i) = Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,IDBATCH,IDCAT,AMOUNT,CURRENCY_AMOUNT,BANKEMET,OP_DATE,VAL_DATE) VALUES ('" & e & "',2,1," &
                          If(i = 0, m_lngId.ToString(), "NULL") & "," & m_lngId & ",10,'EUR','B" & e & "','2030-02-" & (2 + 7 * i).ToString("00") & "','2030-02-04')")
         Next
-        Dim cot As Object = NewHost().CUTOFFTIME()
+        Dim cot As Object = NewHost(m_strEntity).CUTOFFTIME()
         Assert.True(cot.CalculDateExecutionBatch(m_lngId))
         Assert.True(cot.CalculDateExecutionVir(ids(1)))
         Assert.True(cot.CalculDateExecutionVirByWhere("VIR.IDTRSVIR = " & ids(2)))
@@ -98,7 +68,7 @@ Public Class CoverageTests
     Public Sub CounterpartNamesOfAnEntityComeFromItsCentralPayer()
         Sql("INSERT INTO ENTITE (VPNAME,NAME_CP) VALUES ('" & m_strEntity & "','P" & m_strEntity & "')",
             "INSERT INTO ENTITE (VPNAME,NOM,IS_CP) VALUES ('P" & m_strEntity & "','Central payer',1)")
-        Dim host As Object = NewHost()
+        Dim host As Object = NewHost(m_strEntity)
         host.CPType = 2
         Dim orderpay As Object = host.ORDERPAY()
         Assert.Equal("P" & m_strEntity, orderpay.CPEntityName(m_strEntity))
@@ -109,7 +79,7 @@ Public Class CoverageTests
     Public Sub DelMandatDeletesTheSelectedInactiveSeries()
         Sql("INSERT INTO PRF (IDPRF,PROFIL,VPNAME) VALUES (" & m_lngId & ",'mandates','" & m_strEntity & "')",
             "INSERT INTO PRF_FN (IDPRF,FNNAME) VALUES (" & m_lngId & ",'PAYMDTE')")
-        Dim host As Object = NewHost()
+        Dim host As Object = NewHost(m_strEntity)
         Dim values As Object = CreateObject("PAYMENT.REQUESTDATA")
         values.Add("APLABEL", "serie") : values.Add("DATATYPE", "1") : values.Add("APLEVEL", "0")
         Dim id As String = host.AP().APSERIES().CreateSerie(values).ToString()

@@ -3,30 +3,8 @@
 ' profile, calendar) are written with plain SQL.
 Public Class ImpTests
 
-    Private Shared ReadOnly Cs As String = "Server=127.0.0.1;Port=" & If(Environment.GetEnvironmentVariable("MARIADB_PORT"), "3307") & ";User ID=pay;Password=pay;Database="
     Private ReadOnly m_strEntity As String = "I" & (DateTime.Now.Ticks Mod 10000000).ToString("0000000")
     Private ReadOnly m_strDir As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), m_strEntity)).FullName
-
-    Private Function NewHost() As Object
-        Dim host As Object = CreateObject("PAYMENT.PAYMENT")
-        host.EntityName = m_strEntity
-        host.UserName = "u" & m_strEntity
-        host.FullUserName = "Test User"
-        host.DsnFi = Cs & "payment"
-        host.DsnFiType = 3
-        host.Dsn = Cs & "payapp"
-        host.InstallPath = IO.Path.GetDirectoryName(GetType(Global.PAYMENT.PAYMENT).Assembly.Location)
-        Return host
-    End Function
-
-    Private Shared Sub Sql(ByVal p_strDb As String, ParamArray p_arrSql() As String)
-        Dim l_oCnx As New ADODB.Connection
-        l_oCnx.Open(Cs & p_strDb)
-        For Each l_strSql As String In p_arrSql
-            l_oCnx.Execute(l_strSql)
-        Next
-        l_oCnx.Close()
-    End Sub
 
     Private Function File(ByVal p_strName As String, ByVal p_strXml As String) As String
         Dim l_strPath As String = IO.Path.Combine(m_strDir, p_strName)
@@ -44,7 +22,7 @@ Public Class ImpTests
     <Fact>
     Public Sub BeneficiariesWithIbansAreCreatedWithTheirNationalAccounts()
         Dim l_iCrea, l_iMod, l_iRej As Integer
-        Dim imp As Object = NewHost().IMPORTATION()
+        Dim imp As Object = NewHost(m_strEntity, "u" & m_strEntity).IMPORTATION()
         imp.Benef(IO.Path.Combine(m_strDir, "rej.xml"), IO.Path.Combine(m_strDir, "suc.xml"), 0, l_iCrea, l_iMod, l_iRej,
                   File("benef.xml", "<beneficiary_list>" & Benef("SUP1", "FR", "FR1420041010050500013M02606") & Benef("SUP2", "DE", "DE89370400440532013000") & "</beneficiary_list>"))
         Assert.Equal({2, 0, 0}, {l_iCrea, l_iMod, l_iRej})
@@ -56,7 +34,7 @@ Public Class ImpTests
     <Fact>
     Public Sub AnAccountSwitchReportMovesTheBeneficiaryToItsNewIban()
         Dim l_iMod, l_iRej As Integer
-        Dim imp As Object = NewHost().IMPORTATION()
+        Dim imp As Object = NewHost(m_strEntity, "u" & m_strEntity).IMPORTATION()
         imp.Benef(IO.Path.Combine(m_strDir, "rej.xml"), IO.Path.Combine(m_strDir, "suc.xml"), 0, 0, 0, 0, File("benef.xml", "<beneficiary_list>" & Benef("SUP1", "FR", "FR1420041010050500013M02606") & "</beneficiary_list>"))
         imp.BenefFromRCD(IO.Path.Combine(m_strDir, "rej.xml"), IO.Path.Combine(m_strDir, "suc.xml"), l_iMod, l_iRej, File("rcd.xml", vbLf & "<Document>" & vbLf &
             "<Assgnmt><MsgId>M" & m_strEntity & "</MsgId><Assgne><Pty><Id><OrgId><Othr><Id>ACC1</Id></Othr></OrgId></Id></Pty></Assgne></Assgnmt>" & vbLf &
@@ -69,7 +47,7 @@ Public Class ImpTests
     <Fact>
     Public Sub ImportedPaymentsMakeABatchThatTheCheckPutsInTheBatchList()
         Dim e As String = m_strEntity, idCat As String = e.Substring(1)
-        Sql("payment", "INSERT INTO ENTITE (VPNAME,TYPE_PARTENAIRE) VALUES ('" & e & "',0),('B" & e & "',1)",
+        Sql("INSERT INTO ENTITE (VPNAME,TYPE_PARTENAIRE) VALUES ('" & e & "',0),('B" & e & "',1)",
             "INSERT INTO UTILS (VUNAME,VPNAME) VALUES ('u" & e & "','" & e & "')",
             "INSERT INTO SIGN_ENT (VPNAME,NONRESIDENT) VALUES ('" & e & "',0)",
             "INSERT INTO CAT_TRANS_PAY (IDCAT,VPNAME,TYPETRANS,LIBELLE) VALUES (" & idCat & ",'" & e & "',2,'SUPPLIERS')",
@@ -78,8 +56,8 @@ Public Class ImpTests
             "INSERT INTO TYPE_CPTE (NOM_COMPTE,TYPE_TRANSACTION) VALUES ('C" & e & "','2')",
             "INSERT INTO CPTE (VPNAME,COMPTE,CODEAGENCE,DEVISE,COMPTE_ACTIF,NOM_COMPTE,FORMAT_COMPTE) VALUES ('" & e & "','FR7630006000011234567890189','B" & e & "','EUR',1,'C" & e & "',2)",
             "INSERT INTO DEVISE (DEVISE,TYPE_DEVISE) SELECT 'EUR',0 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM DEVISE WHERE DEVISE = 'EUR')")
-        Sql("payapp", "INSERT INTO PROFILE_VALUE VALUES ('','P" & e & "','Vdamount','15')")
-        Dim host As Object = NewHost()
+        SqlOn("payapp", "INSERT INTO PROFILE_VALUE VALUES ('','P" & e & "','Vdamount','15')")
+        Dim host As Object = NewHost(m_strEntity, "u" & m_strEntity)
         Dim serie As Object = CreateObject("PAYMENT.REQUESTDATA")
         serie.Add("APLABEL", "suppliers") : serie.Add("DATATYPE", "2") : serie.Add("APLEVEL", "0") : serie.Add("APSTATUS", "1") : serie.Add("IDCATLST", idCat)
         host.AP().APSERIES().CreateSerie(serie)
@@ -102,14 +80,14 @@ Public Class ImpTests
     <Fact>
     Public Sub CutOffTimeMovesAnOperationDateOffTheBanksClosedDays()
         Dim e As String = m_strEntity
-        Sql("payment", "INSERT INTO GESTION_DATE (VPNAME,CTRL_CAL_VIR,CTRL_COT_VIR,CTRL_CAL_OPA,DATE_ANT_OPA,DATE_EGA_OPA,CTRL_DATE_VAL_VIR) VALUES ('" & e & "',1,0,0,0,0,0)",
+        Sql("INSERT INTO GESTION_DATE (VPNAME,CTRL_CAL_VIR,CTRL_COT_VIR,CTRL_CAL_OPA,DATE_ANT_OPA,DATE_EGA_OPA,CTRL_DATE_VAL_VIR) VALUES ('" & e & "',1,0,0,0,0,0)",
             "INSERT INTO ENTITE (VPNAME,TYPE_PARTENAIRE,CAL) VALUES ('B" & e & "',1,'C" & e & "')",
             "INSERT INTO CAL (NOM_CALENDRIER,ANNEE,CHOME_LUNDI,CHOME_MARDI,CHOME_MERCREDI,CHOME_JEUDI,CHOME_VENDREDI,CHOME_SAMEDI,CHOME_DIMANCHE," &
             "HR_DEBUT_LUNDI,HR_FIN_LUNDI,HR_DEBUT_MARDI,HR_FIN_MARDI,HR_DEBUT_MERCREDI,HR_FIN_MERCREDI,HR_DEBUT_JEUDI,HR_FIN_JEUDI,HR_DEBUT_VENDREDI,HR_FIN_VENDREDI," &
             "HR_DEBUT_SAMEDI,HR_FIN_SAMEDI,HR_DEBUT_DIMANCHE,HR_FIN_DIMANCHE) VALUES ('C" & e & "',2030,0,0,0,0,0,1,1" & String.Concat(Enumerable.Repeat(",{fn now()}", 14)) & ")")
         ' 02/02/2030, a Saturday, reads the same day first or month first, whatever the locale.
         Dim l_objDate As Object = "02/02/2030"
-        Assert.True(NewHost().CUTOFFTIME().CalculCutOffTime(2, 0, l_objDate, "B" & e, "EUR"))
+        Assert.True(NewHost(m_strEntity, "u" & m_strEntity).CUTOFFTIME().CalculCutOffTime(2, 0, l_objDate, "B" & e, "EUR"))
         Assert.Equal(New Date(2030, 2, 4), l_objDate)
     End Sub
 

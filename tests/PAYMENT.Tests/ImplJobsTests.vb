@@ -2,48 +2,7 @@
 ' other parts create (transfers, batches, files, rates) are written here with plain SQL.
 Public Class ImplJobsTests
 
-    Private Shared ReadOnly Cs As String = "Server=127.0.0.1;Port=" & If(Environment.GetEnvironmentVariable("MARIADB_PORT"), "3307") & ";User ID=pay;Password=pay;Database="
     Private ReadOnly m_strEntity As String = "J" & (DateTime.Now.Ticks Mod 10000000).ToString("0000000")
-
-    Private Function NewHost() As Object
-        Dim host As Object = CreateObject("PAYMENT.PAYMENT")
-        host.EntityName = m_strEntity
-        host.UserName = "tester"
-        host.FullUserName = "Test User"
-        host.DsnFi = Cs & "payment"
-        host.DsnFiType = 3
-        host.Dsn = Cs & "payapp"
-        Return host
-    End Function
-
-    Private Shared Function Values(ParamArray p_arrPairs() As String) As Object
-        Dim l_oValues As Object = CreateObject("PAYMENT.REQUESTDATA")
-        For i As Integer = 0 To p_arrPairs.Length - 1 Step 2
-            l_oValues.Add(p_arrPairs(i), p_arrPairs(i + 1))
-        Next
-        Return l_oValues
-    End Function
-
-    ''' <summary>Runs the statements on payment; returns the last generated id.</summary>
-    Private Shared Function Sql(ParamArray p_arrSql() As String) As String
-        Dim l_oCnx As New ADODB.Connection
-        l_oCnx.Open(Cs & "payment")
-        Try
-            For Each l_strSql As String In p_arrSql
-                l_oCnx.Execute(l_strSql)
-            Next
-            Return l_oCnx.Execute("SELECT LAST_INSERT_ID() AS ID").Fields("ID").Value.ToString()
-        Finally
-            l_oCnx.Close()
-        End Try
-    End Function
-
-    Private Shared Function Tag(ByVal p_strXml As String, ByVal p_strTag As String) As String
-        Dim l_iStart As Integer = p_strXml.IndexOf("<" & p_strTag & ">")
-        If l_iStart < 0 Then Return Nothing
-        l_iStart += p_strTag.Length + 2
-        Return p_strXml.Substring(l_iStart, p_strXml.IndexOf("</" & p_strTag & ">", l_iStart) - l_iStart).Replace("<![CDATA[", "").Replace("]]>", "")
-    End Function
 
     Private Function NewTransfer(ByVal p_strAmount As String, ByVal p_strCur As String, Optional ByVal p_strBatch As String = "NULL") As String
         Return Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,IDBATCH,AMOUNT,CURRENCY_AMOUNT,REFERENCE,OP_DATE) VALUES ('" & m_strEntity & "',1,1," & p_strBatch & "," & p_strAmount & ",'" & p_strCur & "','REF1',{fn now()})")
@@ -51,7 +10,7 @@ Public Class ImplJobsTests
 
     <Fact>
     Public Sub IncidentTypesAndRulesAreCreatedListedChangedAndDeleted()
-        Dim rtrn As Object = NewHost().RTRN()
+        Dim rtrn As Object = NewHost(m_strEntity).RTRN()
         rtrn.CreaTypeInc(Values("CODE", "AC04", "LABEL", "Closed account"))
         Dim idType As String = Tag(rtrn.ListTypeInc("1", "10"), "id")
         Assert.Equal("AC04", Tag(rtrn.ViewTypeInc("MOD", Values("IDTYPEINC", idType)), "code"))
@@ -77,7 +36,7 @@ Public Class ImplJobsTests
 
     <Fact>
     Public Sub SignalledIncidentsAreListedTypedDistributedWithdrawnAndCancelled()
-        Dim rtrn As Object = NewHost().RTRN()
+        Dim rtrn As Object = NewHost(m_strEntity).RTRN()
         Dim idTrs As String = NewTransfer("10", "EUR")
         Sql("INSERT INTO PAYCORRID (IDFIC,IDREMISE,IDTRSVIR) VALUES (" & idTrs & ",1," & idTrs & ")")
         rtrn.CreaTypeInc(Values("CODE", "MS03", "LABEL", "No reason"))
@@ -104,7 +63,7 @@ Public Class ImplJobsTests
 
     <Fact>
     Public Sub IncidentJobsRefuseUnknownOrEmptyIds()
-        Dim rtrn As Object = NewHost().RTRN()
+        Dim rtrn As Object = NewHost(m_strEntity).RTRN()
         Assert.Contains("IDS_RTRN_UNKNOWN_TRS", Assert.ThrowsAny(Of Exception)(Sub() rtrn.SignalInc(Values("IDTRSVIR", "-1", "CODE", "AC04"))).Message)
         Assert.Contains("IDS_RTRN_NOT_FOUND", Assert.ThrowsAny(Of Exception)(Sub() rtrn.ViewTypeInc("MOD", Values("IDTYPEINC", "-1"))).Message)
         Assert.Contains("IDS_RTRN_UNKNOWN_TYPE", Assert.ThrowsAny(Of Exception)(Sub() rtrn.CreaRegRetrait(Values("IDTYPEINC", "-1", "NB_JOURS", "1"))).Message)
@@ -114,7 +73,7 @@ Public Class ImplJobsTests
 
     <Fact>
     Public Sub BaseUrlsAreCreatedListedAndDeleted()
-        Dim param As Object = NewHost().PARAMETERS()
+        Dim param As Object = NewHost(m_strEntity).PARAMETERS()
         param.CreaBaseUrl(Values("URLBASE", "https://docs.example/", "LABEL", "docs"))
         Dim lst As String = param.LstBaseUrl("1", "10")
         Assert.Equal("https://docs.example/", Tag(lst, "url"))
@@ -128,10 +87,10 @@ Public Class ImplJobsTests
         Sql("INSERT INTO DEVISE_REF_WEB (VPNAME,DEVISE) VALUES ('" & m_strEntity & "','EUR')",
             "INSERT INTO COURS_DEVISE_WEB (VPNAME,DEVISE,COURS,MAJDATE,MAJSTATUS) VALUES ('" & m_strEntity & "','USD',2,{fn now()},1)")
         NewTransfer("100", "EUR") : NewTransfer("50", "USD") : NewTransfer("7", "JPY")
-        Dim chart As String = NewHost().REPORT().GetChartData("1", "")
+        Dim chart As String = NewHost(m_strEntity).REPORT().GetChartData("1", "")
         Assert.Contains("<item><s>1</s><nb>3</nb><amount>125</amount></item>", chart)
         Assert.Contains("<nc><c>JPY</c></nc>", chart)
-        Assert.Contains("<amount>250</amount>", NewHost().REPORT().GetChartData("1", "USD"))
+        Assert.Contains("<amount>250</amount>", NewHost(m_strEntity).REPORT().GetChartData("1", "USD"))
     End Sub
 
     <Fact>
@@ -140,7 +99,7 @@ Public Class ImplJobsTests
         Sql("INSERT INTO STATUS_PAYBATCH (IDBATCH,STATUS,STATUS_DATE,STATUS_VUNAME,STATUS_FULLVUNAME) VALUES (" & idBatch & ",0,{ts '2030-01-01 10:00:00'},'tester','Test User')",
             "INSERT INTO STATUS_PAYBATCH (IDBATCH,STATUS,STATUS_DATE,STATUS_VUNAME,STATUS_FULLVUNAME) VALUES (" & idBatch & ",2,{ts '2030-01-02 10:00:00'},'tester','Test User')")
         NewTransfer("10", "EUR", idBatch)
-        Dim batch As Object = NewHost().BATCH()
+        Dim batch As Object = NewHost(m_strEntity).BATCH()
         Assert.Equal(idBatch, Tag(batch.HstList("1", "10", "1", ""), "idbatch"))
         Assert.Contains("<s>2</s><su>tester</su><sf><![CDATA[Test User]]></sf></item><item><sd>", batch.HstViewList(idBatch))
         Dim lst As String = batch.List("Batches", "help", "SELECT IDBATCH,APP_DESC FROM PAYBATCH WHERE IDBATCH = " & idBatch, "1", "10")

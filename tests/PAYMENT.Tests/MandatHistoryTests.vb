@@ -3,52 +3,8 @@
 ' files, recurrences) are written here with plain SQL.
 Public Class MandatHistoryTests
 
-    Private Shared ReadOnly Cs As String = "Server=127.0.0.1;Port=" & If(Environment.GetEnvironmentVariable("MARIADB_PORT"), "3307") & ";User ID=pay;Password=pay;Database="
     Private ReadOnly m_lngId As Long = DateTime.Now.Ticks Mod 10000000
     Private ReadOnly m_strEntity As String = "H" & m_lngId.ToString("0000000")
-
-    Private Function NewHost(Optional ByVal p_strEntity As String = Nothing) As Object
-        Dim host As Object = CreateObject("PAYMENT.PAYMENT")
-        host.EntityName = If(p_strEntity, m_strEntity)
-        host.FullEntityName = "Test Entity"
-        host.UserName = "tester"
-        host.FullUserName = "Test User"
-        host.DsnFi = Cs & "payment"
-        host.DsnFiType = 3
-        host.Dsn = Cs & "payapp"
-        Return host
-    End Function
-
-    Private Shared Function Values(ParamArray p_arrPairs() As String) As Object
-        Dim l_oValues As Object = CreateObject("PAYMENT.REQUESTDATA")
-        For i As Integer = 0 To p_arrPairs.Length - 1 Step 2
-            l_oValues.Add(p_arrPairs(i), p_arrPairs(i + 1))
-        Next
-        Return l_oValues
-    End Function
-
-    ''' <summary>Runs the statements on payment; returns the first column of the last one's first row, else the last generated id.</summary>
-    Private Shared Function Sql(ParamArray p_arrSql() As String) As String
-        Dim l_oCnx As New ADODB.Connection
-        l_oCnx.Open(Cs & "payment")
-        Try
-            Dim l_oRs As ADODB.Recordset = Nothing
-            For Each l_strSql As String In p_arrSql
-                l_oRs = l_oCnx.Execute(l_strSql)
-            Next
-            If l_oRs IsNot Nothing AndAlso l_oRs.State = 1 AndAlso Not l_oRs.EOF Then Return l_oRs.Fields(0).Value.ToString()
-            Return l_oCnx.Execute("SELECT LAST_INSERT_ID() AS ID").Fields("ID").Value.ToString()
-        Finally
-            l_oCnx.Close()
-        End Try
-    End Function
-
-    Private Shared Function Tag(ByVal p_strXml As String, ByVal p_strTag As String) As String
-        Dim l_iStart As Integer = p_strXml.IndexOf("<" & p_strTag & ">")
-        If l_iStart < 0 Then Return Nothing
-        l_iStart += p_strTag.Length + 2
-        Return p_strXml.Substring(l_iStart, p_strXml.IndexOf("</" & p_strTag & ">", l_iStart) - l_iStart).Replace("<![CDATA[", "").Replace("]]>", "")
-    End Function
 
     ''' <summary>The entity's profile grants the mandate function; creditor entity and SEPA debtor DEB1 exist.</summary>
     Private Sub GrantMandates()
@@ -89,7 +45,7 @@ Public Class MandatHistoryTests
     <Fact>
     Public Sub MandatesAreCreatedListedChangedAndKeepTheirHistory()
         GrantMandates()
-        Dim mandat As Object = NewHost().MANDAT()
+        Dim mandat As Object = NewHost(m_strEntity).MANDAT()
         Dim id As String = NewMandate(mandat, "RUM1")
         Dim lst As String = mandat.LstMandats("1", "10")
         Assert.Equal(id, Tag(lst, "id"))
@@ -124,7 +80,7 @@ Public Class MandatHistoryTests
     <Fact>
     Public Sub MandatesAreImportedAndMigratedWithTheirRejects()
         GrantMandates()
-        Dim mandat As Object = NewHost().MANDAT()
+        Dim mandat As Object = NewHost(m_strEntity).MANDAT()
         Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), m_strEntity)
         IO.Directory.CreateDirectory(dir)
         Dim xml As String = IO.Path.Combine(dir, "mdt.xml"), rej As String = IO.Path.Combine(dir, "rej.xml"), suc As String = IO.Path.Combine(dir, "suc.xml")
@@ -149,16 +105,16 @@ Public Class MandatHistoryTests
 
     <Fact>
     Public Sub MandateJobsRefuseEntitiesWithoutTheFunctionAndWrongRequests()
-        Assert.Contains("IDS_MDTE_ACCESS_ERROR", Assert.ThrowsAny(Of Exception)(Sub() NewHost().MANDAT().LstMandats("1", "10")).Message)
+        Assert.Contains("IDS_MDTE_ACCESS_ERROR", Assert.ThrowsAny(Of Exception)(Sub() NewHost(m_strEntity).MANDAT().LstMandats("1", "10")).Message)
         GrantMandates()
-        Dim mandat As Object = NewHost().MANDAT()
+        Dim mandat As Object = NewHost(m_strEntity).MANDAT()
         Assert.Contains("IDS_MDTE_WRONG_MODIF_TYPE", Assert.ThrowsAny(Of Exception)(Sub() mandat.ModMandat(Values("MDTID", "1"))).Message)
         Assert.Contains("Unknown Status", Assert.ThrowsAny(Of Exception)(Sub() mandat.ChgStatusMandat(Values("NB_REF", "x&r=1"), 3)).Message)
     End Sub
 
     <Fact>
     Public Sub RecurrenceScheduleIsShownAndOnlyAStoppedRecurrenceIsChanged()
-        Dim host As Object = NewHost()
+        Dim host As Object = NewHost(m_strEntity)
         Assert.False(host.RULES().ExistRecur("*"))
         Sql("INSERT INTO ENTITE (VPNAME,NOM) VALUES ('" & m_strEntity & "C','Creditor')",
             "INSERT INTO BENEF (VPNAME,BENEF_NAME,BENEF_LABEL,BENEF_RIB) VALUES ('" & m_strEntity & "','DEB1','Debtor one','FR7630006000011234567890189')",
@@ -191,7 +147,7 @@ Public Class MandatHistoryTests
             "INSERT INTO PRF_FN (IDPRF,FNNAME,VXNAME) VALUES (" & m_lngId & ",'SAISVDOM','PAYEFR'),(" & m_lngId & ",'SAISPREL','PAYEFR')",
             "INSERT INTO GRPFN (IDGRPFN,VXNAMEWEB) VALUES (" & m_lngId & ",'PAYEFR')",
             "INSERT INTO FNTRSW (FNNAME,IDGRPFN) VALUES ('SAISVDOM'," & m_lngId & "),('SAISPREL'," & m_lngId & ")")
-        Dim rules As Object = NewHost().RULES()
+        Dim rules As Object = NewHost(m_strEntity).RULES()
         Assert.Equal("2,6", rules.GetVirTypeByFunc(""))
         Assert.Equal("6", rules.GetVirTypeByFunc("'SAISPREL','SAISVINT'"))
     End Sub
@@ -200,7 +156,7 @@ Public Class MandatHistoryTests
     Public Sub HistoryListsRemittancesTransfersFilesAndTheirStatuses()
         Dim idRm As String = Nothing, idBatch As String = Nothing
         Dim idTrs As String = NewRemittance(idRm, idBatch)
-        Dim hst As Object = NewHost().HST()
+        Dim hst As Object = NewHost(m_strEntity).HST()
         Dim where As String = " WHERE VIR.IDCAT = CAT_TRANS_PAY.IDCAT AND VIR.ACCT_FROM = CPTE.COMPTE AND CPTE.VPNAME = VIR.VPNAME"
         Dim lst As String = hst.LstHstRm("2", where, "1", "10")
         Assert.Equal(idRm, Tag(lst, "idremise"))
@@ -223,7 +179,7 @@ Public Class MandatHistoryTests
         IO.File.WriteAllText(file, "<pain.raldevio.001_list><pain.raldevio.001><GrpHdr><Msgreturn><Tp>PSR</Tp><Id>M1</Id><CreDtTm>2026-12-14</CreDtTm></Msgreturn>" &
             "<OrnglFile><ID>" & idTrs & "</ID><Sts>3003</Sts><Rsn>AC04</Rsn></OrnglFile></GrpHdr></pain.raldevio.001><pain.raldevio.001><GrpHdr><Msgreturn><Tp>PSR</Tp><Id>M2</Id>" &
             "<CreDtTm>2026-12-15</CreDtTm></Msgreturn></GrpHdr><TxInfAndSts><OrgnlInstrId>" & idTrs & "</OrgnlInstrId><TxSts>3005</TxSts><StsRsnInf><StsRsn><Cd>AM04</Cd></StsRsn></StsRsnInf></TxInfAndSts></pain.raldevio.001></pain.raldevio.001_list>")
-        Dim hst As Object = NewHost().HST()
+        Dim hst As Object = NewHost(m_strEntity).HST()
         Assert.True(hst.ProcessStatusFile(file))
         Assert.Equal("3003", Status("REMISE", "IDREMISE", idRm))
         Assert.Equal("3005", Status("VIR", "IDTRSVIR", idTrs))
@@ -243,7 +199,7 @@ Public Class MandatHistoryTests
     Public Sub FailedItemsAreListedReplayedCancelledAndChanged()
         Dim idRm As String = Nothing, idBatch As String = Nothing
         Dim idTrs As String = NewRemittance(idRm, idBatch)
-        Dim proc As Object = NewHost().PROCEDURE()
+        Dim proc As Object = NewHost(m_strEntity).PROCEDURE()
         Assert.Equal(idTrs, Tag(proc.LstProcExcep("3", idRm), "idtrs"))
         Assert.Equal(idRm, Tag(proc.LstProcExcep("4", "Remit"), "idrem"))
         Assert.Contains("<nbrm>1</nbrm><nbtrs>1</nbtrs><s>2</s>", proc.LstProcExcepBatch("1", idBatch))

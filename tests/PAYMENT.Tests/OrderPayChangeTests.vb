@@ -3,43 +3,7 @@
 ' written here with plain SQL.
 Public Class OrderPayChangeTests
 
-    Private Shared ReadOnly Cs As String = "Server=127.0.0.1;Port=" & If(Environment.GetEnvironmentVariable("MARIADB_PORT"), "3307") & ";User ID=pay;Password=pay;Database="
     Private ReadOnly m_strEntity As String = "K" & (DateTime.Now.Ticks Mod 10000000).ToString("0000000")
-
-    Private Function NewHost(Optional ByVal p_strEntity As String = Nothing) As Object
-        Dim host As Object = CreateObject("PAYMENT.PAYMENT")
-        host.EntityName = If(p_strEntity, m_strEntity)
-        host.UserName = "tester"
-        host.FullUserName = "Test User"
-        host.DsnFi = Cs & "payment"
-        host.DsnFiType = 3
-        host.Dsn = Cs & "payapp"
-        Return host
-    End Function
-
-    Private Shared Function Values(ParamArray p_arrPairs() As String) As Object
-        Dim l_oValues As Object = CreateObject("PAYMENT.REQUESTDATA")
-        For i As Integer = 0 To p_arrPairs.Length - 1 Step 2
-            l_oValues.Add(p_arrPairs(i), p_arrPairs(i + 1))
-        Next
-        Return l_oValues
-    End Function
-
-    ''' <summary>Runs the statements on payment; returns the first column of the last one's first row.</summary>
-    Private Shared Function Sql(ParamArray p_arrSql() As String) As String
-        Dim l_oCnx As New ADODB.Connection
-        l_oCnx.Open(Cs & "payment")
-        Try
-            Dim l_oRs As ADODB.Recordset = Nothing
-            For Each l_strSql As String In p_arrSql
-                l_oRs = l_oCnx.Execute(l_strSql)
-            Next
-            If l_oRs Is Nothing OrElse l_oRs.State = 0 OrElse l_oRs.EOF Then Return Nothing
-            Return l_oRs.Fields(0).Value.ToString()
-        Finally
-            l_oCnx.Close()
-        End Try
-    End Function
 
     Private Shared Function B64(ByVal p_strText As String) As String
         Return Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(p_strText))
@@ -51,7 +15,7 @@ Public Class OrderPayChangeTests
         Sql("INSERT INTO BENEF (VPNAME,BENEF_NAME,BENEF_LABEL,BENEF_RIB,BENEF_BANK_COUNTRY,SOURCE) VALUES ('" & e & "','BEN1','Alpha','FR76300010079412345678901','FR',0),('" & e & "','BEN2','Alps','DE89370400440532013000','DE',1)",
             "INSERT INTO UTILS (VPNAME,VUNAME,NOM_UTIL,PRENOM_UTIL) VALUES ('" & e & "','jdoe','Doe','John')",
             "INSERT INTO AFBLACKLISTBENEF (VPNAME,BENEF_RAISOC) VALUES ('" & e & "','Alps')")
-        Dim benef As Object = NewHost().THIRDPARTY()
+        Dim benef As Object = NewHost(m_strEntity).THIRDPARTY()
         ' ALL grants every beneficiary of the request but those the selection removes.
         benef.SetBenefAccess("CP" & e, Values("NB_REF_ALL", "ALL", "NB_REF_RQ", B64("SELECT BENEF_NAME FROM BENEF WHERE VPNAME='" & e & "'"), "NB_REF_RMV", "x&BEN2=BEN2"))
         benef.SetCreaBenefOption("CP" & e, Values("ACTIF", "1", "ACCESS", "0"))
@@ -79,7 +43,7 @@ Public Class OrderPayChangeTests
         Dim idCat As String = NewCat("OPCAT", 7)
         Assert.Equal((CLng(idCat) + 1).ToString(), NewCat("VIRCAT", 2))
         Sql("INSERT INTO ENTITE (VPNAME,NOM,NAME_CP) VALUES ('" & sub1 & "','Subsidiary','" & e & "')")
-        Dim op As Object = NewHost().ORDERPAY()
+        Dim op As Object = NewHost(m_strEntity).ORDERPAY()
         Assert.Contains("<n><![CDATA[" & sub1 & "]]></n>", op.LstApplicant("1", "10"))
         Assert.Equal("<cat><row><id>" & (CLng(idCat) + 1) & "</id><desc><![CDATA[VIRCAT]]></desc><t>2</t></row></cat>", op.LstCat())
 
@@ -117,7 +81,7 @@ Public Class OrderPayChangeTests
 
     <Fact>
     Public Sub PaymentOrderIsCreatedDisplayedAndModified()
-        Dim op As Object = NewHost().ORDERPAY(), idCat As String = NewCat("OPCAT", 7)
+        Dim op As Object = NewHost(m_strEntity).ORDERPAY(), idCat As String = NewCat("OPCAT", 7)
         Dim rpt As String = op.CreateOrderPay(Values("OBX_ACCOUNT", "ACC1", "AMOUNT", "125.50", "CURRENCY", "EUR", "OP_DATE", "03/03/2027", "CATEGTRANS", idCat, "REFERENCE", "OP-1", "NBFACTURE", ""), PageFile())
         Dim id As String = Sql("SELECT IDTRSVIR FROM ORDERPAYDATA WHERE VPNAME='" & m_strEntity & "' AND STATUS=1 AND VIR_TYPE=7 AND VUNAME='tester' AND ACCT_FROM='ACC1' AND AMOUNT=125.5 AND OP_DATE='2027-03-03'")
         Assert.Contains("<item i=""IDTRS""><![CDATA[" & id & "]]></item>", rpt)
@@ -144,7 +108,7 @@ Public Class OrderPayChangeTests
         Sql("INSERT INTO ENTITE (VPNAME,NOM,NAME_CP,IS_CP) VALUES ('" & sub1 & "','Subsidiary','" & cp & "',0),('" & cp & "','Central','" & cp & "',1)",
             "INSERT INTO AP_EXEC (IDBATCH,IDAP,STATUS) VALUES (" & idBatch & "," & idBatch & ",1)",
             "INSERT INTO AP_CAT (IDAP,IDCAT) VALUES (" & idBatch & "," & idCatOp & ")")
-        Dim central As Object = NewHost()
+        Dim central As Object = NewHost(m_strEntity)
         central.CPType = 1
         central.ORDERPAY().CreaDefRule(Values("libcat", "OPCAT", "applicant", sub1, "currency", "EUR", "cattrans", idCatVir), "1")
         Dim subsidiary As Object = NewHost(sub1).ORDERPAY()
@@ -180,7 +144,7 @@ Public Class OrderPayChangeTests
 
     <Fact>
     Public Sub TransfersAreCancelledAndModified()
-        Dim change As Object = NewHost().CHANGE()
+        Dim change As Object = NewHost(m_strEntity).CHANGE()
         Dim id1 As String = NewTransfer(1), id2 As String = NewTransfer(1, , "'YYYYYN'"), id3 As String = NewTransfer(8)
         Dim nb As Long = 0
         change.MdfMasse(Values("NB_REF", "x&" & id1 & "=" & id1 & "&" & id2 & "=" & id2, "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "", "IDBATCH", "0",
@@ -219,8 +183,8 @@ Public Class OrderPayChangeTests
     Public Sub PaymentOrdersAreListedForModificationValidationAndAuthorization()
         Dim idCat As String = NewCat("OPCAT", 7)
         Sql("INSERT INTO CPTE (COMPTE,VPNAME,LIBELLE,COMPTE_ACTIF) VALUES ('A" & m_strEntity & "','" & m_strEntity & "','Main',1)")
-        Dim id As String = NewOrder(NewHost().ORDERPAY(), "EUR", idCat)
-        Dim change As Object = NewHost().CHANGE()
+        Dim id As String = NewOrder(NewHost(m_strEntity).ORDERPAY(), "EUR", idCat)
+        Dim change As Object = NewHost(m_strEntity).CHANGE()
         Dim crit As Object = Values("IDBATCH", "", "CURRENTPAGE", "1", "PAGESIZE", "10", "WHERE", " where CAT_TRANS_PAY.IDCAT=VIR.IDCAT and CPTE.COMPTE=VIR.ACCT_FROM")
         Dim lst As String = change.ListPayToBeMdf("7", crit)
         Assert.Contains("<lstmdf i=""7""><row><idtrsvir>" & id & "</idtrsvir>", lst)
@@ -233,7 +197,7 @@ Public Class OrderPayChangeTests
         ' Validated (ValTrn writes UPDATE ... FROM, which MariaDB rejects), the order is not listed for its creator.
         Sql("UPDATE ORDERPAYDATA SET STATUS=2 WHERE IDTRSVIR=" & id)
         Assert.Contains("<lstaut i=""7""></lstaut>", change.ListPayToBeAut("7", crit))
-        Dim other As Object = NewHost()
+        Dim other As Object = NewHost(m_strEntity)
         other.UserName = "auth2"
         Assert.Contains("<lstaut i=""7""><row><idtrsvir>" & id & "</idtrsvir>", other.CHANGE().ListPayToBeAut("7", crit))
     End Sub
@@ -247,7 +211,7 @@ Public Class OrderPayChangeTests
         For Each l_strAmount As String In {"10", "20"}
             Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,AMOUNT,CURRENCY_AMOUNT,OP_DATE,ACCT_FROM,PAYEUR,DONORDRE,IDPROFIL,BANKEMET,IDCAT) VALUES ('" & m_strEntity & "',1,4," & l_strAmount & ",'EUR','2027-03-03','A" & m_strEntity & "','P1','D1'," & idProfil & ",'BANK1'," & idCat & ")")
         Next
-        Dim crm As Object = NewHost().CRM()
+        Dim crm As Object = NewHost(m_strEntity).CRM()
         Dim nb As Integer = 0
         Assert.True(crm.CreateRemise("vts", 0L, "", nb))
         Assert.Equal(1, nb)
