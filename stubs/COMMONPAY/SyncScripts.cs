@@ -91,6 +91,9 @@ namespace Sage.Eb.Sync.Data
 
         protected static string KeyMatch(IEnumerable<Column> cols, string target, string row) =>
             string.Join(" AND ", cols.Where(c => c.Key && c.Source.Length > 0).Select(c => target + "." + c.Target + " = " + row + c.Source));
+
+        /// <summary>The procedure of a migration alias: MIGR_alias, or the alias itself when ProcHeaderUpgrade made it UPG_alias.</summary>
+        protected static string ProcName(string alias) => alias.StartsWith("UPG_", StringComparison.Ordinal) ? alias : "MIGR_" + alias;
     }
 
     /// <summary>Transact-SQL scripts, batches separated by GO.</summary>
@@ -171,8 +174,6 @@ namespace Sage.Eb.Sync.Data
                 p_sw.WriteLine("GO");
             }
         }
-
-        static string ProcName(string alias) => alias.StartsWith("UPG_", StringComparison.Ordinal) ? alias : "MIGR_" + alias;
     }
 
     /// <summary>PL/SQL scripts, blocks ended by a "/" line; row triggers read :NEW and :OLD.</summary>
@@ -220,7 +221,5 @@ namespace Sage.Eb.Sync.Data
             p_sw.WriteLine("/");
             if (!string.IsNullOrEmpty(p_strGrantUser)) p_sw.WriteLine("GRANT EXECUTE ON " + ProcName(p_strAlias) + " TO " + p_strGrantUser + ";");
         }
-
-        static string ProcName(string alias) => alias.StartsWith("UPG_", StringComparison.Ordinal) ? alias : "MIGR_" + alias;
     }
 }
