@@ -9,13 +9,9 @@ using MySqlConnector;
 
 namespace ADODB
 {
-    public enum CursorLocationEnum { adUseServer = 2, adUseClient = 3, adUseClientBatch = 3 }
+    public enum CursorLocationEnum { adUseClient = 3, adUseClientBatch = 3 }
 
-    public enum IsolationLevelEnum
-    {
-        adXactBrowse = 256, adXactReadUncommitted = 256, adXactCursorStability = 4096,
-        adXactReadCommitted = 4096, adXactRepeatableRead = 65536, adXactSerializable = 1048576,
-    }
+    public enum IsolationLevelEnum { adXactBrowse = 256, adXactReadUncommitted = 256, adXactReadCommitted = 4096 }
 
     public enum ExecuteOptionEnum { adExecuteUnknown = -1, adExecuteNoRecords = 128 }
 
@@ -26,7 +22,7 @@ namespace ADODB
 
     public enum ConnectOptionEnum { adConnectUnspecified = -1 }
 
-    public enum CursorTypeEnum { adOpenUnspecified = -1, adOpenStatic = 3 }
+    public enum CursorTypeEnum { adOpenStatic = 3 }
 
     public enum FieldAttributeEnum { adFldUnspecified = -1 }
 
@@ -34,7 +30,7 @@ namespace ADODB
 
     public enum DataTypeEnum
     {
-        adEmpty = 0, adSmallInt = 2, adInteger = 3, adSingle = 4, adDouble = 5, adBSTR = 8, adBoolean = 11,
+        adSmallInt = 2, adInteger = 3, adSingle = 4, adDouble = 5, adBSTR = 8, adBoolean = 11,
         adVariant = 12, adTinyInt = 16, adUnsignedTinyInt = 17, adUnsignedSmallInt = 18, adUnsignedInt = 19,
         adBigInt = 20, adUnsignedBigInt = 21, adBinary = 128, adChar = 129, adWChar = 130,
         adNumeric = 131, adDBTime = 134, adDBTimeStamp = 135, adVarChar = 200, adLongVarChar = 201,
@@ -46,8 +42,8 @@ namespace ADODB
         internal MySqlConnection Cn;
         internal MySqlTransaction Tx;
 
-        public CursorLocationEnum CursorLocation { get; set; } = CursorLocationEnum.adUseServer;
-        public IsolationLevelEnum IsolationLevel { get; set; } = IsolationLevelEnum.adXactCursorStability;
+        public CursorLocationEnum CursorLocation { get; set; }
+        public IsolationLevelEnum IsolationLevel { get; set; } = IsolationLevelEnum.adXactReadCommitted;
         public int State => Cn != null && Cn.State == ConnectionState.Open ? 1 : 0;
         public string DefaultDatabase => Cn?.Database;
 
@@ -73,14 +69,7 @@ namespace ADODB
         /// <summary>Starts a transaction at IsolationLevel and returns its level (1).</summary>
         public int BeginTrans()
         {
-            System.Data.IsolationLevel l;
-            switch (IsolationLevel)
-            {
-                case IsolationLevelEnum.adXactReadUncommitted: l = System.Data.IsolationLevel.ReadUncommitted; break;
-                case IsolationLevelEnum.adXactRepeatableRead: l = System.Data.IsolationLevel.RepeatableRead; break;
-                case IsolationLevelEnum.adXactSerializable: l = System.Data.IsolationLevel.Serializable; break;
-                default: l = System.Data.IsolationLevel.ReadCommitted; break;
-            }
+            var l = IsolationLevel == IsolationLevelEnum.adXactReadUncommitted ? System.Data.IsolationLevel.ReadUncommitted : System.Data.IsolationLevel.ReadCommitted;
             Ado.Wrap(() => Tx = Ado.Open(this).BeginTransaction(l));
             return 1;
         }
@@ -113,9 +102,9 @@ namespace ADODB
         public bool Prepared { get; set; }
         public Parameters Parameters { get; } = new Parameters();
 
-        public Parameter CreateParameter(string Name = "", DataTypeEnum Type = DataTypeEnum.adEmpty,
-            ParameterDirectionEnum Direction = ParameterDirectionEnum.adParamInput, int Size = 0, object Value = null)
-            => new Parameter { Name = Name ?? "", Type = Type, Direction = Direction, Size = Size, Value = Value };
+        /// <summary>Type and Size are not used: a value binds as its own type.</summary>
+        public Parameter CreateParameter(string Name, DataTypeEnum Type, ParameterDirectionEnum Direction, int Size = 0, object Value = null)
+            => new Parameter { Name = Name ?? "", Direction = Direction, Value = Value };
 
         /// <summary>Options: ExecuteOptionEnum.adExecuteNoRecords returns Nothing; Parameters is not used.</summary>
         public Recordset Execute([Optional] out object RecordsAffected, [Optional] object Parameters, int Options = -1)
@@ -127,9 +116,7 @@ namespace ADODB
     public class Parameter
     {
         internal string Name;
-        internal DataTypeEnum Type;
         internal ParameterDirectionEnum Direction;
-        internal int Size;
         public object Value { get; set; }
     }
 
@@ -203,8 +190,8 @@ namespace ADODB
 
         public Fields Fields { get; }
         public Field this[object Index] => Fields[Index];
-        public CursorTypeEnum CursorType { get; set; } = CursorTypeEnum.adOpenUnspecified;
-        public CursorLocationEnum CursorLocation { get; set; } = CursorLocationEnum.adUseServer;
+        public CursorTypeEnum CursorType { get; set; }
+        public CursorLocationEnum CursorLocation { get; set; }
         public int State => open ? 1 : 0;
         public bool EOF => Check().pos >= Rows.Count;
         public int RecordCount => Check().Rows.Count;
