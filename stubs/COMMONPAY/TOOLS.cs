@@ -42,8 +42,7 @@ namespace COMMONPAY
             try
             {
                 foreach (object v in values)
-                    cmd.Parameters.Append(cmd.CreateParameter("", TypeOf(v), ParameterDirectionEnum.adParamInput,
-                        v is string s ? Math.Max(1, s.Length) : 0, v ?? DBNull.Value));
+                    cmd.Parameters.Append(cmd.CreateParameter("", DataTypeEnum.adVariant, ParameterDirectionEnum.adParamInput, 0, v ?? DBNull.Value));
                 cmd.CommandText = sql;
                 return cmd.Execute(out _, Type.Missing, noRecords ? (int)ExecuteOptionEnum.adExecuteNoRecords : -1);
             }
@@ -54,10 +53,6 @@ namespace COMMONPAY
                 cmd.CommandText = text;
             }
         }
-
-        static DataTypeEnum TypeOf(object v) =>
-            v is int ? DataTypeEnum.adInteger : v is long ? DataTypeEnum.adBigInt : v is short ? DataTypeEnum.adSmallInt :
-            v is double ? DataTypeEnum.adDouble : v is DateTime ? DataTypeEnum.adDBTimeStamp : DataTypeEnum.adVarWChar;
 
         /// <summary>Rows of a query as lists of values (the recordset is closed).</summary>
         static List<object[]> Rows(Command cmd, string sql, params object[] values)
