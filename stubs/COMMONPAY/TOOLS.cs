@@ -26,7 +26,7 @@ namespace COMMONPAY
         public enum CLocaleId { CEnglish_United_States = 1033 }
 
         /// <summary>A selection above this many items is handed to an asynchronous job by goAsyncMode.</summary>
-        public const int AsyncThreshold = 1000;
+        const int AsyncThreshold = 1000;
 
         static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
         readonly Dictionary<string, Dictionary<string, string>> m_profiles = new Dictionary<string, Dictionary<string, string>>();
