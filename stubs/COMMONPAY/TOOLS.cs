@@ -171,17 +171,17 @@ namespace COMMONPAY
             long count;
             if (p_strAll == "ALL")
             {
-                foreach (string item in p_strRmv.Split('&').Skip(1).Where(x => x.Length > 0))
+                string[] removed = p_strRmv.Split('&').Skip(1).Where(x => x.Length > 0).Select(x => x.Substring(x.IndexOf('=') + 1)).ToArray();
+                foreach (string id in removed)
                 {
                     if (p_sbList.Length > 0) p_sbList.Append(",");
-                    string id = item.Substring(item.IndexOf('=') + 1);
                     p_sbList.Append(p_strQuote).Append(p_strQuote.Length > 0 ? id.Replace(p_strQuote, p_strQuote + p_strQuote) : id).Append(p_strQuote);
                 }
                 if (p_blnSync || p_strRq.Trim().Length == 0) return false;
                 string key = Identifier(p_strKey);
                 string sql = "SELECT COUNT(*) FROM " + Identifier(p_strTable) + " WHERE " + key + " IN (" + p_strRq + ")" +
-                             (p_sbList.Length > 0 ? " AND " + key + " NOT IN (" + p_sbList + ")" : "");
-                Recordset rs = Run(p_oCmd, sql, false);
+                             (removed.Length > 0 ? " AND " + key + " NOT IN (" + string.Join(",", removed.Select(x => "?")) + ")" : "");
+                Recordset rs = Run(p_oCmd, sql, false, removed);
                 count = Convert.ToInt64(rs.Fields[0].Value, Inv);
                 rs.Close();
             }
