@@ -385,6 +385,67 @@ Public Class BASE
         Return GetPagination(p_strCurrentPage, p_strPageSize, "SELECT " & l_lngNb.ToString() & " AS NUMELMNT" & If(Dsn_FiType = 1, "", " FROM DUAL"), p_oCmd, "")
     End Function
 
+    ''' <summary>
+    ''' Returns the calling thread's locale id; the lists use it only to choose the date layout.
+    ''' </summary>
+    <System.Runtime.InteropServices.DllImport("kernel32.dll", CharSet:=System.Runtime.InteropServices.CharSet.Auto)> _
+    Private Shared Function GetThreadLocale() As Integer
+    End Function
+
+    ''' <summary>A date of a list in the layout of the thread's locale, with the time when asked; "" for none.</summary>
+    Protected Function m_FormatDate(ByVal p_oDate As Object, Optional ByVal p_blnTime As Boolean = False) As String
+        If IsDBNull(p_oDate) Then Return ""
+        Return GetDateForRpt(CDate(p_oDate), GetThreadLocale(), p_blnTime)
+    End Function
+
+    ''' <summary>
+    ''' Appends the pagination and the page of rows of p_strSQL under &lt;p_strRoot&gt;, one element per
+    ''' column named by p_arrTags; a tag starting with "!" is written as CDATA, one starting with "@"
+    ''' as a date. p_strCountSQL counts the rows; both take the values p_arrValues.
+    ''' </summary>
+    Protected Sub m_PagedList(ByRef p_strXml As System.Text.StringBuilder, ByRef p_oCnx As ADODB.Connection, _
+                              ByVal p_strCurrentPage As String, ByVal p_strPageSize As String, _
+                              ByVal p_strCountSQL As String, ByVal p_strSQL As String, _
+                              ByVal p_strRoot As String, ByVal p_arrTags() As String, ByVal ParamArray p_arrValues() As Object)
+        Dim l_oCmd As ADODB.Command = m_NewCmd(p_oCnx, "", p_arrValues)
+        Dim l_oRs As ADODB.Recordset
+        Dim l_arrLst As System.Array
+        Dim l_strTag As String
+        Dim i, j As Integer
+
+        If String.IsNullOrEmpty(p_strPageSize) Then p_strPageSize = "20"
+        p_strXml.Append(m_GetPagination(p_strCurrentPage, p_strPageSize, p_strCountSQL, l_oCmd))
+
+        l_oCmd.CommandText = p_strSQL
+        l_oRs = l_oCmd.Execute()
+
+        p_strXml.Append("<" & p_strRoot & ">")
+        If Not String.IsNullOrEmpty(p_strCurrentPage) AndAlso Not l_oRs.EOF Then
+            l_oRs.Move((CInt(p_strCurrentPage) - 1) * CInt(p_strPageSize))
+        End If
+        If Not l_oRs.EOF Then
+            l_arrLst = l_oRs.GetRows(CInt(p_strPageSize))
+            For i = 0 To l_arrLst.GetLength(1) - 1
+                p_strXml.Append("<row>")
+                For j = 0 To p_arrTags.Length - 1
+                    l_strTag = p_arrTags(j)
+                    If l_strTag.StartsWith("!") Then
+                        l_strTag = l_strTag.Substring(1)
+                        p_strXml.Append("<" & l_strTag & "><![CDATA[" & l_arrLst.GetValue(j, i).ToString() & "]]></" & l_strTag & ">")
+                    ElseIf l_strTag.StartsWith("@") Then
+                        l_strTag = l_strTag.Substring(1)
+                        p_strXml.Append("<" & l_strTag & ">" & m_FormatDate(l_arrLst.GetValue(j, i)) & "</" & l_strTag & ">")
+                    Else
+                        p_strXml.Append("<" & l_strTag & ">" & l_arrLst.GetValue(j, i).ToString() & "</" & l_strTag & ">")
+                    End If
+                Next
+                p_strXml.Append("</row>")
+            Next
+        End If
+        p_strXml.Append("</" & p_strRoot & ">")
+        l_oRs.Close()
+    End Sub
+
     Public Sub FreeDbContext(Optional ByRef p_oRs As ADODB.Recordset = Nothing, _
                              Optional ByRef p_oCmd As ADODB.Command = Nothing, _
                              Optional ByRef p_oConn As ADODB.Connection = Nothing, _

@@ -9,21 +9,6 @@ Imports ADODB
 Public Class ImplBATCH
     Inherits BASE
 
-    ''' <summary>
-    ''' Returns the calling thread's locale id; the lists use it only to choose the date layout.
-    ''' </summary>
-    <System.Runtime.InteropServices.DllImport("kernel32.dll", CharSet:=System.Runtime.InteropServices.CharSet.Auto)> _
-    Private Shared Function GetThreadLocale() As Integer
-    End Function
-
-    Private Function m_FormatDate(ByVal p_oDate As Object, ByVal p_blnTime As Boolean) As String
-        If IsDBNull(p_oDate) Then Return ""
-        If GetThreadLocale() = 1033 Then
-            Return CDate(p_oDate).ToString(If(p_blnTime, "MM/dd/yyyy HH:mm:ss", "MM/dd/yyyy"))
-        End If
-        Return CDate(p_oDate).ToString(If(p_blnTime, "dd/MM/yyyy HH:mm:ss", "dd/MM/yyyy"))
-    End Function
-
 #Region "Generic list"
     ''' <summary>
     ''' Pages through the rows of the caller's query p_strSQL: title and help, the pagination, the
@@ -107,16 +92,11 @@ Public Class ImplBATCH
         Dim l_strXml As New StringBuilder("", 4096)
         Dim l_strFrom As New StringBuilder("", 1024)
         Dim l_oCnx As ADODB.Connection = New ADODB.Connection
-        Dim l_oCmd As ADODB.Command = Nothing
-        Dim l_oRs As ADODB.Recordset = Nothing
-        Dim l_arrLst As System.Array
-        Dim i As Integer
+        Dim l_arrValues() As Object
 
         ImplHstList = ""
 
         Try
-            If String.IsNullOrEmpty(p_strPageSize) Then p_strPageSize = "20"
-
             l_oCnx.CursorLocation = CursorLocationEnum.adUseClient
             If Dsn_FiType = 1 Then
                 l_oCnx.IsolationLevel = ADODB.IsolationLevelEnum.adXactReadUncommitted
@@ -132,47 +112,25 @@ Public Class ImplBATCH
             End If
             l_strFrom.Append(" WHERE VIR.VPNAME = ?")
             If String.IsNullOrEmpty(p_strType) Then
-                l_oCmd = m_NewCmd(l_oCnx, "", Entity_Name)
+                l_arrValues = New Object() {Entity_Name}
             Else
                 l_strFrom.Append(" AND VIR.VIR_TYPE = ?")
-                l_oCmd = m_NewCmd(l_oCnx, "", Entity_Name, Long.Parse(p_strType))
+                l_arrValues = New Object() {Entity_Name, Long.Parse(p_strType)}
             End If
             l_strFrom.Append(")")
             l_strFrom.Append(p_strWhere)
 
-            l_strXml.Append(m_GetPagination(p_strCurrentPage, p_strPageSize, "SELECT COUNT(*) AS NUMELMNT" & l_strFrom.ToString(), l_oCmd))
+            m_PagedList(l_strXml, l_oCnx, p_strCurrentPage, p_strPageSize, _
+                        "SELECT COUNT(*) AS NUMELMNT" & l_strFrom.ToString(), _
+                        "SELECT PAYBATCH.IDBATCH,PAYBATCH.APP_ORI,PAYBATCH.APP_DESC,PAYBATCH.FILENAME,PAYBATCH.REC_DATE,PAYBATCH.VUNAME,PAYBATCH.IMPTYPE,PAYBATCH.IMPLEVEL,PAYBATCH.STATUS" & _
+                        l_strFrom.ToString() & " ORDER BY PAYBATCH.IDBATCH DESC", _
+                        "lsthstbatch", New String() {"idbatch", "!app_ori", "!desc", "!filename", "@rec_date", "vuname", "imptype", "implevel", "status"}, l_arrValues)
 
-            l_oCmd.CommandText = "SELECT PAYBATCH.IDBATCH,PAYBATCH.APP_ORI,PAYBATCH.APP_DESC,PAYBATCH.FILENAME,PAYBATCH.REC_DATE,PAYBATCH.VUNAME,PAYBATCH.IMPTYPE,PAYBATCH.IMPLEVEL,PAYBATCH.STATUS" & _
-                                 l_strFrom.ToString() & " ORDER BY PAYBATCH.IDBATCH DESC"
-            l_oRs = l_oCmd.Execute()
-
-            l_strXml.Append("<lsthstbatch>")
-            If Not String.IsNullOrEmpty(p_strCurrentPage) AndAlso Not l_oRs.EOF Then
-                l_oRs.Move((CInt(p_strCurrentPage) - 1) * CInt(p_strPageSize))
-            End If
-            If Not l_oRs.EOF Then
-                l_arrLst = l_oRs.GetRows(CInt(p_strPageSize))
-                For i = 0 To l_arrLst.GetLength(1) - 1
-                    l_strXml.Append("<row>")
-                    l_strXml.Append("<idbatch>" & l_arrLst.GetValue(0, i).ToString() & "</idbatch>")
-                    l_strXml.Append("<app_ori><![CDATA[" & l_arrLst.GetValue(1, i).ToString() & "]]></app_ori>")
-                    l_strXml.Append("<desc><![CDATA[" & l_arrLst.GetValue(2, i).ToString() & "]]></desc>")
-                    l_strXml.Append("<filename><![CDATA[" & l_arrLst.GetValue(3, i).ToString() & "]]></filename>")
-                    l_strXml.Append("<rec_date>" & m_FormatDate(l_arrLst.GetValue(4, i), False) & "</rec_date>")
-                    l_strXml.Append("<vuname>" & l_arrLst.GetValue(5, i).ToString() & "</vuname>")
-                    l_strXml.Append("<imptype>" & l_arrLst.GetValue(6, i).ToString() & "</imptype>")
-                    l_strXml.Append("<implevel>" & l_arrLst.GetValue(7, i).ToString() & "</implevel>")
-                    l_strXml.Append("<status>" & l_arrLst.GetValue(8, i).ToString() & "</status>")
-                    l_strXml.Append("</row>")
-                Next
-            End If
-            l_strXml.Append("</lsthstbatch>")
-
-            FreeDbContext(l_oRs, l_oCmd, l_oCnx)
+            FreeDbContext(Nothing, Nothing, l_oCnx)
             ImplHstList = l_strXml.ToString()
 
         Catch ex As Exception
-            FreeDbContext(l_oRs, l_oCmd, l_oCnx)
+            FreeDbContext(Nothing, Nothing, l_oCnx)
             If Not WriteStackTrace Then
                 WriteStackTrace = True
                 RaiseComException("[22001]" & ex.Message & "<!--" & ex.StackTrace & "-->")

@@ -12,49 +12,24 @@ Public Class ImplPARAM
     Public Function ImplLstBaseUrl(ByVal p_strCurrentPage As String, ByVal p_strPageSize As String) As String
         Dim l_strXml As New StringBuilder("", 4096)
         Dim l_oCnx As ADODB.Connection = New ADODB.Connection
-        Dim l_oCmd As ADODB.Command = Nothing
-        Dim l_oRs As ADODB.Recordset = Nothing
-        Dim l_arrLst As System.Array
-        Dim i As Integer
 
         ImplLstBaseUrl = ""
 
         Try
-            If String.IsNullOrEmpty(p_strPageSize) Then p_strPageSize = "20"
-
             l_oCnx.CursorLocation = CursorLocationEnum.adUseClient
             l_oCnx.Open(Dsn_Fi)
             InitConnection(l_oCnx)
 
-            l_oCmd = m_NewCmd(l_oCnx, "", Entity_Name)
-            l_strXml.Append(m_GetPagination(p_strCurrentPage, p_strPageSize, "SELECT COUNT(*) AS NUMELMNT FROM BASEURL WHERE VPNAME = ?", l_oCmd))
+            m_PagedList(l_strXml, l_oCnx, p_strCurrentPage, p_strPageSize, _
+                        "SELECT COUNT(*) AS NUMELMNT FROM BASEURL WHERE VPNAME = ?", _
+                        "SELECT IDURL,URLBASE,LIBELLE FROM BASEURL WHERE VPNAME = ? ORDER BY IDURL", _
+                        "lsturl", New String() {"id", "!url", "!label"}, Entity_Name)
 
-            l_oCmd.CommandText = "SELECT IDURL,URLBASE,LIBELLE FROM BASEURL WHERE VPNAME = ? ORDER BY IDURL"
-            l_oRs = l_oCmd.Execute()
-
-            l_strXml.Append("<lsturl>")
-            If Not l_oRs.EOF Then
-                If Not String.IsNullOrEmpty(p_strCurrentPage) Then
-                    l_oRs.Move((CInt(p_strCurrentPage) - 1) * CInt(p_strPageSize))
-                End If
-                If Not l_oRs.EOF Then
-                    l_arrLst = l_oRs.GetRows(CInt(p_strPageSize))
-                    For i = 0 To l_arrLst.GetLength(1) - 1
-                        l_strXml.Append("<row>")
-                        l_strXml.Append("<id>" & l_arrLst.GetValue(0, i).ToString() & "</id>")
-                        l_strXml.Append("<url><![CDATA[" & l_arrLst.GetValue(1, i).ToString() & "]]></url>")
-                        l_strXml.Append("<label><![CDATA[" & l_arrLst.GetValue(2, i).ToString() & "]]></label>")
-                        l_strXml.Append("</row>")
-                    Next
-                End If
-            End If
-            l_strXml.Append("</lsturl>")
-
-            FreeDbContext(l_oRs, l_oCmd, l_oCnx)
+            FreeDbContext(Nothing, Nothing, l_oCnx)
             ImplLstBaseUrl = l_strXml.ToString()
 
         Catch ex As Exception
-            FreeDbContext(l_oRs, l_oCmd, l_oCnx)
+            FreeDbContext(Nothing, Nothing, l_oCnx)
             If Not WriteStackTrace Then
                 WriteStackTrace = True
                 RaiseComException("[24000]" & ex.Message & "<!--" & ex.StackTrace & "-->")

@@ -11,13 +11,6 @@ Imports ADODB
 Public Class ImplRTRANSACTIONS
     Inherits BASE
 
-    ''' <summary>
-    ''' Returns the calling thread's locale id; the lists use it only to choose the date layout.
-    ''' </summary>
-    <System.Runtime.InteropServices.DllImport("kernel32.dll", CharSet:=System.Runtime.InteropServices.CharSet.Auto)> _
-    Private Shared Function GetThreadLocale() As Integer
-    End Function
-
     Private Function m_OpenConnection() As ADODB.Connection
         Dim l_oCnx As ADODB.Connection = New ADODB.Connection
         l_oCnx.CursorLocation = CursorLocationEnum.adUseClient
@@ -42,12 +35,6 @@ Public Class ImplRTRANSACTIONS
         Return l_arrIds
     End Function
 
-    Private Function m_FormatDate(ByVal p_oDate As Object) As String
-        If IsDBNull(p_oDate) Then Return ""
-        If GetThreadLocale() = 1033 Then Return CDate(p_oDate).ToString("MM/dd/yyyy")
-        Return CDate(p_oDate).ToString("dd/MM/yyyy")
-    End Function
-
     Private Sub m_Raise(ByVal p_strCode As String, ByVal p_ex As Exception)
         If Not WriteStackTrace Then
             WriteStackTrace = True
@@ -55,54 +42,6 @@ Public Class ImplRTRANSACTIONS
         Else
             RaiseComException(p_strCode & p_ex.Message)
         End If
-    End Sub
-
-    ''' <summary>
-    ''' Appends the pagination and the page of rows of p_strSQL under &lt;p_strRoot&gt;, one element per
-    ''' column named by p_arrTags; a tag starting with "!" is written as CDATA, one starting with "@"
-    ''' as a date. p_strCountSQL counts the rows; both take the values p_arrValues.
-    ''' </summary>
-    Private Sub m_PagedList(ByRef p_strXml As StringBuilder, ByRef p_oCnx As ADODB.Connection, _
-                            ByVal p_strCurrentPage As String, ByVal p_strPageSize As String, _
-                            ByVal p_strCountSQL As String, ByVal p_strSQL As String, _
-                            ByVal p_strRoot As String, ByVal p_arrTags() As String, ByVal ParamArray p_arrValues() As Object)
-        Dim l_oCmd As ADODB.Command = m_NewCmd(p_oCnx, "", p_arrValues)
-        Dim l_oRs As ADODB.Recordset
-        Dim l_arrLst As System.Array
-        Dim l_strTag As String
-        Dim i, j As Integer
-
-        If String.IsNullOrEmpty(p_strPageSize) Then p_strPageSize = "20"
-        p_strXml.Append(m_GetPagination(p_strCurrentPage, p_strPageSize, p_strCountSQL, l_oCmd))
-
-        l_oCmd.CommandText = p_strSQL
-        l_oRs = l_oCmd.Execute()
-
-        p_strXml.Append("<" & p_strRoot & ">")
-        If Not String.IsNullOrEmpty(p_strCurrentPage) AndAlso Not l_oRs.EOF Then
-            l_oRs.Move((CInt(p_strCurrentPage) - 1) * CInt(p_strPageSize))
-        End If
-        If Not l_oRs.EOF Then
-            l_arrLst = l_oRs.GetRows(CInt(p_strPageSize))
-            For i = 0 To l_arrLst.GetLength(1) - 1
-                p_strXml.Append("<row>")
-                For j = 0 To p_arrTags.Length - 1
-                    l_strTag = p_arrTags(j)
-                    If l_strTag.StartsWith("!") Then
-                        l_strTag = l_strTag.Substring(1)
-                        p_strXml.Append("<" & l_strTag & "><![CDATA[" & l_arrLst.GetValue(j, i).ToString() & "]]></" & l_strTag & ">")
-                    ElseIf l_strTag.StartsWith("@") Then
-                        l_strTag = l_strTag.Substring(1)
-                        p_strXml.Append("<" & l_strTag & ">" & m_FormatDate(l_arrLst.GetValue(j, i)) & "</" & l_strTag & ">")
-                    Else
-                        p_strXml.Append("<" & l_strTag & ">" & l_arrLst.GetValue(j, i).ToString() & "</" & l_strTag & ">")
-                    End If
-                Next
-                p_strXml.Append("</row>")
-            Next
-        End If
-        p_strXml.Append("</" & p_strRoot & ">")
-        l_oRs.Close()
     End Sub
 
     ''' <summary>The selection echoed back to the lists, as the other lists do.</summary>
