@@ -62,6 +62,10 @@ Public Class CoverageTests
         d = New Date(2030, 2, 2)
         Assert.True(cot.CalculDateValeur(d, m_lngId, "B" & e))
         Assert.Equal(New Date(2030, 1, 31), d)
+        ' The operation date as text: 02/02/2030 reads the same day first or month first, whatever the locale.
+        d = "02/02/2030"
+        Assert.True(cot.CalculCutOffTime(2, 0, d, "B" & e, "EUR"))
+        Assert.Equal(New Date(2030, 2, 4), d)
     End Sub
 
     <Fact>

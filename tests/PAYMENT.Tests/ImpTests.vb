@@ -1,6 +1,6 @@
-' Import jobs (IMP) and the cut-off time job reached through PAYMENT.PAYMENT as the host does, with
-' the files they read written here. Rows that other parts create (entity, bank, account, category,
-' profile, calendar) are written with plain SQL.
+' Import jobs (IMP) reached through PAYMENT.PAYMENT as the host does, with the files they read
+' written here. Rows that other parts create (entity, bank, account, category, profile) are written
+' with plain SQL.
 Public Class ImpTests
 
     Private ReadOnly m_strEntity As String = "I" & (DateTime.Now.Ticks Mod 10000000).ToString("0000000")
@@ -75,20 +75,6 @@ Public Class ImpTests
         Assert.Equal(1, l_iNb)
         Assert.True(imp.Check("vdom", idBatch, IO.Path.Combine(m_strDir, "crej.xml"), IO.Path.Combine(m_strDir, "csuc.xml"), "TRN", IO.Path.Combine(m_strDir, "cxrej.xml")))
         Assert.Contains("<idbatch>" & idBatch & "</idbatch><app_ori><![CDATA[ERP]]></app_ori><desc><![CDATA[suppliers]]></desc>", host.BATCH().HstList("1", "10", "2", ""))
-    End Sub
-
-    <Fact>
-    Public Sub CutOffTimeMovesAnOperationDateOffTheBanksClosedDays()
-        Dim e As String = m_strEntity
-        Sql("INSERT INTO GESTION_DATE (VPNAME,CTRL_CAL_VIR,CTRL_COT_VIR,CTRL_CAL_OPA,DATE_ANT_OPA,DATE_EGA_OPA,CTRL_DATE_VAL_VIR) VALUES ('" & e & "',1,0,0,0,0,0)",
-            "INSERT INTO ENTITE (VPNAME,TYPE_PARTENAIRE,CAL) VALUES ('B" & e & "',1,'C" & e & "')",
-            "INSERT INTO CAL (NOM_CALENDRIER,ANNEE,CHOME_LUNDI,CHOME_MARDI,CHOME_MERCREDI,CHOME_JEUDI,CHOME_VENDREDI,CHOME_SAMEDI,CHOME_DIMANCHE," &
-            "HR_DEBUT_LUNDI,HR_FIN_LUNDI,HR_DEBUT_MARDI,HR_FIN_MARDI,HR_DEBUT_MERCREDI,HR_FIN_MERCREDI,HR_DEBUT_JEUDI,HR_FIN_JEUDI,HR_DEBUT_VENDREDI,HR_FIN_VENDREDI," &
-            "HR_DEBUT_SAMEDI,HR_FIN_SAMEDI,HR_DEBUT_DIMANCHE,HR_FIN_DIMANCHE) VALUES ('C" & e & "',2030,0,0,0,0,0,1,1" & String.Concat(Enumerable.Repeat(",{fn now()}", 14)) & ")")
-        ' 02/02/2030, a Saturday, reads the same day first or month first, whatever the locale.
-        Dim l_objDate As Object = "02/02/2030"
-        Assert.True(NewHost(m_strEntity, "u" & m_strEntity).CUTOFFTIME().CalculCutOffTime(2, 0, l_objDate, "B" & e, "EUR"))
-        Assert.Equal(New Date(2030, 2, 4), l_objDate)
     End Sub
 
 End Class
