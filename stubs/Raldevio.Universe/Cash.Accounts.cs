@@ -16,7 +16,7 @@ using Raldevio.Universe.Setup.Services.CashFlowModel;
 namespace Raldevio.Universe.Setup.Services.AccountsID
 {
     public enum BafItemType { Undefined = 0, REGULAR_ACCOUNT = 1, IBAN = 2, IBAN_BIS = 3 }
-    public enum AccountIDNotFoundReason { None = 0, NotFound, Ambiguous }
+    public enum AccountIDNotFoundReason { None = 0, NotFound }
 
     /// <summary>One-off third party (payee) of a transfer, kept in THP_EXTRAS.</summary>
     public class OccasionalThirdParty : BaseEntity

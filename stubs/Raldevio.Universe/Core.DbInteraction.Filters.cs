@@ -18,7 +18,6 @@ namespace Raldevio.Universe.Core.DbInteraction.Filters
         /// <summary>Whether a loaded row meets the condition.</summary>
         public abstract bool Evaluate(DataRow row);
 
-        public static Expression operator &(Expression a, Expression b) => new AndExpression(a, b);
         /// <summary>A value given where a condition's operand is expected.</summary>
         public static implicit operator Expression(string value) => new ParamExpression(value);
     }
@@ -27,19 +26,9 @@ namespace Raldevio.Universe.Core.DbInteraction.Filters
     public class ParamExpression : Expression
     {
         public ParamExpression(object value) { Value = value; }
-        public ParamExpression(string name, object value) { Name = name; Value = value; }
-        public string Name { get; set; }
         public object Value { get; set; }
         public override string ToSql(List<KeyValuePair<string, object>> parameters) => FieldExpression.AddParam(parameters, Value);
         public override bool Evaluate(DataRow row) => true;
-    }
-
-    public class AndExpression : Expression
-    {
-        readonly Expression m_A, m_B;
-        public AndExpression(Expression a, Expression b) { m_A = a; m_B = b; }
-        public override string ToSql(List<KeyValuePair<string, object>> p) => "(" + m_A.ToSql(p) + " AND " + m_B.ToSql(p) + ")";
-        public override bool Evaluate(DataRow row) => m_A.Evaluate(row) && m_B.Evaluate(row);
     }
 
     /// <summary>A column of a table; compared with a value it gives a condition. A masked column's
@@ -57,13 +46,8 @@ namespace Raldevio.Universe.Core.DbInteraction.Filters
 
         public static Expression operator ==(FieldExpression f, object value) => new CompareExpression(f, "=", value);
         public static Expression operator !=(FieldExpression f, object value) => new CompareExpression(f, "<>", value);
-        public static Expression operator <(FieldExpression f, object value) => new CompareExpression(f, "<", value);
-        public static Expression operator >(FieldExpression f, object value) => new CompareExpression(f, ">", value);
-        public static Expression operator <=(FieldExpression f, object value) => new CompareExpression(f, "<=", value);
-        public static Expression operator >=(FieldExpression f, object value) => new CompareExpression(f, ">=", value);
 
         public Expression Equal(object value) => new CompareExpression(this, "=", value);
-        public Expression NotEqual(object value) => new CompareExpression(this, "<>", value);
         public Expression In(params object[] values) => new InExpression(this, values);
 
         public override bool Equals(object obj) => ReferenceEquals(this, obj);
@@ -128,15 +112,7 @@ namespace Raldevio.Universe.Core.DbInteraction.Filters
             if (m_Field.NullMasked || !row.Table.Columns.Contains(m_Field.FieldName)) return true;
             int? c = FieldExpression.Compare(row[m_Field.FieldName], m_Value);
             if (c == null) return m_Op == "<>" && FieldExpression.DbValue(m_Value) == DBNull.Value ? true : false;
-            switch (m_Op)
-            {
-                case "=": return c == 0;
-                case "<>": return c != 0;
-                case "<": return c < 0;
-                case ">": return c > 0;
-                case "<=": return c <= 0;
-                default: return c >= 0;
-            }
+            return m_Op == "=" ? c == 0 : c != 0;
         }
     }
 
@@ -154,14 +130,8 @@ namespace Raldevio.Universe.Core.DbInteraction.Filters
             => m_Field.NullMasked || !row.Table.Columns.Contains(m_Field.FieldName) || m_Values.Any(v => FieldExpression.Compare(row[m_Field.FieldName], v) == 0);
     }
 
-    public class SortExpression
-    {
-        public SortExpression() { }
-        public SortExpression(FieldExpression field, bool descending = false) { Add(field, descending); }
-        readonly List<string> m_Parts = new List<string>();
-        public SortExpression Add(FieldExpression field, bool descending = false) { m_Parts.Add("`" + field.FieldName + "`" + (descending ? " DESC" : "")); return this; }
-        public string ToSql() => string.Join(",", m_Parts);
-    }
+    /// <summary>Order of loaded rows (plain: no caller makes one, so rows come in the database's order).</summary>
+    public class SortExpression { }
 
     /// <summary>A set of conditions (joined with AND) on one table.</summary>
     public abstract class BaseFilter
@@ -172,8 +142,6 @@ namespace Raldevio.Universe.Core.DbInteraction.Filters
             => new FieldExpression(type, tableName, fieldName, exprName);
 
         public void AddExpression(Expression expression) { if (expression != null) m_Expressions.Add(expression); }
-        public void ClearExpressions() => m_Expressions.Clear();
-        public IList<Expression> Expressions => m_Expressions;
 
         public virtual Expression PK_Filter => null;
         public virtual string ObjectName => null;

@@ -9,15 +9,14 @@ using MySqlConnector;
 
 namespace Raldevio.Universe.Kernel.Data
 {
-    public enum DataSetHelperUpdateMode { Default = 0, UseCurrentTransaction, NewTransaction }
-    public enum DataSetUpdateTarget { All = 0, DataBase, DataSet }
-    public enum EntityManagerManagerTransactionMode { Default = 0, UseCurrentTransaction, NewTransaction, NoTransaction }
+    public enum DataSetHelperUpdateMode { Default = 0, UseCurrentTransaction }
+    public enum DataSetUpdateTarget { All = 0 }
+    public enum EntityManagerManagerTransactionMode { Default = 0 }
     public enum MultiTableDSHelperMode { StandAlone = 0, OneQuery, ChildAsTablePerChild, AsFirstClass, AllRequestsInOneStatement }
 
     public class RecordNotFoundException : Exception
     {
         public RecordNotFoundException() { }
-        public RecordNotFoundException(string message) : base(message) { }
     }
 
     [AttributeUsage(AttributeTargets.All, AllowMultiple = true)]
@@ -196,13 +195,12 @@ namespace Raldevio.Universe.Kernel.Data
         }
 
         /// <summary>Reads the main rows that the WHERE text selects, and the child rows that belong to them.</summary>
-        public void Fill(string where, IList<KeyValuePair<string, object>> parameters, string orderBy, string mainKey)
+        public void Fill(string where, IList<KeyValuePair<string, object>> parameters, string mainKey)
         {
             DataTable main = Main;
             string sql = MainQuery ?? ("SELECT * FROM " + MainTable);
             if (!string.IsNullOrEmpty(where))
                 sql = "SELECT * FROM (" + sql + ") M WHERE " + where;
-            if (!string.IsNullOrEmpty(orderBy)) sql += " ORDER BY " + orderBy;
             Database.Instance.Fill(main, sql, parameters);
             foreach (DataTable child in ChildTables())
             {

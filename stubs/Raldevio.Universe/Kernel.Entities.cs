@@ -57,17 +57,17 @@ namespace Raldevio.Universe.Kernel.Entities
         public PropertyValidationAttribute(params object[] args) { }
     }
 
-    public enum ValidationTypeID { NotEmpty = 1, MaxLength, AlphaNumeric }
-    public enum ValidationType { NotEmpty = 1, MaxLength, AlphaNumeric }
-    public enum RuleType { CheckMaxLength = 1, CheckNotEmpty }
+    public enum ValidationTypeID { NotEmpty = 1 }
+    public enum ValidationType { MaxLength = 2 }
+    public enum RuleType { CheckMaxLength = 1 }
     public enum FieldSize { Invoice = 35 }
     public static class Notification { public const int Validation_Mandatory = 1, Validation_Length = 2, Validation_AmountBetweenMinMax = 3, Validation_MinValue = 4, Validation_PositiveValue = 5; }
 
     public enum Category { Header = 1, Parties, Payee, Amount, Operation, Detail, Reminder, Notification, BackOffice, Audit, TransferProperties, AdditionalInfo, UDF }
 
-    public enum PropertyCategory { Fields = 1, TransferAmount, GeneralInformations, Critera, BackOfficeParty, Options, Category, Category10 = 10 }
+    public enum PropertyCategory { Fields = 1, TransferAmount, GeneralInformations, Critera, BackOfficeParty, Options, Category10 = 10 }
     public enum PropertiesCategory { OPT_TRANSFERT = 1, CC_SYSTEME, DT_TRANSFERT, CC_TRANSFERT, DTF_TRANSFERT }
-    public enum PropertyCategories { Notification = 1, OtherInformation, CurrencyOperationData, BasicGeneralData, SpecialInstructions, UDF }
+    public enum PropertyCategories { Notification = 1, OtherInformation, CurrencyOperationData, BasicGeneralData, SpecialInstructions }
 
     /// <summary>Converts between a property value and its column value.</summary>
     public interface IPropertyConverter
@@ -100,7 +100,7 @@ namespace Raldevio.Universe.Kernel.Entities
         public virtual object ConvertToDb(object value) => value == null ? (object)DBNull.Value : Convert.ChangeType(Convert.ToInt64(value), typeof(TNum));
     }
 
-    public enum EntityChangeType { None = 0, NoChange = 0, AddNew, UpdateExisting, Update = UpdateExisting, Delete }
+    public enum EntityChangeType { NoChange = 0, AddNew, UpdateExisting, Update = UpdateExisting }
     public enum EntityValidationErrorType { Error = 1, Warning }
 
     /// <summary>Status of an entity's validation; the names the callers use in pairs share a value.</summary>
@@ -113,49 +113,32 @@ namespace Raldevio.Universe.Kernel.Entities
     public class EntityNotFoundException : Exception
     {
         public EntityNotFoundException() { }
-        public EntityNotFoundException(string message) : base(message) { }
-        public EntityNotFoundException(string message, Exception inner) : base(message, inner) { }
     }
 
     public class EntityValidationErrorInfo
     {
-        public EntityValidationErrorInfo() { }
-        public EntityValidationErrorInfo(string propertyName, string message) { PropertyName = propertyName; Message = message; }
         public EntityValidationErrorInfo(string propertyName, int code, string message, EntityValidationStatus status)
         { PropertyName = propertyName; Code = code; Message = message; Status = status; }
         public int Code { get; set; }
         public int propertyErrorCode => Code;
-        public string propertyName => PropertyName;
         public EntityValidationStatus Status { get; set; }
         public string PropertyName { get; set; }
         public string Message { get; set; }
         public override string ToString() => Message;
     }
 
-    /// <summary>Receives a notice when the data version of a setup list changes.</summary>
-    /// <summary>Base of every bound entity: property change tracking, warnings and errors, and the
-    /// copy between the entity's bound properties and DataSet rows.</summary>
+    /// <summary>Base of every bound entity: warnings and errors, and the copy between the entity's bound
+    /// properties and DataSet rows.</summary>
     [Serializable]
     public class BaseBaseEntity : IDisposable
     {
-        [NonSerialized] internal object m_Manager;
         private readonly List<string> m_Warnings = new List<string>();
         private readonly List<string> m_Errors = new List<string>();
-        private readonly HashSet<string> m_Changed = new HashSet<string>();
 
-        public virtual object Manager => m_Manager;
         public bool IsNew { get; internal set; } = true;
         public bool IsDeleted { get; internal set; }
-        public bool IsChanged => m_Changed.Count > 0;
-        public ICollection<string> ChangedProperties => m_Changed;
 
-        protected virtual void SetPropertyValue<T>(string propertyName, ref T field, T value)
-        {
-            if (EqualityComparer<T>.Default.Equals(field, value)) return;
-            field = value;
-            m_Changed.Add(propertyName);
-            OnPropertyChanged(propertyName);
-        }
+        protected virtual void SetPropertyValue<T>(string propertyName, ref T field, T value) => field = value;
 
         public delegate EntityValidationStatus PropertyValidator<TV>(TV newValue, EntityChangeType changeType);
 
@@ -184,25 +167,16 @@ namespace Raldevio.Universe.Kernel.Entities
         protected virtual void SetToUpperPropertyValue<T>(string propertyName, ref string field, string value)
             => SetToUpperPropertyValue(propertyName, ref field, value);
 
-        protected virtual void OnPropertyChanged(string propertyName) { }
-
         /// <summary>The warnings collected on the entity, one a line.</summary>
         public virtual string Warnings => string.Join(Environment.NewLine, m_Warnings);
         public virtual IList<string> WarningList => m_Warnings;
         public virtual List<string> Errors => m_Errors;
         public virtual void ClearWarnings() => m_Warnings.Clear();
         public virtual void AddWarning(string message) { if (message != null) m_Warnings.Add(message); }
-        public virtual void AddWarning(string format, params object[] args) => AddWarning(args == null || args.Length == 0 ? format : string.Format(format, args));
         public virtual void AddError(string message) { if (message != null) m_Errors.Add(message); }
-        public virtual void AddError(string format, params object[] args) => AddError(args == null || args.Length == 0 ? format : string.Format(format, args));
-        public virtual void ClearMessages() { m_Warnings.Clear(); m_Errors.Clear(); }
-
-        public virtual void AcceptChanges() => m_Changed.Clear();
 
         /// <summary>The validator of the entity, if it has one.</summary>
         public virtual Raldevio.Universe.Payment.Core.Services.EntityValidationManagement.IBaseValidator Validator => null;
-
-        public virtual object Clone() => MemberwiseClone();
 
         public virtual void Dispose() { }
 
@@ -267,7 +241,6 @@ namespace Raldevio.Universe.Kernel.Entities
                 PropertyInfo gm = holder == null ? null : GroupMember(holder.GetType(), b.Group);
                 if (gm != null && gm.CanWrite) gm.SetValue(holder, ToProperty(dbValue, gm.PropertyType, b));
             }
-            m_Changed.Clear();
         }
 
         object CreateHolder(Type t)
@@ -314,12 +287,9 @@ namespace Raldevio.Universe.Kernel.Entities
     {
         public BaseEntity() { }
         /// <summary>An entity that is part of another one.</summary>
-        protected BaseEntity(BaseEntity ownerEntity) { OwnerEntity = ownerEntity; }
-        [NonSerialized] BaseEntity m_Owner;
-        public BaseEntity OwnerEntity { get => m_Owner; private set => m_Owner = value; }
+        protected BaseEntity(BaseEntity ownerEntity) { }
 
         public virtual int ID { get; set; }
-        public virtual EntityValidationStatus ValidationStatus { get; set; }
         protected virtual EntityValidationStatus Validate(EntityChangeType changeType)
             => Validator == null ? EntityValidationStatus.OK : Validator.Validate(this, changeType);
     }

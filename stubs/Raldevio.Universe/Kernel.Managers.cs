@@ -18,7 +18,6 @@ namespace Raldevio.Universe.Kernel.Entities
     {
         readonly ReaderWriterLockSlim m_Lock = new ReaderWriterLockSlim(LockRecursionPolicy.SupportsRecursion);
         sealed class Scope : IDisposable { readonly Action m_Exit; public Scope(Action exit) { m_Exit = exit; } public void Dispose() => m_Exit(); }
-        public IDisposable WaitToRead() { m_Lock.EnterReadLock(); return new Scope(m_Lock.ExitReadLock); }
         public IDisposable WaitToWrite() { m_Lock.EnterWriteLock(); return new Scope(m_Lock.ExitWriteLock); }
     }
 
@@ -106,7 +105,7 @@ namespace Raldevio.Universe.Kernel.Entities
             m_DS.Clear();
             var ps = new List<KeyValuePair<string, object>>();
             string where = filter?.BuildWhere(ps);
-            m_DSHlpr.Fill(where, ps, sortExpr?.ToSql(), KeyColumn);
+            m_DSHlpr.Fill(where, ps, KeyColumn);
             try { m_DS.EnforceConstraints = ec; } catch (ConstraintException) { }
         }
 
@@ -136,7 +135,6 @@ namespace Raldevio.Universe.Kernel.Entities
             object key = row[KeyColumn];
             if (m_Instances.TryGetValue(key, out TEntity e)) return e;
             e = new TEntity();
-            e.m_Manager = this;
             e.LoadFromRows(RowsOf(row));
             e.IsNew = false;
             m_Instances[key] = e;
@@ -159,7 +157,7 @@ namespace Raldevio.Universe.Kernel.Entities
                 var f = new TFilter();
                 var ps = new List<KeyValuePair<string, object>>();
                 var kf = new FieldExpression(TypeDescriptor.String, MainTable.TableName, KeyColumn, "Key");
-                m_DSHlpr.Fill(new CompareExpression(kf, "=", key).ToSql(ps), ps, null, KeyColumn);
+                m_DSHlpr.Fill(new CompareExpression(kf, "=", key).ToSql(ps), ps, KeyColumn);
                 row = FindRow(key);
             }
             return row == null ? null : EntityOf(row);
@@ -185,7 +183,6 @@ namespace Raldevio.Universe.Kernel.Entities
         {
             EnsureCreated();
             var e = new TEntity { IsNew = true };
-            e.m_Manager = this;
             return e;
         }
 
@@ -240,9 +237,7 @@ namespace Raldevio.Universe.Kernel.Entities
                 }
             }
             m_Instances[row[kc]] = instance;
-            instance.m_Manager = this;
             instance.IsNew = false;
-            instance.AcceptChanges();
         }
 
         static object DefaultOf(Type t) => t == typeof(string) ? "" : t == typeof(DateTime) ? (object)DateTime.Today : Activator.CreateInstance(t);

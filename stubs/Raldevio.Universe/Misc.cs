@@ -57,12 +57,11 @@ namespace Raldevio.Universe.Core.ComponentManagement
     public enum RaldevioModule : short { None = 0, Payment = 1, Cash = 2, Market = 3 }
     public class ModuleTypePropertyConverter : EnumNumBaseConverter<RaldevioModule, short> { }
 
-    /// <summary>Localised names of an enum's values (plain: the value names).</summary>
+    /// <summary>Localised names of an enum's values, filled by InitLocalizationList (plain: nothing reads them).</summary>
     public abstract class EnumBaseLocalization<TEnum, TNum>
     {
         protected readonly Dictionary<TNum, string> Localization = new Dictionary<TNum, string>();
         protected virtual void InitLocalizationList() { }
-        public string GetText(TNum value) { if (Localization.Count == 0) InitLocalizationList(); return Localization.TryGetValue(value, out string s) ? s : value.ToString(); }
     }
 }
 
@@ -77,12 +76,10 @@ namespace Raldevio.Universe.Kernel.Data
         public static BaseTransactionManager Instance { get; } = new BaseTransactionManager();
     }
 
-    /// <summary>Repository over an entity manager.</summary>
+    /// <summary>Repository over an entity manager (plain: nothing reads the repository).</summary>
     public class BaseEntityReporitory<TEntity, TManager, TFilter, TKey, TAccessor> where TManager : class
     {
-        public BaseEntityReporitory(TManager manager, BaseTransactionManager transactionManager) { Manager = manager; TransactionManager = transactionManager; }
-        public TManager Manager { get; }
-        public BaseTransactionManager TransactionManager { get; }
+        public BaseEntityReporitory(TManager manager, BaseTransactionManager transactionManager) { }
     }
 }
 

@@ -63,9 +63,7 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
     public class BackOfficeEntity : Raldevio.Universe.Setup.Services.BackOfficeManagement.BackOfficeEntity
     {
         public BackOfficeEntity() { }
-        public BackOfficeEntity(object owner) : base(owner) { Owner = owner; }
-        [NonSerialized] object m_Owner;
-        public object Owner { get => m_Owner; set => m_Owner = value; }
+        public BackOfficeEntity(object owner) : base(owner) { }
     }
 
     /// <summary>Where a transfer comes from.</summary>

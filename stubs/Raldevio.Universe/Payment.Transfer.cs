@@ -58,7 +58,6 @@ namespace Raldevio.Universe.Kernel.Entities
         public string ZU_08 { get => m_Udf[7]; set => m_Udf[7] = value; }
         public string ZU_09 { get => m_Udf[8]; set => m_Udf[8] = value; }
         public string ZU_10 { get => m_Udf[9]; set => m_Udf[9] = value; }
-        public override object Clone() { var c = (BaseBaseEntityUdf)base.Clone(); c.m_Udf = (string[])m_Udf.Clone(); return c; }
     }
 }
 

@@ -20,7 +20,7 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
     public delegate EntityValidationStatus Validate(EntityChangeType changeType);
     public delegate EntityValidationStatus ValidateProperty(EntityChangeType changeType);
 
-    public enum ValidationRulePriority : short { InDependent = 0, High = 10, Normal = 20, Low = 30 }
+    public enum ValidationRulePriority : short { InDependent = 0, Normal = 20 }
 
     public enum ValidationCode
     {
@@ -41,7 +41,6 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
 
         protected T Entity { get; private set; }
         public bool ForGUIonly { get; set; }
-        public IList<EntityValidationErrorInfo> ValidationErrors => m_Errors;
 
         protected Dictionary<int, ValidateProperty> PropValidationRules => m_propValidationRules ?? (m_propValidationRules = new Dictionary<int, ValidateProperty>());
         protected virtual void InitPropertyValidationRules() { var r = PropValidationRules; }

@@ -104,7 +104,6 @@ namespace Raldevio.Universe.Setup.Services.CurrencyManagement
     public interface ICurrencyManager
     {
         bool IsEUR(string currencyCode);
-        Currency GetCurrencyEntity(string code);
     }
 
     public class CurrencyManager : SetupManager<Currency, CurrencyFilter, CurrencyManager>, ICurrencyManager

@@ -25,8 +25,6 @@ namespace Raldevio.Universe.Setup.Services
                 return s_Instance;
             }
         }
-        /// <summary>Drops the loaded instance, so the next use reads the table again.</summary>
-        public static void Reset() => s_Instance = null;
         public bool IsExist(string code) => !string.IsNullOrEmpty(code) && GetInstance(code) != null;
     }
 
@@ -37,17 +35,14 @@ namespace Raldevio.Universe.Setup.Services.VersionManagement
 {
     public interface IVersionChangeNotification { void OnVersionChaged(); }
 
-    public enum SupportedVersions { BaseVersion = 0, CommercialFunctionsVersion, CompanySuffixesVersion, ModLEDsHUB, PaymentProfiles, FormatsVersion, InvoiceTypesVersion, PaymentMatrixVersion }
+    public enum SupportedVersions { BaseVersion = 0, CommercialFunctionsVersion, CompanySuffixesVersion, ModLEDsHUB, PaymentProfiles }
 
-    /// <summary>Registry of version-change listeners (plain: versions never change in this stand-in).</summary>
+    /// <summary>Registry of version-change listeners (plain: versions never change in this stand-in, so no
+    /// listener is kept or called).</summary>
     public class VersionManager
     {
         public static VersionManager Instance { get; } = new VersionManager();
-        readonly List<(SupportedVersions, IVersionChangeNotification)> m_Listeners = new List<(SupportedVersions, IVersionChangeNotification)>();
-        public void RegisterForVersionChangeNotification(SupportedVersions version, IVersionChangeNotification listener, bool a = false, bool b = false)
-        { lock (m_Listeners) m_Listeners.Add((version, listener)); }
-        public void NotifyVersionChange(SupportedVersions version)
-        { foreach (var l in m_Listeners.Where(x => x.Item1 == version).ToList()) l.Item2.OnVersionChaged(); }
+        public void RegisterForVersionChangeNotification(SupportedVersions version, IVersionChangeNotification listener, bool a = false, bool b = false) { }
     }
 }
 
