@@ -84,12 +84,8 @@ Public Class CoverageTests
         Sql("INSERT INTO PRF (IDPRF,PROFIL,VPNAME) VALUES (" & m_lngId & ",'mandates','" & m_strEntity & "')",
             "INSERT INTO PRF_FN (IDPRF,FNNAME) VALUES (" & m_lngId & ",'PAYMDTE')")
         Dim host As Object = NewHost(m_strEntity)
-        Dim values As Object = CreateObject("PAYMENT.REQUESTDATA")
-        values.Add("APLABEL", "serie") : values.Add("DATATYPE", "1") : values.Add("APLEVEL", "0")
-        Dim id As String = host.AP().APSERIES().CreateSerie(values).ToString()
-        values = CreateObject("PAYMENT.REQUESTDATA")
-        values.Add("NB_REF", "x&" & id & "=" & id) : values.Add("NB_REF_RMV", "") : values.Add("NB_REF_ALL", "") : values.Add("NB_REF_RQ", "")
-        Assert.False(host.MANDAT().DelMandat(values))
+        Dim id As String = host.AP().APSERIES().CreateSerie(Values("APLABEL", "serie", "DATATYPE", "1", "APLEVEL", "0")).ToString()
+        Assert.False(host.MANDAT().DelMandat(Values("NB_REF", "x&" & id & "=" & id, "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "")))
         Assert.Equal("0", Sql("SELECT COUNT(*) FROM AP WHERE IDAP = " & id))
     End Sub
 

@@ -58,9 +58,7 @@ Public Class ImpTests
             "INSERT INTO DEVISE (DEVISE,TYPE_DEVISE) SELECT 'EUR',0 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM DEVISE WHERE DEVISE = 'EUR')")
         SqlOn("payapp", "INSERT INTO PROFILE_VALUE VALUES ('','P" & e & "','Vdamount','15')")
         Dim host As Object = NewHost(m_strEntity, "u" & m_strEntity)
-        Dim serie As Object = CreateObject("PAYMENT.REQUESTDATA")
-        serie.Add("APLABEL", "suppliers") : serie.Add("DATATYPE", "2") : serie.Add("APLEVEL", "0") : serie.Add("APSTATUS", "1") : serie.Add("IDCATLST", idCat)
-        host.AP().APSERIES().CreateSerie(serie)
+        host.AP().APSERIES().CreateSerie(Values("APLABEL", "suppliers", "DATATYPE", "2", "APLEVEL", "0", "APSTATUS", "1", "IDCATLST", idCat))
         Dim imp As Object = host.IMPORTATION()
         imp.TypeImp = "M"
         imp.Benef(IO.Path.Combine(m_strDir, "rej.xml"), IO.Path.Combine(m_strDir, "suc.xml"), 0, 0, 0, 0, File("benef.xml", "<beneficiary_list>" & Benef("SUP1", "FR", "FR1420041010050500013M02606") & "</beneficiary_list>"))

@@ -7,10 +7,7 @@ Public Class PaymentTests
         Dim host As Object = NewHost("T" & (DateTime.Now.Ticks Mod 10000000).ToString())
         Dim rules As Object = host.RULES()
         Assert.False(rules.ExistSeries("1"))
-
-        Dim values As Object = CreateObject("PAYMENT.REQUESTDATA")
-        values.Add("APLABEL", "serie") : values.Add("DATATYPE", "1") : values.Add("APLEVEL", "0")
-        Assert.True(host.AP().APSERIES().CreateSerie(values) > 0)
+        Assert.True(host.AP().APSERIES().CreateSerie(Values("APLABEL", "serie", "DATATYPE", "1", "APLEVEL", "0")) > 0)
         Assert.True(rules.ExistSeries("1"))
     End Sub
 
