@@ -1,4 +1,5 @@
 using System;
+using Raldevio.Universe.Core.DbInteraction;
 using Raldevio.Universe.Core.Technical.EntryPoints.Attributes;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Core.DbInteraction.Filters;

@@ -2,6 +2,7 @@ using System;
 using Raldevio.Universe.Kernel;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Kernel.Data;
+using Raldevio.Universe.Core.Udf;
 using Raldevio.Universe.Payment.Services.CommonElements.DataSets;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 

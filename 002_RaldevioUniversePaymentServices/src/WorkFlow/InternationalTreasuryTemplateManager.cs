@@ -1,6 +1,7 @@
 #region Using Directives
 
 using System.Data.SqlTypes;
+using Raldevio.Universe.Core.Security;
 using Raldevio.Universe.Core.Udf.Services.Entities;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Core.Services;

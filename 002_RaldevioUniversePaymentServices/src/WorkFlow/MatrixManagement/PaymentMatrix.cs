@@ -1,5 +1,6 @@
 #region Using Directives
 
+using Raldevio.Universe.Core.Security;
 using System;
 
 using Raldevio.Universe.Core.Udf.Services.Entities;

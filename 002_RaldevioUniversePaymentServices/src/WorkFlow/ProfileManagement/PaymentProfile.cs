@@ -1,4 +1,5 @@
 using Raldevio.Universe.Kernel.Entities;
+using Raldevio.Universe.Payment.Core.Services.WorkFlow;
 using Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement

@@ -3,6 +3,7 @@ using System.Data;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Kernel.Data;
 
+using Raldevio.Universe.Payment;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Setup.Services.CashFlowModel;

@@ -1,5 +1,6 @@
 using System;
 using System.Data.SqlTypes;
+using Raldevio.Universe.Core.Technical;
 using Raldevio.Universe.Core.Udf.Services.Entities;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;
@@ -13,6 +14,7 @@ using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators;
+using Raldevio.Universe.Payment.WorkFlow;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services;
 

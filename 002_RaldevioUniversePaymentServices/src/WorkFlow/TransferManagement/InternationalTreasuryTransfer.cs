@@ -10,6 +10,7 @@ using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
+using Raldevio.Universe.Core.Udf.Services;
 using Raldevio.Universe.Core.Udf.Services.Entities;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;

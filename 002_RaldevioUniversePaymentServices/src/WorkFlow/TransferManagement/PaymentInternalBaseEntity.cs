@@ -2,6 +2,7 @@ using System;
 
 using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Core.Security.SecurityManagement;
+using Raldevio.Universe.Core.Technical;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Core.Services;

@@ -11,6 +11,7 @@ using Raldevio.Universe.Payment.Core.Services.TransferManagement.Specifications;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.Services.CommonElements;
+using Raldevio.Universe.Payment;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 

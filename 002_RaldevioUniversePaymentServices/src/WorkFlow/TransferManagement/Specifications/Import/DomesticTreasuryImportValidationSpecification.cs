@@ -1,11 +1,13 @@
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import
 {
     using System.Text;
+    using Raldevio.Universe.Core.DbInteraction;
     using Raldevio.Universe.Core.Security.SecurityManagement;
     using Raldevio.Universe.Kernel.Data;
     using Raldevio.Universe.Payment.Core.Services.TransferManagement;
     using Raldevio.Universe.Payment.Core.Services.TransferManagement.Specifications;
     using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+    using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications;
     using Raldevio.Universe.Setup.Services.CashFlowModel;
     using Raldevio.Universe.Setup.Services.CompanyManagement;
     using Raldevio.Universe.Setup.Services.CountryManagement;

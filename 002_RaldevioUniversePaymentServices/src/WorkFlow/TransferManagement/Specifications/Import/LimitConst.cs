@@ -1,5 +1,6 @@
 using System;
 using Raldevio.Universe.Payment.CommonElements;
+using Raldevio.Universe.Payment;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import
 {

@@ -5,6 +5,8 @@ using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Payment.Services.CommonElements.DataSets;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
+using Raldevio.Universe.Market.Services;
+using Raldevio.Universe.Core.Technical;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 
 namespace Raldevio.Universe.Payment.WorkFlow.TransferManagement
