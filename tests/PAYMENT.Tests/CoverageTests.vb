@@ -1,6 +1,6 @@
-' Jobs no other test reaches (IMP Enrichment and CheckErr, the CutOffTime jobs, ORDERPAY's counterpart names,
-' MANDATS.DelMandat), through PAYMENT.PAYMENT as the host does. Rows that other parts create (entities,
-' calendars, categories, models, profiles, transfers) are written with plain SQL.
+' Jobs no other test reaches (IMP Enrichment and CheckErr, the CutOffTime jobs, ORDERPAY's counterpart names),
+' through PAYMENT.PAYMENT as the host does. Rows that other parts create (entities, calendars, categories,
+' models, transfers) are written with plain SQL.
 Public Class CoverageTests
 
     Private ReadOnly m_lngId As Long = DateTime.Now.Ticks Mod 10000000
@@ -77,16 +77,6 @@ Public Class CoverageTests
         Dim orderpay As Object = host.ORDERPAY()
         Assert.Equal("P" & m_strEntity, orderpay.CPEntityName(m_strEntity))
         Assert.Equal("Central payer", orderpay.CPFullEntityName(m_strEntity))
-    End Sub
-
-    <Fact>
-    Public Sub DelMandatDeletesTheSelectedInactiveSeries()
-        Sql("INSERT INTO PRF (IDPRF,PROFIL,VPNAME) VALUES (" & m_lngId & ",'mandates','" & m_strEntity & "')",
-            "INSERT INTO PRF_FN (IDPRF,FNNAME) VALUES (" & m_lngId & ",'PAYMDTE')")
-        Dim host As Object = NewHost(m_strEntity)
-        Dim id As String = host.AP().APSERIES().CreateSerie(Values("APLABEL", "serie", "DATATYPE", "1", "APLEVEL", "0")).ToString()
-        Assert.False(host.MANDAT().DelMandat(Values("NB_REF", "x&" & id & "=" & id, "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "")))
-        Assert.Equal("0", Sql("SELECT COUNT(*) FROM AP WHERE IDAP = " & id))
     End Sub
 
 End Class

@@ -104,6 +104,15 @@ Public Class MandatHistoryTests
     End Sub
 
     <Fact>
+    Public Sub DelMandatDeletesTheSelectedInactiveSeries()
+        GrantMandates()
+        Dim host As Object = NewHost(m_strEntity)
+        Dim id As String = host.AP().APSERIES().CreateSerie(Values("APLABEL", "serie", "DATATYPE", "1", "APLEVEL", "0")).ToString()
+        Assert.False(host.MANDAT().DelMandat(Values("NB_REF", "x&" & id & "=" & id, "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "")))
+        Assert.Equal("0", Sql("SELECT COUNT(*) FROM AP WHERE IDAP = " & id))
+    End Sub
+
+    <Fact>
     Public Sub MandateJobsRefuseEntitiesWithoutTheFunctionAndWrongRequests()
         Assert.Contains("IDS_MDTE_ACCESS_ERROR", Assert.ThrowsAny(Of Exception)(Sub() NewHost(m_strEntity).MANDAT().LstMandats("1", "10")).Message)
         GrantMandates()
