@@ -36,14 +36,6 @@ namespace Raldevio.Universe.Kernel.Entities
     }
 
     [AttributeUsage(AttributeTargets.All, AllowMultiple = true, Inherited = true)]
-    public class PropertyCategoryAttribute : Attribute
-    {
-        public PropertyCategoryAttribute(int category) { Category = category; }
-        public PropertyCategoryAttribute(object category) { Category = Convert.ToInt32(category); }
-        public int Category { get; }
-    }
-
-    [AttributeUsage(AttributeTargets.All, AllowMultiple = true, Inherited = true)]
     public class ValidatedPropertyAttribute : Attribute
     {
         public ValidatedPropertyAttribute() { }

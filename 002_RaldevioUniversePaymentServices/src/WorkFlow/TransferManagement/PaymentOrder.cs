@@ -52,7 +52,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// <summary>
         /// Id of the holder
         /// </summary>
-        [PropertyCategory(PropertyCategory.Category10)]
+        [Raldevio.Universe.Payment.Services.CommonElements.PropertyCategory(PropertyCategory.Category10)]
         [TableBinding("PAYMENT", "CASH_CMP")]
         public string CmpPayeeCode
         {
@@ -66,7 +66,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         /// FK to an account ID in TABLE_VT_ACCONT_REL for cash company payee
         /// </summary>
         /// <value>int</value>
-        [PropertyCategory(PropertyCategory.Category10)]
+        [Raldevio.Universe.Payment.Services.CommonElements.PropertyCategory(PropertyCategory.Category10)]
         [TableBinding("PAYMENT", "R_CASH_ACCOUNT_ID")]
         public Int32? CmpPayeeAccountID
         {
