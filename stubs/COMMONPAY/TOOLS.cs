@@ -201,22 +201,14 @@ namespace COMMONPAY
         /// <summary>
         /// List options of an entity from OPTVIEWLIST (financial database): p_blnDirtyRead allows
         /// uncommitted reads, p_blnOnlySearch shows the list only after a search. Both False when no row
-        /// (or no table) holds them. p_oCmdOrDsn is the caller's Command or a connection string.
+        /// holds them. p_oCmdOrDsn is the caller's Command or a connection string.
         /// </summary>
         public void OptionViewList(string p_strService, string p_strList, string p_strEntity, object p_oCmdOrDsn,
                                    ref bool p_blnDirtyRead, ref bool p_blnOnlySearch)
         {
-            List<object[]> rows;
-            try
-            {
-                rows = WithCommandOrDsn(p_oCmdOrDsn, null, c => Rows(c,
-                    "SELECT DIRTYREAD, ONLYSEARCH FROM OPTVIEWLIST WHERE SERVICE_NAME = ? AND LST = ? AND (VPNAME = ? OR VPNAME = '') ORDER BY VPNAME DESC",
-                    p_strService ?? "", p_strList ?? "", p_strEntity ?? ""));
-            }
-            catch (COMException e) when (e.Message.Contains("doesn't exist"))
-            {
-                rows = new List<object[]>();
-            }
+            List<object[]> rows = WithCommandOrDsn(p_oCmdOrDsn, null, c => Rows(c,
+                "SELECT DIRTYREAD, ONLYSEARCH FROM OPTVIEWLIST WHERE SERVICE_NAME = ? AND LST = ? AND (VPNAME = ? OR VPNAME = '') ORDER BY VPNAME DESC",
+                p_strService ?? "", p_strList ?? "", p_strEntity ?? ""));
             p_blnDirtyRead = rows.Count > 0 && Text(rows[0][0]) == "1";
             p_blnOnlySearch = rows.Count > 0 && Text(rows[0][1]) == "1";
         }
@@ -341,14 +333,11 @@ namespace COMMONPAY
             return type;
         }
 
-        /// <summary>The user's language id (UTILS.NUMLANG when the column holds one), else the LCID of the current culture.</summary>
+        /// <summary>The user's language id (UTILS.NUMLANG), else the LCID of the current culture.</summary>
         public int GetUsrLang(string p_strUser, Command p_oCmd)
         {
-            Recordset rs = Run(p_oCmd, "SELECT * FROM UTILS WHERE VUNAME = ?", false, p_strUser ?? "");
-            int lang = CultureInfo.CurrentCulture.LCID;
-            for (int i = 0; !rs.EOF && i < rs.Fields.Count; i++)
-                if (rs.Fields[i].Name.Equals("NUMLANG", StringComparison.OrdinalIgnoreCase) && !(rs.Fields[i].Value is DBNull))
-                    lang = Convert.ToInt32(rs.Fields[i].Value, Inv);
+            Recordset rs = Run(p_oCmd, "SELECT NUMLANG FROM UTILS WHERE VUNAME = ?", false, p_strUser ?? "");
+            int lang = rs.EOF || rs.Fields[0].Value is DBNull ? CultureInfo.CurrentCulture.LCID : Convert.ToInt32(rs.Fields[0].Value, Inv);
             rs.Close();
             return lang;
         }
