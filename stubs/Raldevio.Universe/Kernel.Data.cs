@@ -149,13 +149,6 @@ namespace Raldevio.Universe.Kernel.Data
 
         public DataTable Main => DataSet.Tables[MainTable];
 
-        /// <summary>The key column of a table: its primary key, else the given default.</summary>
-        public static string KeyColumn(DataTable t, string fallback)
-        {
-            if (t.PrimaryKey != null && t.PrimaryKey.Length == 1) return t.PrimaryKey[0].ColumnName;
-            return fallback;
-        }
-
         /// <summary>Child tables of the main table: every other table of the DataSet.</summary>
         public IEnumerable<DataTable> ChildTables()
         {

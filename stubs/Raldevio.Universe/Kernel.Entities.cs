@@ -38,14 +38,12 @@ namespace Raldevio.Universe.Kernel.Entities
     [AttributeUsage(AttributeTargets.All, AllowMultiple = true, Inherited = true)]
     public class ValidatedPropertyAttribute : Attribute
     {
-        public ValidatedPropertyAttribute() { }
         public ValidatedPropertyAttribute(params object[] args) { }
     }
 
     [AttributeUsage(AttributeTargets.All, AllowMultiple = true, Inherited = true)]
     public class PropertyValidationAttribute : Attribute
     {
-        public PropertyValidationAttribute() { }
         public PropertyValidationAttribute(params object[] args) { }
     }
 
@@ -181,8 +179,6 @@ namespace Raldevio.Universe.Kernel.Entities
                     foreach (TableBindingAttribute a in p.GetCustomAttributes(typeof(TableBindingAttribute), false))
                         yield return (p, a);
         }
-
-        internal static Type MemberType(MemberInfo m) => m is PropertyInfo p ? p.PropertyType : ((FieldInfo)m).FieldType;
 
         static object ToProperty(object dbValue, Type type, TableBindingAttribute b)
         {

@@ -167,8 +167,6 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
             => amount >= min || Warn(transfer, name + ": less than " + min);
         public static bool AmountMaxValueValidation(decimal amount, decimal max, object transfer, string name)
             => amount <= max || Warn(transfer, name + ": more than " + max);
-        public static bool CurrencyValidation(string currencyCode, object transfer, string name)
-            => !string.IsNullOrEmpty(currencyCode) || Warn(transfer, name + " is required");
         /// <summary>The transfer currency must be the branch country's, unless the branch currency is out of the currency zone.</summary>
         public static bool CurrencyValidation(string branchCountryCurrencyCode, string currencyCode, CurruncyType branchCountryCurrencyInOutType)
             => string.IsNullOrEmpty(branchCountryCurrencyCode) || string.IsNullOrEmpty(currencyCode)
@@ -178,7 +176,6 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
             => first == null ? second : (second != null && first.InOutType != CurruncyType.InCurrency && second.InOutType == CurruncyType.InCurrency ? second : first);
         public static bool EnumRequiredValueValidation(object value, object transfer, string name)
             => (value != null && Convert.ToInt64(value) != 0) || Warn(transfer, name + " is required");
-        public static string GetReferenceCurrency() => "EUR";
     }
 
     /// <summary>Base of transfer filters: the common transfer columns, each made by the concrete filter.</summary>

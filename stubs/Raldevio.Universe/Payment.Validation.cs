@@ -69,7 +69,6 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
             m_Errors.Add(e);
             m_Sink?.Add(e);
         }
-        protected void AddError(string propertyName, string message) => AddError(propertyName, 0, message);
         protected void AddError(string propertyName, EntityValidationErrorType type, string message) => AddError(propertyName, (int)type, message);
 
         void IErrorSink.Add(EntityValidationErrorInfo e) { m_Errors.Add(e); m_Sink?.Add(e); }
@@ -229,7 +228,6 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
     public class BaseTransferRules<T> : BaseCustomValidator<T> where T : class
     {
         public BaseTransferRules() { }
-        public BaseTransferRules(RuleValidator validator) : base(validator) { }
     }
 }
 
@@ -262,7 +260,6 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationM
     public class BaseStatusValidator<T> : BaseCustomValidator<T> where T : class
     {
         public BaseStatusValidator() { }
-        public BaseStatusValidator(RuleValidator validator) : base(validator) { }
     }
 }
 
