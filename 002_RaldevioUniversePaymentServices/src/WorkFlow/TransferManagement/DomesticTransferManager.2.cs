@@ -2,6 +2,9 @@ using System;
 using System.Data;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Kernel.Data;
+using Raldevio.Universe.Kernel.Technical;
+using Raldevio.Universe.Kernel.Transactions;
+using Raldevio.Universe.Kernel.Data.DataSetOptions;
 
 using Raldevio.Universe.Payment;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
