@@ -206,6 +206,5 @@ namespace Raldevio.Universe.Setup.Services.CashFlowModel
 
     [TableBinding("INTEREST_RATE", "RATE_CODE")]
     public class InterestRate : BaseEntity { [TableBinding("INTEREST_RATE", "RATE_CODE")] public string Code { get; set; } }
-    public class InterestRateFilter : BaseFilter { }
-    public class InterestRateManager : SetupManager<InterestRate, InterestRateFilter, InterestRateManager> { }
+    public class InterestRateManager : SetupManager<InterestRate, SimplePKFilter, InterestRateManager> { }
 }

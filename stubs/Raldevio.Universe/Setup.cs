@@ -27,8 +27,6 @@ namespace Raldevio.Universe.Setup.Services
         }
         public bool IsExist(string code) => !string.IsNullOrEmpty(code) && GetInstance(code) != null;
     }
-
-    public class CodeFilter : BaseFilter { }
 }
 
 namespace Raldevio.Universe.Setup.Services.VersionManagement
