@@ -186,8 +186,8 @@ namespace Universe
                 case "function": return Add(CommercialFunctionManager.Instance, a);
                 case "invoice-type": return Add(InvoiceTypeManager.Instance, a);
                 case "format": return Add(FormatManager.Instanse, a);
-                case "option": ImportOptionsManager.Instance.Load(); return Add(ImportOptionsManager.Instance, a);
-                case "archived-thp": OccasionalThirdPartyArchManager.Instance.Load(); return Add(OccasionalThirdPartyArchManager.Instance, a);
+                case "option": return Add(ImportOptionsManager.Instance, a);
+                case "archived-thp": return Add(OccasionalThirdPartyArchManager.Instance, a);
                 case "link": return Add(TransferModelLinkManager.Instance, a);
                 case "profile": return Add(PaymentProfileManager.Instance, a);
                 case "domestic-template": { var m = new DomesticTreasuryTemplateManager(); m.Load(new DomesticTreasuryTemplateFilter()); return Add(m, a); }
