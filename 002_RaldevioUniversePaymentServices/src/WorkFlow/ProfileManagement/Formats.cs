@@ -1,9 +1,13 @@
 #region Using directives
 
 using System.Collections.Generic;
+using System.Linq;
+using System.Runtime.CompilerServices;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 
 #endregion
+
+[assembly: InternalsVisibleTo("Universe.Tests")]
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
 {
@@ -80,6 +84,12 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
             this.Add(result);
             return result;
         }
+
+        /// <summary>The format with the given numeric code, or null.</summary>
+        public Format GetFormat(int code)
+        {
+            return this.FirstOrDefault(f => f.Code == code);
+        }
     }
 
     /// <summary>
@@ -99,6 +109,19 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
                 this._formats.Add(category, existing);
             }
             existing.AddRange(formats);
+        }
+
+        /// <summary>The formats registered for a category (empty when none are).</summary>
+        public Formats GetFormats(TransactionCategories category)
+        {
+            Formats result;
+            return this._formats.TryGetValue(category, out result) ? result : new Formats();
+        }
+
+        /// <summary>The format of a category with the given format type and numeric code, or null.</summary>
+        public Format GetFormat(TransactionCategories category, FormatsEnum format, int code)
+        {
+            return GetFormats(category).FirstOrDefault(f => f.FormatType == format && f.Code == code);
         }
     }
 }

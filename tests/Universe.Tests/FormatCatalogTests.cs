@@ -1,0 +1,30 @@
+using System.Linq;
+using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;
+using Raldevio.Universe.Setup.Services.CashFlowModel;
+using Xunit;
+
+namespace Universe.Tests
+{
+    public class FormatCatalogTests
+    {
+        [Fact]
+        public void FillFormatsAndRegimsGiveBackWhatIsRegisteredForACategory()
+        {
+            var catalog = new TransactionFormats();
+            FillFormats.ClientDrafts(catalog);
+            FillFormats.Commercial_transfer(catalog);
+
+            Formats drafts = catalog.GetFormats(TransactionCategories.ClientDrafts);
+            Assert.Equal(new[] { 308, 700, 309, 310 }, drafts.Select(f => f.Code).ToArray());
+            Assert.All(drafts, f => Assert.Equal(TransactionCategories.ClientDrafts, f.Category));
+            Assert.Equal(FormatsEnum.AFB160, drafts.GetFormat(700).FormatType);
+            Assert.Empty(catalog.GetFormats(TransactionCategories.EarlyCredits));
+            Assert.DoesNotContain(catalog.GetFormats(TransactionCategories.Commercial_transfer), f => f.Category == TransactionCategories.ClientDrafts);
+
+            Format cbiIr = catalog.GetFormat(TransactionCategories.ClientDrafts, FormatsEnum.CBI_IR, 310);
+            FillRegims.FillRegimsForFormatCode310(cbiIr);
+            Assert.Equal(new[] { 441, 442, 443, 440 }, cbiIr.Regims.Select(r => r.Code).ToArray());
+            Assert.Equal(RegimsEnum.Standard, cbiIr.Regims.Single(r => r.Code == 440).RegimType);
+        }
+    }
+}
