@@ -130,6 +130,14 @@ namespace Raldevio.Universe.Kernel.Entities
             return MainTable.Rows.Cast<DataRow>().FirstOrDefault(r => r.RowState != DataRowState.Deleted && FieldExpression.Compare(r[kc], key) == 0);
         }
 
+        /// <summary>The row of a table (the main one or a child) that holds an entity handed out by this manager.</summary>
+        internal DataRow RowOf(TEntity instance, string table)
+        {
+            string kc = KeyColumn;
+            DataRow main = MainTable.Rows.Cast<DataRow>().FirstOrDefault(r => r.RowState != DataRowState.Deleted && m_Instances.TryGetValue(r[kc], out TEntity x) && ReferenceEquals(x, instance));
+            return main == null ? null : RowsOf(main)(table);
+        }
+
         internal TEntity EntityOf(DataRow row)
         {
             object key = row[KeyColumn];
@@ -196,8 +204,7 @@ namespace Raldevio.Universe.Kernel.Entities
             DataTable main = MainTable;
             string kc = KeyColumn;
             DataRow row = null;
-            if (!instance.IsNew)
-                row = main.Rows.Cast<DataRow>().FirstOrDefault(r => r.RowState != DataRowState.Deleted && m_Instances.TryGetValue(r[kc], out TEntity x) && ReferenceEquals(x, instance));
+            if (!instance.IsNew) row = RowOf(instance, main.TableName);
             bool added = row == null;
             if (added)
             {

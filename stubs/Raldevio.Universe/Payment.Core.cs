@@ -89,9 +89,20 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
         DateTime CreationDate { get; set; }
     }
 
-    /// <summary>Additional SEPA information kept with a transfer.</summary>
+    /// <summary>Additional SEPA information kept with a transfer, as its row of PAYMENT_SEPA_ADDINFO
+    /// (one a payment, by PAYMENT_CODE).</summary>
     public class SEPAaddInfo
     {
+        internal const string Table = "PAYMENT_SEPA_ADDINFO";
+        internal static readonly string[] Columns = { "SITE_NUMBER", "DEB_ACC_BIC_CODE", "CRE_ACC_BIC_CODE", "BRANCH_ACC_BIC_CODE", "APPLICANT_DESCR", "PAYOR_DESCR", "PAYEE_DESCR" };
+        internal object[] Values => new object[] { SiteNumber, DebitAccountBICcode, CreditAccountBICcode, BranchAccountBICcode, ApplicantDescription, PayorDescription, PayeeDescription };
+        internal static SEPAaddInfo FromRow(DataRow r) => new SEPAaddInfo
+        {
+            SiteNumber = Database.GetInt16Value(r[Columns[0]]), DebitAccountBICcode = Database.GetStringValue(r[Columns[1]]), CreditAccountBICcode = Database.GetStringValue(r[Columns[2]]),
+            BranchAccountBICcode = Database.GetStringValue(r[Columns[3]]), ApplicantDescription = Database.GetStringValue(r[Columns[4]]),
+            PayorDescription = Database.GetStringValue(r[Columns[5]]), PayeeDescription = Database.GetStringValue(r[Columns[6]]),
+        };
+
         public short SiteNumber { get; set; }
         public string DebitAccountBICcode { get; set; }
         public string CreditAccountBICcode { get; set; }

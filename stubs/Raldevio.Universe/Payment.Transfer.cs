@@ -1,7 +1,7 @@
 // Stand-in for the Raldevio Universe transfer bases (Raldevio.Universe.Payment.Core.Services.TransferManagement
-// and the UDF entity layer): bound transfer entities over PAYMENT and their child tables, their managers on
-// the stand-in's data path, profile info and specifications (combined with And, codes looked up through
-// the setup managers).
+// and the UDF entity layer): bound transfer entities over PAYMENT and their child tables (their SEPA details
+// among them), their managers on the stand-in's data path, profile info and specifications (combined with
+// And, codes looked up through the setup managers).
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -125,7 +125,16 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
         protected virtual BaseProfileInfo GetProfileInfo() => null;
         protected virtual bool IsProfileParamsChanged() => false;
 
+        /// <summary>Called with the transfer at the end of each validation by its validator.</summary>
         public virtual void SetValidationStatus(IBaseTransferEntity entity) { }
+
+        /// <summary>Also takes the transfer's SEPA details from its PAYMENT_SEPA_ADDINFO row, when it has one.</summary>
+        public override void LoadFromRows(Func<string, DataRow> rowOf)
+        {
+            base.LoadFromRows(rowOf);
+            DataRow row = rowOf(SEPAaddInfo.Table);
+            if (row != null && this is IBaseTransferEntity transfer) transfer.SEPAaddInfo = SEPAaddInfo.FromRow(row);
+        }
 
         /// <summary>Validates the transfer with its validator (general, status and format rules).</summary>
         public virtual EntityValidationStatus IsValid()
@@ -154,7 +163,35 @@ namespace Raldevio.Universe.Payment.Core.Services.TransferManagement
     {
         protected object entityWithOccasionalTHP;
         protected static class TransactionStatuses { public const TransferStatus Blank = TransferStatus.Undefined; }
-        protected void AddSetupInfo(TEntity instance, string table) { }
+
+        /// <summary>A transfer's SEPA details are its PAYMENT_SEPA_ADDINFO row, a child of its PAYMENT row by
+        /// PAYMENT_CODE: read, written and deleted with the transfer's rows.</summary>
+        protected BaseTransferEntityManager()
+        {
+            DataTable payment = m_DS.Tables["PAYMENT"];
+            if (payment == null || !payment.Columns.Contains("PAYMENT_CODE") || m_DS.Tables.Contains(SEPAaddInfo.Table)) return;
+            DataTable t = m_DS.Tables.Add(SEPAaddInfo.Table);
+            t.Columns.Add(SEPAaddInfo.Table + "_ID", typeof(int)).AutoIncrement = true;
+            t.Columns.Add("PAYMENT_CODE", typeof(string));
+            t.Columns.Add(SEPAaddInfo.Columns[0], typeof(short));
+            foreach (string c in SEPAaddInfo.Columns.Skip(1)) t.Columns.Add(c, typeof(string));
+            m_DS.Relations.Add(payment.TableName + "_" + t.TableName, payment.Columns["PAYMENT_CODE"], t.Columns["PAYMENT_CODE"], false);
+        }
+
+        /// <summary>Writes the transfer's SEPA details into its PAYMENT_SEPA_ADDINFO row under its row of the
+        /// given table (adding the row when it has none); SaveAllChangesToDB stores them with the transfer.</summary>
+        protected void AddSetupInfo(TEntity instance, string table)
+        {
+            DataRelation rel = m_DS.Relations[table + "_" + SEPAaddInfo.Table];
+            DataRow parent = rel == null || instance?.SEPAaddInfo == null ? null : RowOf(instance, table);
+            if (parent == null) return;
+            DataRow row = parent.GetChildRows(rel).FirstOrDefault() ?? rel.ChildTable.NewRow();
+            object[] values = new object[] { parent[rel.ParentColumns[0]] }.Concat(instance.SEPAaddInfo.Values).ToArray();
+            string[] columns = new[] { rel.ChildColumns[0].ColumnName }.Concat(SEPAaddInfo.Columns).ToArray();
+            for (int i = 0; i < columns.Length; i++)
+                if (!Equals(row[columns[i]], values[i] ?? DBNull.Value)) row[columns[i]] = values[i] ?? DBNull.Value;
+            if (row.RowState == DataRowState.Detached) rel.ChildTable.Rows.Add(row);
+        }
 
         int IBasePaymentEntityManager.GetEntityByReference(string reference, out BaseEntity entity) { entity = null; return 0; }
         object IBasePaymentEntityManager.GetNewInstance() => GetNewInstance();

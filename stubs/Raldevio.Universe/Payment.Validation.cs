@@ -304,6 +304,7 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
             bool formatOk = format == null || format.Validate(Entity);
             if (Entity is BaseTransferEntity<T> te) te.SetFormatValidFlag(formatOk);
             if (!formatOk) result = EntityValidationStatus.Error;
+            (Entity as BaseTransferEntity<T>)?.SetValidationStatus(Entity as IBaseTransferEntity);
             return result;
         }
     }

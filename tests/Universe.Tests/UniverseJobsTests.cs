@@ -22,6 +22,7 @@ using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services.Accounts;
+using Raldevio.Universe.Setup.Services.AccountsID;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 using Raldevio.Universe.Setup.Services.CompanyManagement;
 using Raldevio.Universe.Setup.Services.CurrencyManagement;
@@ -47,8 +48,8 @@ namespace Universe.Tests
             Ensure(CompanyManager.Instance, "C16", c => { c.Code = "C16"; c.Description = "Company 16"; });
             Ensure(BranchManager.Instance, "B16", b => { b.Code = "B16"; b.BicCode = "BANKFRPP"; });
             Ensure(ThirdPartyManager.Instance, "T16", t => { t.Code = "T16"; t.Description = "Supplier 16"; });
-            foreach (string acc in new[] { "A16", "A16B" })
-                Ensure(BankAccountManager.Instance, acc, a => { a.Code = acc; a.CompanyCode = "C16"; a.BranchCode = "B16"; a.CurrencyCode = "EUR"; a.CountryCode = "FR"; });
+            foreach (string acc in new[] { "A16", "A16B", "S16" })
+                Ensure(BankAccountManager.Instance, acc, a => { a.Code = acc; a.CompanyCode = "C16"; a.BranchCode = "B16"; a.CurrencyCode = "EUR"; a.CountryCode = "FR"; a.BICCode = "BANKFRPP"; });
             foreach (var kv in Codes)
                 Ensure(TransactionCodeManager.Instance, kv.Item1, t => { t.Code = kv.Item1; t.Description = kv.Item2.ToString(); t.TransactionType = kv.Item2; });
         }
@@ -277,7 +278,7 @@ namespace Universe.Tests
         }
 
         // Job 4: a transfer's validator runs the general, status and format rules; the AFB160 format
-        // allows a reference of 12 characters.
+        // allows a reference of 12 characters; a validated SEPA transfer is saved with its SEPA details.
         [Fact]
         public void Validator_AcceptsAValidTransferAndRejectsOneBreakingItsFormat()
         {
@@ -295,6 +296,22 @@ namespace Universe.Tests
             Assert.NotEqual(EntityValidationStatus.OK, tooLong.IsValid());
             Assert.False(tooLong.IsFormatValid());
             Assert.Contains("Reference", tooLong.Warnings);
+
+            // a valid SEPA transfer keeps, once saved, the BIC codes its validation copied; the other one none
+            var sepa = New(m, "D16", "SEPA" + Run, 10m);
+            sepa.Status = TransferStatus.Inserted;
+            sepa.MethodOfPayment = DomesticMethodOfPayment.Standard;
+            sepa.ProfileInfo.FormatType = (int)DomTransFormat.SCTDOM;
+            sepa.DebitAccount = "S16";
+            sepa.DebitAccountID = AccountIDManagerBank.Instance.GetDefaultAccountID("S16", out _).DefaultItem.ItemID;
+            sepa.DebitAccountIDtype = sepa.CreditAccountIDtype = BafItemType.IBAN;
+            sepa.THPPayeeAccountEntity = new AccountIDThirdParty { BankBicCode = "BANKFRPQ", CountryCode = "FR" };
+            Assert.Equal(EntityValidationStatus.OK, sepa.IsValid());
+            foreach (var t in new[] { valid, sepa }) Save(m, t);
+            Func<string, object> bics = code => Database.Instance.ExecuteScalar("SELECT CONCAT_WS(',', DEB_ACC_BIC_CODE, CRE_ACC_BIC_CODE, BRANCH_ACC_BIC_CODE) FROM PAYMENT_SEPA_ADDINFO WHERE PAYMENT_CODE = @k",
+                new[] { new System.Collections.Generic.KeyValuePair<string, object>("@k", code) });
+            Assert.Equal(new object[] { "BANKFRPP,BANKFRPQ,BANKFRPP", null, "BANKFRPQ" },
+                new[] { bics(sepa.TransactionNumber), bics(valid.TransactionNumber), Load(new DomesticTransferManager(), sepa.PaymentID).SEPAaddInfo.CreditAccountBICcode });
         }
 
         // Job 5: an imported transfer checked against the reference data; an unknown code is named.
