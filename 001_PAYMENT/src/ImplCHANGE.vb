@@ -1744,6 +1744,7 @@ Public Class ImplCHANGE
 
                 vKey = en.Current.ToString().Split(" "c)
                 If String.Compare(vKey(1), "(s)") = 0 Then
+                    If Not strSQL.ToString.EndsWith("SET ") Then strSQL.Append(",")
                     strSQL.Append(vKey(0))
                     strSQL.Append("=")
                     strSQL.Append("N'")
@@ -1757,6 +1758,7 @@ Public Class ImplCHANGE
                         End If
                     End If
                 ElseIf String.Compare(vKey(1), "(d)") = 0 Then
+                    If Not strSQL.ToString.EndsWith("SET ") Then strSQL.Append(",")
                     strSQL.Append(vKey(0))
                     strSQL.Append("=")
                     vDate = p_objValues.Item(en.Current).ToString.Split("/"c)

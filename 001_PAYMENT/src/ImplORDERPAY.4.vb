@@ -326,12 +326,14 @@ Partial Public Class ImplORDERPAY
             While l_oEnum.MoveNext
                 l_strKeyValue = l_oEnum.Current.ToString.Split(" ")
                 If String.Compare(l_strKeyValue(1), "(s)") = 0 Then
+                    If Not l_strQuery.ToString.EndsWith("SET ") Then l_strQuery.Append(",")
                     l_strQuery.Append(l_strKeyValue(0))
                     l_strQuery.Append("=N'")
                     '-- 21 09 07
                     l_strQuery.Append(p_objValues.Item(l_oEnum.Current).ToString.Replace("'", "''"))
                     l_strQuery.Append("'")
                 ElseIf String.Compare(l_strKeyValue(1), "(i)") = 0 Then
+                    If Not l_strQuery.ToString.EndsWith("SET ") Then l_strQuery.Append(",")
                     l_strQuery.Append(l_strKeyValue(0))
                     l_strQuery.Append("=")
                     l_strQuery.Append(CLng(p_objValues.Item(l_oEnum.Current).ToString).ToString)

@@ -65,6 +65,13 @@ Public Class OrderPayChangeTests
         Assert.Equal("1", Sql("SELECT COUNT(*) FROM ORDERPAYDEF WHERE IDCAT=" & idCat))
     End Sub
 
+    <Fact>
+    Public Sub MdfValDefRuleChangesEveryKeyGiven()
+        Dim idDef As String = Sql("INSERT INTO ORDERPAYDEF (CURRENCY) VALUES ('EUR')")
+        Assert.True(NewHost(m_strEntity).ORDERPAY().MdfValDefRule(Values("CURRENCY (s)", "USD", "IDCATCORRESP (i)", "2"), CLng(idDef)))
+        Assert.Equal("USD 2", Sql("SELECT CONCAT_WS(' ',CURRENCY,IDCATCORRESP) FROM ORDERPAYDEF WHERE IDDEF=" & idDef))
+    End Sub
+
     Private Shared Function PageFile() As String
         Dim l_strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "orderpay-page.xml")
         Dim l_sb As New Text.StringBuilder("<page><tab><fields><f v=""0"" rpt=""0"" pk=""1""><db input=""IDTRS"" type=""INTEGER"" rpt="""">IDTRSVIR</db></f>")
@@ -177,6 +184,14 @@ Public Class OrderPayChangeTests
         change.AnnulTrn(Values("NB_REF", "", "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "", "IDBATCH", idBatch, "ANNUL", "OK"), "1", False, nb, False)
         Assert.Equal("13 6", Sql("SELECT GROUP_CONCAT(STATUS ORDER BY IDTRSVIR DESC SEPARATOR ' ') FROM VIR WHERE IDTRSVIR IN (" & id4 & "," & id5 & ")"))
         Assert.Equal("7", Sql("SELECT STATUS FROM STATUS_PAYBATCH WHERE IDBATCH=" & idBatch))
+    End Sub
+
+    <Fact>
+    Public Sub MdfValTrnChangesEveryKeyGiven()
+        Dim id As String = NewTransfer(1)
+        Assert.True(NewHost(m_strEntity).CHANGE().MdfValTrn(Values("MOTIF (s)", "motif", "REFERENCE (s)", "R2"), CLng(id)))
+        Assert.Equal("R2 motif", Sql("SELECT CONCAT_WS(' ',REFERENCE,MOTIF) FROM VIR WHERE IDTRSVIR=" & id))
+        Assert.Equal("1", Sql("SELECT COUNT(*) FROM STATUS_VIR WHERE IDTRSVIR=" & id))
     End Sub
 
     <Fact>
