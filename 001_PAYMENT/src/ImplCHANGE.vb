@@ -203,7 +203,7 @@ Public Class ImplCHANGE
                         strCompReq.Append(Entity_Name)
                         strCompReq.Append("' AND VIR.IDBATCH = ")
                         strCompReq.Append(strIdBatch)
-
+                        strCompReq.Append(" and VIR.STATUS = 13 ")
 
                         m_AnnuInsertStatusVir(strCompReq.ToString, oCmd, strReturnXml, p_strTypeTrans)
 

@@ -181,9 +181,13 @@ Public Class OrderPayChangeTests
 
         ' Cancelling the whole batch cancels the transfers not yet in a remittance and marks the batch.
         Dim id5 As String = NewTransfer(1, idBatch)
-        change.AnnulTrn(Values("NB_REF", "", "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "", "IDBATCH", idBatch, "ANNUL", "OK"), "1", False, nb, False)
+        annul = change.AnnulTrn(Values("NB_REF", "", "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "", "IDBATCH", idBatch, "ANNUL", "OK"), "1", False, nb, False)
         Assert.Equal("13 6", Sql("SELECT GROUP_CONCAT(STATUS ORDER BY IDTRSVIR DESC SEPARATOR ' ') FROM VIR WHERE IDTRSVIR IN (" & id4 & "," & id5 & ")"))
         Assert.Equal("7", Sql("SELECT STATUS FROM STATUS_PAYBATCH WHERE IDBATCH=" & idBatch))
+        ' Only the cancelled transfer is listed and recorded.
+        Assert.Contains("<id>" & id5 & "</id>", annul)
+        Assert.DoesNotContain("<id>" & id4 & "</id>", annul)
+        Assert.Equal(id5, Sql("SELECT GROUP_CONCAT(IDTRSVIR) FROM STATUS_VIR WHERE STATUS=13 AND IDTRSVIR IN (" & id4 & "," & id5 & ")"))
     End Sub
 
     <Fact>
