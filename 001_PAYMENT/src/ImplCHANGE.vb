@@ -1076,7 +1076,7 @@ Public Class ImplCHANGE
                                     Catch exp As Exception
                                     End Try
                                 ElseIf Dsn_FiType = 3 Then
-                                    strSqlTemp = "CREATE TEMPORARY TABLE IF NOT EXISTS VT_TEMP (IDTRSVIR BIGINT UNSIGNED not null,VPNAME char(8) not null,STATUS Smallint not null,REPARTI Smallint not null,OP_DATE TIMESTAMP null,VIR_TYPE Smallint null,AMOUNT Decimal(19,5) null,CURRENCY_AMOUNT char(3) null,IDCAT BIGINT UNSIGNED null,BANKEMET VARCHAR(8) null,PAYEUR CHAR(8) null,ACCT_FROM VARCHAR(50) null,PAYE VARCHAR(35) null,BENEF_NAME VARCHAR(35) null)"
+                                    strSqlTemp = "CREATE TEMPORARY TABLE IF NOT EXISTS VT_TEMP (IDTRSVIR BIGINT UNSIGNED not null,IDBATCH BIGINT UNSIGNED null,VPNAME char(8) null,STATUS Smallint null,REPARTI Smallint null,OP_DATE TIMESTAMP null,VIR_TYPE Smallint null,AMOUNT Decimal(19,5) null,CURRENCY_AMOUNT char(3) null,IDCAT BIGINT UNSIGNED null,BANKEMET VARCHAR(8) null,PAYEUR CHAR(8) null,ACCT_FROM VARCHAR(50) null,PAYE VARCHAR(35) null,BENEF_NAME VARCHAR(35) null)"
                                     oCmd.CommandText = strSqlTemp
                                     oCmd.Execute(, , ExecuteOptionEnum.adExecuteNoRecords)
                                 End If

@@ -199,6 +199,16 @@ Public Class OrderPayChangeTests
     End Sub
 
     <Fact>
+    Public Sub AllSelectedTransfersButTheRemovedOnesTakeTheNewDate()
+        Dim id1 As String = NewTransfer(1), id2 As String = NewTransfer(1)
+        Dim nb As Long = 0
+        NewHost(m_strEntity).CHANGE().MdfMasse(Values("NB_REF", "", "NB_REF_RMV", "x&" & id2 & "=" & id2, "NB_REF_ALL", "ALL", "NB_REF_RQ", id1 & "," & id2, "IDBATCH", "0",
+                                                      "olddate", "0", "newdate", "1", "nd1", "05/05/2027", "oldcpte", "0", "OBX_ACCOUNT", "", "bankemet", ""), "1", False, nb, False)
+        Assert.Equal("1 ACC1 2027-05-05", Transfer(id1))
+        Assert.Equal("1 ACC1 2027-03-03", Transfer(id2))
+    End Sub
+
+    <Fact>
     Public Sub PaymentOrdersAreListedForModificationValidationAndAuthorization()
         Dim idCat As String = NewCat("OPCAT", 7)
         Sql("INSERT INTO CPTE (COMPTE,VPNAME,LIBELLE,COMPTE_ACTIF) VALUES ('A" & m_strEntity & "','" & m_strEntity & "','Main',1)")
