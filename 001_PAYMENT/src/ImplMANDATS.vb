@@ -1651,7 +1651,7 @@ Public Class ImplMANDATS
     End Function
 
     '---------------------------------------------------------------
-    'PURPOSE: Suppression des éléments AP sélectionnés
+    'PURPOSE: Suppression des mandats sélectionnés
     'NOTES:
     '   Version 26/06/2008
     '   [Modifications]
@@ -1700,7 +1700,7 @@ Public Class ImplMANDATS
             End If
 
             MyBase.goAsyncMode(strNBRefAll, strNBRefRQ, strNBRefRmv, strNBRef, strSqlHistoSel, arrNBRefRQ, _
-                               m_adoCmd, "AP", "AP.IDAP")
+                               m_adoCmd, "MANDAT", "MANDAT.IDMANDAT")
 
             m_adoConn.BeginTrans()
 
@@ -1708,15 +1708,15 @@ Public Class ImplMANDATS
 
             If String.Compare(strNBRefAll, "ALL") = 0 Then
                 If Not String.IsNullOrEmpty(strNBRefRQ) Then
-                    strSQL.Append("DELETE FROM AP ")
-                    strSQL.Append(" WHERE STATUS = 0 AND AP.APTYPE = 0 AND AP.IDAP in (")
+                    strSQL.Append("DELETE FROM MANDAT ")
+                    strSQL.Append(" WHERE STATUS = 0 AND MANDAT.IDMANDAT in (")
                     strSQL.Append(strNBRefRQ)
                     strSQL.Append(") AND VPNAME = '")
                     strSQL.Append(MyBase.Entity_Name)
                     strSQL.Append("' ")
 
                     If strSqlHistoSel.Length <> 0 Then
-                        strSQL.Append(" and AP.IDAP not in (")
+                        strSQL.Append(" and MANDAT.IDMANDAT not in (")
                         strSQL.Append(strSqlHistoSel.ToString)
                         strSQL.Append(")")
                     End If
@@ -1735,8 +1735,8 @@ Public Class ImplMANDATS
                         strSqlHistoSel.Append(arrNBRefRQ(i).Substring(idx + 1, arrNBRefRQ(i).Length - 1 - idx))
                     End If
                     If strSqlHistoSel.Length > 2500 Or i = arrNBRefRQ.GetLength(0) - 1 Then
-                        strSQL.Append("DELETE FROM AP ")
-                        strSQL.Append(" WHERE STATUS = 0 AND AP.APTYPE = 0 AND AP.IDAP in (")
+                        strSQL.Append("DELETE FROM MANDAT ")
+                        strSQL.Append(" WHERE STATUS = 0 AND MANDAT.IDMANDAT in (")
                         strSQL.Append(strSqlHistoSel.ToString)
                         strSQL.Append(") AND VPNAME = '")
                         strSQL.Append(MyBase.Entity_Name)

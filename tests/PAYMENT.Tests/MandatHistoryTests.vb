@@ -104,12 +104,15 @@ Public Class MandatHistoryTests
     End Sub
 
     <Fact>
-    Public Sub DelMandatDeletesTheSelectedInactiveSeries()
+    Public Sub DelMandatDeletesTheSelectedInactiveMandates()
         GrantMandates()
-        Dim host As Object = NewHost(m_strEntity)
-        Dim id As String = host.AP().APSERIES().CreateSerie(Values("APLABEL", "serie", "DATATYPE", "1", "APLEVEL", "0")).ToString()
-        Assert.False(host.MANDAT().DelMandat(Values("NB_REF", "x&" & id & "=" & id, "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "")))
-        Assert.Equal("0", Sql("SELECT COUNT(*) FROM AP WHERE IDAP = " & id))
+        Dim mandat As Object = NewHost(m_strEntity).MANDAT()
+        Dim id1 As String = NewMandate(mandat, "RUM1"), id2 As String = NewMandate(mandat, "RUM2"), id3 As String = NewMandate(mandat, "RUM3"), id4 As String = NewMandate(mandat, "RUM4")
+        Assert.False(mandat.ChgStatusMandat(Values("NB_REF", "x&r=" & id2, "CAUSE", "signed"), 1))
+        ' The active mandate and, in ALL mode, the removed one stay.
+        Assert.False(mandat.DelMandat(Values("NB_REF", "x&" & id1 & "=" & id1 & "&" & id2 & "=" & id2, "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "")))
+        Assert.False(mandat.DelMandat(Values("NB_REF", "", "NB_REF_RMV", "x&" & id4 & "=" & id4, "NB_REF_ALL", "ALL", "NB_REF_RQ", Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(id3 & "," & id4)))))
+        Assert.Equal(id2 & "," & id4, Sql("SELECT GROUP_CONCAT(IDMANDAT ORDER BY IDMANDAT) FROM MANDAT WHERE VPNAME = '" & m_strEntity & "'"))
     End Sub
 
     <Fact>
