@@ -269,6 +269,22 @@ Public Class ApRpExpTests
     End Sub
 
     <Fact>
+    Public Sub IntermediateFileListsTheDomesticTransfersToABeneficiary()
+        Dim acct As String = "D" & m_strEntity
+        Dim id As String = Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,IDCAT,PAYEUR,ACCT_FROM,PAYE) VALUES ('E',2,4," & m_iId & ",'E','" & acct & "','SUP1')")
+        Sql("INSERT INTO SIGN_ENT (VPNAME) VALUES ('E')", "INSERT INTO AGENCE (CODEAGENCE) VALUES ('" & acct & "')", "INSERT INTO BENEF (VPNAME,BENEF_NAME) VALUES ('E','SUP1')",
+            "INSERT INTO CPTE (COMPTE,CODEAGENCE,COMPTE_ACTIF,VPNAME) VALUES ('" & acct & "','" & acct & "',1,'E')", "INSERT INTO USCPT (COMPTE,VUNAME) VALUES ('" & acct & "','tester')",
+            "INSERT INTO CAT_TRANS_PAY (IDCAT,TYPETRANS,VPNAME,LIBELLE) VALUES (" & m_iId & ",2,'E','cat')")
+        Dim exp As Object = NewHost(m_strEntity).EXPORTATION()
+        exp.CreateModel("dom", "1", "2", "2")
+        Dim file As String = IO.Path.GetTempFileName()
+        exp.GenIntermediateFile(file, Values("TYPETRANS", "2", "model", Sql("SELECT PID FROM PATTERNEXP WHERE VPNAME = 'E'")))
+        Dim doc As New Xml.XmlDocument
+        doc.Load(file)
+        Assert.Equal(id, doc.SelectSingleNode("//row/col[@i='2']")?.InnerText)
+    End Sub
+
+    <Fact>
     Public Sub XuPreviewListsTheUsersManualTransfersWithTheirFlowCode()
         Dim acct As String = "X" & m_strEntity
         Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,ACCT_FROM,IDCAT,AMOUNT,CURRENCY_AMOUNT,OP_DATE,REFERENCE,IDBATCH) VALUES ('E',1,4,'" & acct & "'," & m_iId & ",12.5,'EUR','2030-05-06','BATCHED',1)")
