@@ -416,8 +416,8 @@ Partial Public Class ImplAPRUN
                     End If
                 End If
             Else
-                ' When a batch id is given, only PAYBATCH and the remise are deleted here; no
-                ' VIR row is deleted in this branch.
+                ' When a batch id is given, PAYBATCH and the remise are deleted here; the
+                ' database deletes the batch's VIR rows with their PAYBATCH row.
                 strSqlBuild.Append("DELETE FROM PAYBATCH WHERE IDBATCH = ")
                 strSqlBuild.Append(p_strIdBatch)
                 p_oCmd.CommandText = strSqlBuild.ToString()

@@ -79,6 +79,21 @@ Public Class ApRpExpTests
     End Sub
 
     <Fact>
+    Public Sub ChangingOrDeletingAPurgeDeletesItsTaskCalendarAndData()
+        Dim purges As Object = NewHost(m_strEntity).AP().APPURGE()
+        Dim planned() As String = {"DATATYPE", "2", "IDCATLST", "21", "STARTDATE", "05/05/2030", "STARTHOUR", "08:15", "PERIOD", "0", "P0_DAYS", "1", "trncreanum", "30", "trncreasel", "0"}
+        Dim id As String = purges.CreatePurge(Values(planned.Concat({"APLABEL", "p"}).ToArray())).ToString()
+        Dim idTask As String = Sql("SELECT IDTASK FROM AP_TASK WHERE IDAP = " & id)
+        Dim idCal As String = Sql("SELECT IDCAL FROM AP_TASK_CAL WHERE IDTASK = " & idTask)
+        Assert.False(purges.ModPurge(Values(planned.Concat({"IDAP", id}).ToArray())))
+        idCal &= "," & Sql("SELECT IDCAL FROM AP_TASK_CAL WHERE IDTASK = " & idTask)
+
+        Assert.False(purges.DelPurge(Selected(id)))
+        Assert.Equal("0 0 0 0 0", Sql("SELECT CONCAT_WS(' ', (SELECT COUNT(*) FROM AP_CAT WHERE IDAP = " & id & "), (SELECT COUNT(*) FROM AP_TASK WHERE IDAP = " & id & "), (SELECT COUNT(*) FROM AP_TASK_DATA WHERE IDTASK = " & idTask & "), " &
+                                      "(SELECT COUNT(*) FROM AP_TASK_CAL WHERE IDTASK = " & idTask & "), (SELECT COUNT(*) FROM AP_TASK_CAL_DATA WHERE IDCAL IN (" & idCal & ")))"))
+    End Sub
+
+    <Fact>
     Public Sub RunAssociatesPendingTransfersWithTheirSeriesAndQueuesTheTasks()
         Dim ap As Object = NewHost(m_strEntity).AP()
         Dim idAp As String = ap.APSERIES().CreateSerie(Values("APLABEL", "run", "DATATYPE", "2", "APLEVEL", "0", "APSTATUS", "1", "IDCATLST", m_iId.ToString())).ToString()
@@ -142,6 +157,16 @@ Public Class ApRpExpTests
         Assert.Equal("NEW,OTHERCAT", Sql("SELECT GROUP_CONCAT(REFERENCE ORDER BY REFERENCE) FROM VIR WHERE VIR_TYPE = 2 AND VPNAME = 'E'"))
         Assert.Equal("NEW,USED", Sql("SELECT GROUP_CONCAT(BENEF_NAME ORDER BY BENEF_NAME) FROM BENEF WHERE VPNAME = 'E'"))
         Assert.Equal("NEW", Sql("SELECT GROUP_CONCAT(REFERENCE) FROM MANDAT WHERE VPNAME = 'E'"))
+    End Sub
+
+    <Fact>
+    Public Sub PurgeRunDeletesTheTransfersOfAnOldBatch()
+        Dim ap As Object = NewHost(m_strEntity).AP()
+        ap.APPURGE().CreatePurge(Values("APSTATUS", "1", "STARTDATE", "01/01/2020", "STARTHOUR", "00:00", "PERIOD", "0", "APLABEL", "vir", "DATATYPE", "2", "IDCATLST", m_iId.ToString(), "trncreanum", "10", "trncreasel", "0"))
+        Dim idBatch As String = Sql("INSERT INTO PAYBATCH (STATUS,IMPLEVEL) VALUES (4,0)")
+        Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,IDCAT,REC_DATE,IDBATCH) VALUES ('E',2,1," & m_iId & ",'2020-01-01'," & idBatch & ")")
+        Assert.False(ap.APRUN().RunApPurges("VIR"))
+        Assert.Equal("0 0", Sql("SELECT CONCAT((SELECT COUNT(*) FROM PAYBATCH WHERE IDBATCH = " & idBatch & "), ' ', COUNT(*)) FROM VIR WHERE IDBATCH = " & idBatch))
     End Sub
 
     <Fact>
