@@ -35,6 +35,13 @@ Public Class ImplJobsTests
     End Sub
 
     <Fact>
+    Public Sub IncidentTypesAreKeptForAnEntityOfTenCharacters()
+        Dim rtrn As Object = NewHost(m_strEntity & "10").RTRN()
+        rtrn.CreaTypeInc(Values("CODE", "AC04", "LABEL", "Closed account"))
+        Assert.Equal("AC04", Tag(rtrn.ListTypeInc("1", "10"), "code"))
+    End Sub
+
+    <Fact>
     Public Sub SignalledIncidentsAreListedTypedDistributedWithdrawnAndCancelled()
         Dim rtrn As Object = NewHost(m_strEntity).RTRN()
         Dim idTrs As String = NewTransfer("10", "EUR")
