@@ -134,6 +134,7 @@ Public Class ImplDASHBOARD
         Dim j As Integer
         Dim l_lngTransID As Integer
         Dim l_idDashb As String = Nothing
+        Dim rst As ADODB.Recordset = Nothing
         Try
 
             InitCommand(l_oDBCom)
@@ -143,16 +144,6 @@ Public Class ImplDASHBOARD
             l_oDBCom.ActiveConnection = l_oDBConn
 
             l_lngTransID = l_oDBConn.BeginTrans()
-
-            'Suppression pour le profil des tableaux de bord affichés
-            strSql.Append("DELETE FROM DASHBOARDACCESS WHERE VPNAME = '")
-            strSql.Append(Entity_Name)
-            strSql.Append("' AND IDPRF =")
-            strSql.Append(Long.Parse(p_strIdPrf).ToString())
-            l_oDBCom.CommandText = strSql.ToString
-            l_oDBCom.Execute(Options:=ADODB.ExecuteOptionEnum.adExecuteNoRecords)
-
-            strSql.Remove(0, strSql.Length)
 
             If p_strNbRef Is Nothing Then p_strNbRef = ""
             If p_strNbRefRmv Is Nothing Then p_strNbRefRmv = ""
@@ -165,28 +156,47 @@ Public Class ImplDASHBOARD
             goAsyncMode(p_strNbRefAll, p_strNbRefRq, p_strNbRefRmv, p_strNbRef, strList, l_Arr, l_oDBCom, "DASHBOARDACCESS", "DASHBOARDACCESS.IDDASHBOARD")
             If String.Compare(p_strNbRefAll, "ALL") = 0 Then
                 If Not String.IsNullOrEmpty(p_strNbRefRq) Then
-
+                    'Tableaux de bord de la requête, hors ceux retirés, lus avant la suppression
+                    l_oDBCom.CommandText = p_strNbRefRq
+                    rst = l_oDBCom.Execute
+                    p_strNbRef = ""
+                    While Not rst.EOF
+                        If Not strList.ToString.Contains("'" & rst.Fields(0).Value & "'") Then p_strNbRef &= "&NUMELMNT=" & rst.Fields(0).Value
+                        rst.MoveNext()
+                    End While
+                    rst.Close()
+                    l_Arr = p_strNbRef.Split("&"c)
                 End If
-            Else
-                For j = 1 To l_Arr.GetLength(0) - 1
-                    l_j = l_Arr(j).IndexOf("="c)
-                    'Cas ou le AccessProfil = insertCheck ''insertuncheck et uncheck
-                    l_idDashb = l_Arr(j).Substring(l_j + 1, l_Arr(j).Length - 1 - l_j)
-                    strSql.Append("INSERT INTO DASHBOARDACCESS (VPNAME, IDPRF, IDDASHBOARD, ISDEFAULT) VALUES ('")
-                    strSql.Append(Entity_Name)
-                    strSql.Append("',")
-                    strSql.Append(Long.Parse(p_strIdPrf).ToString())
-                    strSql.Append(",")
-                    strSql.Append(Long.Parse(l_idDashb).ToString())
-                    strSql.Append(",")
-                    strSql.Append(If(String.Compare(p_strIdDefault, l_idDashb) = 0, 1, 0))
-                    strSql.Append(")")
-
-                    l_oDBCom.CommandText = strSql.ToString
-                    l_oDBCom.Execute(Options:=ADODB.ExecuteOptionEnum.adExecuteNoRecords)
-                    strSql.Remove(0, strSql.Length)
-                Next
             End If
+
+            'Suppression pour le profil des tableaux de bord affichés
+            strSql.Append("DELETE FROM DASHBOARDACCESS WHERE VPNAME = '")
+            strSql.Append(Entity_Name)
+            strSql.Append("' AND IDPRF =")
+            strSql.Append(Long.Parse(p_strIdPrf).ToString())
+            l_oDBCom.CommandText = strSql.ToString
+            l_oDBCom.Execute(Options:=ADODB.ExecuteOptionEnum.adExecuteNoRecords)
+
+            strSql.Remove(0, strSql.Length)
+
+            For j = 1 To l_Arr.GetLength(0) - 1
+                l_j = l_Arr(j).IndexOf("="c)
+                'Cas ou le AccessProfil = insertCheck ''insertuncheck et uncheck
+                l_idDashb = l_Arr(j).Substring(l_j + 1, l_Arr(j).Length - 1 - l_j)
+                strSql.Append("INSERT INTO DASHBOARDACCESS (VPNAME, IDPRF, IDDASHBOARD, ISDEFAULT) VALUES ('")
+                strSql.Append(Entity_Name)
+                strSql.Append("',")
+                strSql.Append(Long.Parse(p_strIdPrf).ToString())
+                strSql.Append(",")
+                strSql.Append(Long.Parse(l_idDashb).ToString())
+                strSql.Append(",")
+                strSql.Append(If(String.Compare(p_strIdDefault, l_idDashb) = 0, 1, 0))
+                strSql.Append(")")
+
+                l_oDBCom.CommandText = strSql.ToString
+                l_oDBCom.Execute(Options:=ADODB.ExecuteOptionEnum.adExecuteNoRecords)
+                strSql.Remove(0, strSql.Length)
+            Next
 
             l_oDBConn.CommitTrans()
 
@@ -196,7 +206,6 @@ Public Class ImplDASHBOARD
             strSql = Nothing
 
         Catch e As Exception
-            Dim rst As ADODB.Recordset = Nothing
             FreeDbContext(rst, l_oDBCom, l_oDBConn, l_lngTransID)
             If Not WriteStackTrace Then
                 WriteStackTrace = True

@@ -73,6 +73,17 @@ Public Class AdminTests
     End Sub
 
     <Fact>
+    Public Sub AllOfAProfilesDashboardsLessTheRemovedOnesAreKept()
+        Dim idPrf As String = New Random().Next(1, Integer.MaxValue).ToString()
+        Dim dash As Object = NewComponent("ADMIN.DASHBOARD")
+        dash.ImplSetAccess(idPrf, "1", "db&db=1&db=2&db=5", "", "", "")
+        dash.ImplSetAccess(idPrf, "5", "", "db&db=2", "ALL", Tags(dash.ImplListAccess(idPrf), "nb_ref_rq"))
+        Dim lst As String = dash.ImplListAccess(idPrf)
+        Assert.Equal("1;5", Tags(lst, "iddashboard"))
+        Assert.Equal("0;1", Tags(lst, "isdefault"))
+    End Sub
+
+    <Fact>
     Public Sub AProfileThatIsNoNumberIsRefused()
         Dim ex = Assert.Throws(Of ApplicationException)(Sub() NewComponent("ADMIN.DASHBOARD").ImplListAccess("Managers"))
         Assert.Contains("[ 50200 ]", ex.Message)
