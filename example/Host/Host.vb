@@ -1,8 +1,9 @@
 ' The web front end's part, and no more: creates a component by its ProgId, sets its settings,
-' walks its accessors and calls one method late-bound, then prints the result and every argument.
+' walks its accessors and calls one method late-bound, then prints the result and every argument
+' (a REQUESTDATA as its Key=Value pairs, in the form below).
 ' Usage: Host ProgId [[Accessor.]Name=Value ...] [Accessor. ...]Method [argument ...]
 ' An argument written ProgId{Key=Value;Key=Value} is a created object filled with Add(Key, Value),
-' as the host hands a PAYMENT.REQUESTDATA to the jobs that take one.
+' as the host hands a PAYMENT.REQUESTDATA to the jobs that take one; \; in a value stands for ;.
 Imports Microsoft.VisualBasic.CompilerServices
 Imports System.Text.RegularExpressions
 
@@ -37,7 +38,15 @@ Module Host
         Dim result As Object = NewLateBinding.LateGet(target, Nothing, path(path.Length - 1), callArgs, Nothing, Nothing, copyBack)
         Console.WriteLine("return: " & Convert.ToString(result))
         For k As Integer = 0 To callArgs.Length - 1
-            Console.WriteLine("arg" & (k + 1) & ": " & Convert.ToString(callArgs(k)))
+            Dim shown As String = Convert.ToString(callArgs(k))
+            If TypeName(callArgs(k)) = "REQUESTDATA" Then
+                Dim pairs As New List(Of String)
+                For Each key As Object In callArgs(k).Keys
+                    pairs.Add(key & "=" & Convert.ToString(callArgs(k).Item(key)).Replace(";", "\;"))
+                Next
+                shown = String.Join(";", pairs)
+            End If
+            Console.WriteLine("arg" & (k + 1) & ": " & shown)
         Next
         Return 0
     End Function
@@ -46,8 +55,8 @@ Module Host
         Dim bag As Match = Regex.Match(text, "^([\w.]+)\{(.*)\}$", RegexOptions.Singleline)
         If Not bag.Success Then Return text
         Dim data As Object = CreateObject(bag.Groups(1).Value)
-        For Each pair As String In bag.Groups(2).Value.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
-            Dim keyValue As String() = pair.Split(New Char() {"="c}, 2)
+        For Each pair As String In Regex.Split(bag.Groups(2).Value, "(?<!\\);").Where(Function(p) p.Length > 0)
+            Dim keyValue As String() = pair.Replace("\;", ";").Split(New Char() {"="c}, 2)
             data.Add(keyValue(0), If(keyValue.Length > 1, keyValue(1), ""))
         Next
         Return data
