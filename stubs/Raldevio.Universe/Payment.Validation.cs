@@ -105,7 +105,7 @@ namespace Raldevio.Universe.Payment.Core.Services.EntityValidationManagement
             finally
             {
                 EndValidate();
-                if (entity is BaseBaseEntity be) foreach (var e in errors) be.AddError(e.Message);
+                if (entity is BaseBaseEntity be) foreach (var e in errors) be.AddError(e.PropertyName + ": " + e.Message);
             }
         }
 

@@ -461,7 +461,7 @@ namespace Universe.Tests
         }
 
         // Job 10: the setup lists as their managers read them, against their tables; a company suffix found by
-        // its codes, a duplicate only for another record than itself.
+        // its codes, a duplicate only for another record than itself, and refused by the suffix's validator.
         [Fact]
         public void SetupLists_MatchTheirTables_AndASuffixIsFoundByItsCodes()
         {
@@ -476,6 +476,11 @@ namespace Universe.Tests
             Assert.True(suffixes.IsSuffixesForCompanyExist("C16"));
             Assert.True(suffixes.IsSuffixAlreadyExists(0, "C16", Run.Substring(2)));
             Assert.False(suffixes.IsSuffixAlreadyExists(suffix.SuffixID, "C16", Run.Substring(2)));
+            var duplicate = suffixes.GetNewInstance();
+            duplicate.CompanyCode = "C16";
+            duplicate.Suffix = Run.Substring(2);
+            Assert.Equal(EntityValidationStatus.Failed, duplicate.Validator.Validate(duplicate, EntityChangeType.AddNew));
+            Assert.Equal(new[] { "CompanyCode: The company suffix is not unique", "Suffix: The company suffix is not unique" }, duplicate.Errors);
 
             Ensure(InvoiceTypeManager.Instance, "V16", t => { t.Code = "V16"; t.Description = "Invoice 16"; });
             if (Count("SELECT COUNT(*) FROM GRP_RULES_TRANSFER WHERE CMP_CODE = @k", "C16") == 0)
