@@ -383,6 +383,7 @@ namespace Universe.Tests
             link.TransactionCode = Run.Substring(1);
             link.CompanyCode = "C16";
             link.TemplateCode = "TPL" + Run;
+            Assert.Equal(EntityValidationStatus.OK, link.Validator.Validate(link, EntityChangeType.AddNew));
             links.SaveInstanceChangesToDataSet(link);
             links.SaveAllChangesToDB();
 
