@@ -204,6 +204,11 @@ namespace Universe
         {
             TE row = m.GetNewInstance();
             Assign(row, a);
+            if (row.Validator != null && row.Validator.Validate(row, EntityChangeType.AddNew) != EntityValidationStatus.OK)
+            {
+                foreach (string error in row.Errors) Console.WriteLine("Error " + error);
+                return false;
+            }
             m.SaveInstanceChangesToDataSet(row);
             m.SaveAllChangesToDB();
             Print(row);
