@@ -107,6 +107,7 @@ namespace Universe
                         var beneficiaryProcessor = new OccasionalBeneficiaryProcessor(processor, structure, properties, manager);
                         bool ok = beneficiaryProcessor.PerformProcess(ImportMode.Create);
                         beneficiaryProcessor.StoreRejects();
+                        ok &= processor.Rejects.Count == 0;
                         if (ok) { manager.SaveInstanceChangesToDataSet(beneficiaryProcessor.OccasionalBeneficiary); manager.SaveAllChangesToDB(); } else beneficiaryProcessor.RejectAllChanges();
                         Console.WriteLine("Imported=" + ok);
                         foreach (var reject in processor.Rejects) Console.WriteLine("Reject " + reject.Key + " " + reject.Value);
