@@ -38,7 +38,7 @@ namespace Universe
         const string Usage = @"verbs (kind: domestic, international, commercial, domestic-treasury, international-treasury, order):
   create <kind> Prop=value...        load <kind> <id>        save <kind> <id> Prop=value...      delete <kind> <id>
   invoice-add <commercial id> Prop=value...                  find <kind> <reference>
-  validate <kind> <id>               check-import <kind> <id>
+  validate <kind> <id> Prop=value... check-import <kind> <id>
   from-cash <cash transaction code> <site>                   from-netting Prop=value...
   import-beneficiary <trn number> <site> <category> ImpExp_Field=value...
   import-options <transaction code>  archived-thp <trn number> <category> <site>
@@ -305,6 +305,7 @@ namespace Universe
                 case "validate":
                     {
                         transfer = Load(m, a[0]);
+                        Assign(transfer, a.Skip(1));
                         var payment = (IPaymentBaseEntity)transfer;
                         int format = payment.SetupProfileInfo == null ? 0 : payment.SetupProfileInfo.FormatType;
                         Console.WriteLine("StatusValidator=" + Name(PaymentCustomValidatorFactory.Instanstance.CreateStatusValidator(payment.TransactionCategory)));

@@ -1,5 +1,5 @@
 // Stand-in for further parts of the Raldevio Universe framework that part 002 names: account ids of bank
-// accounts (read from BANK_ACCOUNT; third-party ids plain) and occasional third parties (THP_EXTRAS)
+// accounts and third parties (read from BANK_ACCOUNT) and occasional third parties (THP_EXTRAS)
 // (Setup.Services.AccountsID), posting sources, the cash transactions and ledger read from their tables,
 // and the matrix run that makes transfers from matrix lines; import plumbing is a plain stand-in.
 using System;
@@ -75,11 +75,11 @@ namespace Raldevio.Universe.Setup.Services.AccountsID
         }
     }
 
-    /// <summary>Account ids of third parties (plain: ids are the given numbers).</summary>
+    /// <summary>Account ids of third parties: an id is read, as a bank account's, from BANK_ACCOUNT.R_ACCOUNT_ID.</summary>
     public class AccountIDManagerThirdParty
     {
         public static AccountIDManagerThirdParty Instance { get; } = new AccountIDManagerThirdParty();
-        public AccountIDThirdParty GetAccountIDByInstance(int id) => id > 0 ? new AccountIDThirdParty { BafID = id } : null;
+        public AccountIDThirdParty GetAccountIDByInstance(int id) => AccountIDManagerBank.Instance.GetAccountIDByInstance(id);
         public int GetIDByItemID(int id) => id;
         public AccountIDThirdParty GetAccountID(int id) => GetAccountIDByInstance(id);
         public int GetAccountID(string accCode, int accID) => accID;

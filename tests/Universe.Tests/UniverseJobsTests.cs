@@ -50,6 +50,8 @@ namespace Universe.Tests
             Ensure(ThirdPartyManager.Instance, "T16", t => { t.Code = "T16"; t.Description = "Supplier 16"; });
             foreach (string acc in new[] { "A16", "A16B", "S16" })
                 Ensure(BankAccountManager.Instance, acc, a => { a.Code = acc; a.CompanyCode = "C16"; a.BranchCode = "B16"; a.CurrencyCode = "EUR"; a.CountryCode = "FR"; a.BICCode = "BANKFRPP"; });
+            foreach (var (acc, country, bic) in new[] { ("P16", "FR", "BANKFRPQ"), ("P16D", "DE", "BANKDEFF") })
+                Ensure(BankAccountManager.Instance, acc, a => { a.Code = acc; a.CountryCode = country; a.BICCode = bic; });
             foreach (var kv in Codes)
                 Ensure(TransactionCodeManager.Instance, kv.Item1, t => { t.Code = kv.Item1; t.Description = kv.Item2.ToString(); t.TransactionType = kv.Item2; });
         }
@@ -278,7 +280,8 @@ namespace Universe.Tests
         }
 
         // Job 4: a transfer's validator runs the general, status and format rules; the AFB160 format
-        // allows a reference of 12 characters; a validated SEPA transfer is saved with its SEPA details.
+        // allows a reference of 12 characters; a SEPA domestic transfer validates with a payee account of the
+        // debit account's country, not with a foreign one, and is saved with its SEPA details.
         [Fact]
         public void Validator_AcceptsAValidTransferAndRejectsOneBreakingItsFormat()
         {
@@ -298,15 +301,23 @@ namespace Universe.Tests
             Assert.Contains("Reference", tooLong.Warnings);
 
             // a valid SEPA transfer keeps, once saved, the BIC codes its validation copied; the other one none
-            var sepa = New(m, "D16", "SEPA" + Run, 10m);
-            sepa.Status = TransferStatus.Inserted;
-            sepa.MethodOfPayment = DomesticMethodOfPayment.Standard;
-            sepa.ProfileInfo.FormatType = (int)DomTransFormat.SCTDOM;
-            sepa.DebitAccount = "S16";
-            sepa.DebitAccountID = AccountIDManagerBank.Instance.GetDefaultAccountID("S16", out _).DefaultItem.ItemID;
-            sepa.DebitAccountIDtype = sepa.CreditAccountIDtype = BafItemType.IBAN;
-            sepa.THPPayeeAccountEntity = new AccountIDThirdParty { BankBicCode = "BANKFRPQ", CountryCode = "FR" };
+            Func<string, DomesticTransfer> sepaTo = payee =>
+            {
+                var t = New(m, "D16", "SEPA" + Run, 10m);
+                t.Status = TransferStatus.Inserted;
+                t.MethodOfPayment = DomesticMethodOfPayment.Standard;
+                t.ProfileInfo.FormatType = (int)DomTransFormat.SCTDOM;
+                t.DebitAccount = "S16";
+                t.DebitAccountID = AccountIDManagerBank.Instance.GetDefaultAccountID("S16", out _).DefaultItem.ItemID;
+                t.THPPayeeAccountID = AccountIDManagerBank.Instance.GetDefaultAccountID(payee, out _).DefaultItem.ItemID;
+                t.DebitAccountIDtype = t.CreditAccountIDtype = BafItemType.IBAN;
+                return t;
+            };
+            var sepa = sepaTo("P16");
+            var foreign = sepaTo("P16D");
             Assert.Equal(EntityValidationStatus.OK, sepa.IsValid());
+            Assert.NotEqual(EntityValidationStatus.OK, foreign.IsValid());
+            Assert.Contains("allowed inside one country", foreign.Warnings);
             foreach (var t in new[] { valid, sepa }) Save(m, t);
             Func<string, object> bics = code => Database.Instance.ExecuteScalar("SELECT CONCAT_WS(',', DEB_ACC_BIC_CODE, CRE_ACC_BIC_CODE, BRANCH_ACC_BIC_CODE) FROM PAYMENT_SEPA_ADDINFO WHERE PAYMENT_CODE = @k",
                 new[] { new System.Collections.Generic.KeyValuePair<string, object>("@k", code) });
