@@ -38,7 +38,7 @@ namespace Universe
         const string Usage = @"verbs (kind: domestic, international, commercial, domestic-treasury, international-treasury, order):
   create <kind> Prop=value...        load <kind> <id>        save <kind> <id> Prop=value...      delete <kind> <id>
   invoice-add <commercial id> Prop=value...                  find <kind> <reference>
-  validate <kind> <id>               check-import <kind> <id>
+  validate <kind> <id> Prop=value... check-import <kind> <id>
   from-cash <cash transaction code> <site>                   from-netting Prop=value...
   import-beneficiary <trn number> <site> <category> ImpExp_Field=value...
   import-options <transaction code>  archived-thp <trn number> <category> <site>
@@ -107,6 +107,7 @@ namespace Universe
                         var beneficiaryProcessor = new OccasionalBeneficiaryProcessor(processor, structure, properties, manager);
                         bool ok = beneficiaryProcessor.PerformProcess(ImportMode.Create);
                         beneficiaryProcessor.StoreRejects();
+                        ok &= processor.Rejects.Count == 0;
                         if (ok) { manager.SaveInstanceChangesToDataSet(beneficiaryProcessor.OccasionalBeneficiary); manager.SaveAllChangesToDB(); } else beneficiaryProcessor.RejectAllChanges();
                         Console.WriteLine("Imported=" + ok);
                         foreach (var reject in processor.Rejects) Console.WriteLine("Reject " + reject.Key + " " + reject.Value);
@@ -204,6 +205,11 @@ namespace Universe
         {
             TE row = m.GetNewInstance();
             Assign(row, a);
+            if (row.Validator != null && row.Validator.Validate(row, EntityChangeType.AddNew) != EntityValidationStatus.OK)
+            {
+                foreach (string error in row.Errors) Console.WriteLine("Error " + error);
+                return false;
+            }
             m.SaveInstanceChangesToDataSet(row);
             m.SaveAllChangesToDB();
             Print(row);
@@ -299,6 +305,7 @@ namespace Universe
                 case "validate":
                     {
                         transfer = Load(m, a[0]);
+                        Assign(transfer, a.Skip(1));
                         var payment = (IPaymentBaseEntity)transfer;
                         int format = payment.SetupProfileInfo == null ? 0 : payment.SetupProfileInfo.FormatType;
                         Console.WriteLine("StatusValidator=" + Name(PaymentCustomValidatorFactory.Instanstance.CreateStatusValidator(payment.TransactionCategory)));
