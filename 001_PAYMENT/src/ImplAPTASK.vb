@@ -2193,7 +2193,7 @@ Public Class ImplAPTASK
 						l_strSQL.Append(") AND AP_TASK.IDAP = ")
 						l_strSQL.Append(m_SqlNum(p_arrValues.Item("IDAP").ToString))
 						If l_strListKey.Length <> 0 Then
-							l_strSQL.Append(" and AP_TASK.IDAP not in (")
+							l_strSQL.Append(" and AP_TASK.IDTASK not in (")
 							l_strSQL.Append(l_strListKey.ToString)
 							l_strSQL.Append(")")
 						End If

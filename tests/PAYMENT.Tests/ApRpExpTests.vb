@@ -58,6 +58,15 @@ Public Class ApRpExpTests
     End Sub
 
     <Fact>
+    Public Sub DeletingAllTasksKeepsTheOnesRemovedFromTheSelection()
+        Dim ap As Object = NewHost(m_strEntity).AP()
+        Dim idAp As String = ap.APSERIES().CreateSerie(Values("APLABEL", "s", "DATATYPE", "1", "APLEVEL", "0")).ToString()
+        Dim ids() As String = {"1", "2", "3"}.Select(Function(r) ap.APTASK().CreateTask(Values("IDAP", idAp, "TASKRANK", r, "TASKLABEL", "t" & r, "TASKTYPE", "5", "RUNTASK", "1")).ToString()).ToArray()
+        Assert.False(ap.APTASK().DelTask(Values("IDAP", idAp, "NB_REF_ALL", "ALL", "NB_REF_RQ", String.Join(",", ids), "NB_REF_RMV", "x&id=" & ids(1))))
+        Assert.Equal(ids(1) & " 1", Sql("SELECT GROUP_CONCAT(CONCAT(IDTASK, ' ', TASKPOS)) FROM AP_TASK WHERE IDAP = " & idAp))
+    End Sub
+
+    <Fact>
     Public Sub PurgesArePlannedChangedAndOnlyInactiveOnesDeleted()
         Dim purges As Object = NewHost(m_strEntity).AP().APPURGE()
         Dim id As String = purges.CreatePurge(Values("APLABEL", "p", "DATATYPE", "2", "APSTATUS", "1", "IDCATLST", "21", "STARTDATE", "05/05/2030",
