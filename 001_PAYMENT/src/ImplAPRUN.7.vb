@@ -14,8 +14,8 @@ Partial Public Class ImplAPRUN
 
     ''' <summary>
     ''' The batch row is inserted, its generated IDBATCH is read back, a status row is added, and
-    ''' then unbatched VIR_TMP rows of p_strIdCat are assigned to the batch, all on the caller's
-    ''' command.
+    ''' then unbatched VIR_TMP rows of p_strEntityName, p_strVuname and p_strIdCat are assigned to
+    ''' the batch, all on the caller's command.
     ''' </summary>
     Private Sub m_CreateBatchId(ByRef p_oCmd As Command, ByVal p_strEntityName As String, ByVal p_strVuname As String,
                                 ByVal p_strVirType As String, ByVal p_strIdCat As String)
@@ -87,6 +87,11 @@ Partial Public Class ImplAPRUN
             ' p_strIdCat, and the error is reported as [12013].
             l_oStr.Append(" WHERE IDBATCH IS NULL AND IDCAT = ")
             l_oStr.Append(Long.Parse(p_strIdCat, NumberStyles.Integer, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture))
+            l_oStr.Append(" AND VPNAME = '")
+            l_oStr.Append(Replace(p_strEntityName, "'", "''"))
+            l_oStr.Append("' AND VUNAME = '")
+            l_oStr.Append(Replace(p_strVuname, "'", "''"))
+            l_oStr.Append("'")
 
             p_oCmd.CommandText = l_oStr.ToString
             l_oStr.Remove(0, l_oStr.Length)

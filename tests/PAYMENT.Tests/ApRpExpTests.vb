@@ -112,6 +112,21 @@ Public Class ApRpExpTests
     End Sub
 
     <Fact>
+    Public Sub RunBatchesEachUsersTransfersApartAndOnlyOnce()
+        Dim ap As Object = NewHost(m_strEntity).AP()
+        ap.APSERIES().CreateSerie(Values("APLABEL", "run", "DATATYPE", "2", "APLEVEL", "0", "APSTATUS", "1", "IDCATLST", m_iId.ToString()))
+        Dim u1 As String = "1" & m_strEntity, u2 As String = "2" & m_strEntity
+        Dim pending As String = "INSERT INTO VIR_TMP (VPNAME,IDCAT,VIR_TYPE,VUNAME) VALUES ('E'," & m_iId & ",2,'{0}')"
+        Sql(String.Format(pending, u1), String.Format(pending, u2))
+        ap.APRUN().AssoBatchWithAp(0)
+        ' A later run batches only the new transfer.
+        Sql(String.Format(pending, u1))
+        ap.APRUN().AssoBatchWithAp(0)
+        Assert.Equal(String.Format("{0}:{0} {0}:{0} {1}:{1}", u1, u2),
+                     Sql("SELECT GROUP_CONCAT(CONCAT(B.VUNAME, ':', IFNULL((SELECT GROUP_CONCAT(V.VUNAME) FROM VIR_TMP V WHERE V.IDBATCH = B.IDBATCH), '')) ORDER BY B.VUNAME, B.IDBATCH SEPARATOR ' ') FROM PAYBATCH B WHERE B.VUNAME IN ('" & u1 & "','" & u2 & "')"))
+    End Sub
+
+    <Fact>
     Public Sub StoppedRunIsStoppedAndItsFailedTaskRestarted()
         Dim series As Object = NewHost(m_strEntity).AP().APSERIES()
         Dim idAp As String = series.CreateSerie(Values("APLABEL", "s", "DATATYPE", "1", "APLEVEL", "0", "APSTATUS", "1")).ToString()
