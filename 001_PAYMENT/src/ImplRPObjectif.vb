@@ -1618,7 +1618,7 @@ Public Class ImplRPObjectif
                                 " from ( " & _
                                 "   select VIR.CURRENCY_AMOUNT  " & _
                                 "   from VIR, RP_OBJECTIF_QUOTA  " & _
-                                "   left outer join RP_OBJECTIF on RP_OBJECTIF.IDOBJ = " & p_iIDOBJ & " and RP_OBJECTIF.OBJ_TYPE = 1  " & _
+                                "   left outer join RP_OBJECTIF on RP_OBJECTIF.IDOBJ = " & p_iIDOBJ & " and RP_OBJECTIF.OBJ_TYPE = 2  " & _
                                 "   where RP_OBJECTIF.IDOBJ = RP_OBJECTIF_QUOTA.IDOBJ And VIR.VIR_TYPE = RP_OBJECTIF.VIR_TYPE  " & _
                                 "   and (VIR.STATUS<>13 and VIR.STATUS<>10002 and VIR.STATUS<>10005 and VIR.STATUS<>10006)  " & _
                                 "   and VIR.BANKEMET=RP_OBJECTIF_QUOTA.BANQUE and ((VIR.VIR_TYPE<>6 and VIR.PAYEUR=RP_OBJECTIF_QUOTA.PAYEUR) or (VIR.VIR_TYPE=6 and VIR.PAYE=RP_OBJECTIF_QUOTA.PAYEUR)) and VIR.ACCT_FROM=RP_OBJECTIF_QUOTA.CPTE  " & _
@@ -2016,7 +2016,7 @@ Public Class ImplRPObjectif
                             " from ( " & _
                             "   select VIR.CURRENCY_AMOUNT  " & _
                             "   from VIR, RP_OBJECTIF_QUOTA  " & _
-                            "   left outer join RP_OBJECTIF on RP_OBJECTIF.IDOBJ = " & p_iIDOBJ & " and RP_OBJECTIF.OBJ_TYPE = 1  " & _
+                            "   left outer join RP_OBJECTIF on RP_OBJECTIF.IDOBJ = " & p_iIDOBJ & " and RP_OBJECTIF.OBJ_TYPE = 2  " & _
                             "   where RP_OBJECTIF.IDOBJ = RP_OBJECTIF_QUOTA.IDOBJ And VIR.VIR_TYPE = RP_OBJECTIF.VIR_TYPE  " & _
                             "   and VIR.BANKEMET=RP_OBJECTIF_QUOTA.BANQUE and ((VIR.VIR_TYPE<>6 and VIR.PAYEUR=RP_OBJECTIF_QUOTA.PAYEUR) or (VIR.VIR_TYPE=6 and VIR.PAYE=RP_OBJECTIF_QUOTA.PAYEUR)) and VIR.ACCT_FROM=RP_OBJECTIF_QUOTA.CPTE  " & _
                             "  and VIR.REC_DATE between " & l_sDateMin & " and " & l_sDateMax & "  and VIR.VPNAME = '" & l_sVPName & "'  " & _
