@@ -373,8 +373,8 @@ Public Class ImplRPObjectif
     End Function
 
     ''' <summary>
-    ''' Incremental run over every objective in one transaction. The query does not filter on
-    ''' OBJ_TYPE, so every objective goes through CalculatePoolIntermedaire.
+    ''' Incremental run over every pool objective (OBJ_TYPE 1) in one transaction, each through
+    ''' CalculatePoolIntermedaire.
     ''' </summary>
     Public Function ImplRunAllPools() As Boolean
 
@@ -406,7 +406,7 @@ Public Class ImplRPObjectif
             l_objConn.BeginTrans()
             l_objComm.ActiveConnection = l_objConn
 
-            l_sSQLQuery = "select IDOBJ,DATE_INIT from RP_OBJECTIF"
+            l_sSQLQuery = "select IDOBJ,DATE_INIT from RP_OBJECTIF where OBJ_TYPE=1"
             l_objComm.CommandText = l_sSQLQuery
             l_objRS = l_objComm.Execute()
             If Not l_objRS.EOF Then
@@ -1432,8 +1432,8 @@ Public Class ImplRPObjectif
     End Function
 
     ''' <summary>
-    ''' Incremental quota run over every objective in one transaction. The query does not filter on
-    ''' OBJ_TYPE, and a single failure rolls back the whole run.
+    ''' Incremental quota run over every quota objective (OBJ_TYPE 2) in one transaction, and a
+    ''' single failure rolls back the whole run.
     ''' </summary>
     Public Function ImplRunAllQuotas() As Boolean
 
@@ -1466,7 +1466,7 @@ Public Class ImplRPObjectif
             l_objConn.BeginTrans()
             l_objComm.ActiveConnection = l_objConn
 
-            l_sSQLQuery = "select IDOBJ,DATE_INIT from RP_OBJECTIF"
+            l_sSQLQuery = "select IDOBJ,DATE_INIT from RP_OBJECTIF where OBJ_TYPE=2"
             l_objComm.CommandText = l_sSQLQuery
             l_objRS = l_objComm.Execute()
             If Not l_objRS.EOF Then

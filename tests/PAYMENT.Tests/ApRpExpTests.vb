@@ -263,6 +263,17 @@ Public Class ApRpExpTests
     End Sub
 
     <Fact>
+    Public Sub RunsOverAllObjectivesCalculateOnlyObjectivesOfTheirType()
+        Dim pool As Integer = m_iId, quota As Integer = m_iId + 1
+        Sql("INSERT INTO DEVISE_REF_WEB (VPNAME,DEVISE) VALUES ('E','EUR')",
+            "INSERT INTO RP_OBJECTIF (IDOBJ,OBJ_TYPE,VIR_TYPE,DATE_INIT,VPNAME,MANUAL_INIT) VALUES (" & pool & ",1,1,'2020-01-01','E',0),(" & quota & ",2,1,'2020-01-01','E',0)")
+        Dim rp As Object = NewHost(m_strEntity).RP().RPObjectif()
+        Assert.True(rp.RunAllPools())
+        Assert.True(rp.RunAllQuotas())
+        Assert.Equal(pool & "," & quota, Sql("SELECT GROUP_CONCAT(IDOBJ ORDER BY IDOBJ) FROM RP_OBJECTIF_JOB WHERE IDOBJ IN (" & pool & "," & quota & ")"))
+    End Sub
+
+    <Fact>
     Public Sub SchemaIsSimulatedThenAppliedToTheBatchAwaitingAllocation()
         Dim idSch As Integer = m_iId, acct As String = "T" & m_strEntity
         Dim idBatch As String = Sql("INSERT INTO PAYBATCH (STATUS,IMPLEVEL) VALUES (6,0)")
