@@ -373,8 +373,8 @@ Public Class ImplRPObjectif
     End Function
 
     ''' <summary>
-    ''' Incremental run over every objective in one transaction. The query does not filter on
-    ''' OBJ_TYPE, so every objective goes through CalculatePoolIntermedaire.
+    ''' Incremental run over every pool objective (OBJ_TYPE 1) in one transaction, each through
+    ''' CalculatePoolIntermedaire.
     ''' </summary>
     Public Function ImplRunAllPools() As Boolean
 
@@ -406,7 +406,7 @@ Public Class ImplRPObjectif
             l_objConn.BeginTrans()
             l_objComm.ActiveConnection = l_objConn
 
-            l_sSQLQuery = "select IDOBJ,DATE_INIT from RP_OBJECTIF"
+            l_sSQLQuery = "select IDOBJ,DATE_INIT from RP_OBJECTIF where OBJ_TYPE=1"
             l_objComm.CommandText = l_sSQLQuery
             l_objRS = l_objComm.Execute()
             If Not l_objRS.EOF Then
@@ -1432,8 +1432,8 @@ Public Class ImplRPObjectif
     End Function
 
     ''' <summary>
-    ''' Incremental quota run over every objective in one transaction. The query does not filter on
-    ''' OBJ_TYPE, and a single failure rolls back the whole run.
+    ''' Incremental quota run over every quota objective (OBJ_TYPE 2) in one transaction, and a
+    ''' single failure rolls back the whole run.
     ''' </summary>
     Public Function ImplRunAllQuotas() As Boolean
 
@@ -1466,7 +1466,7 @@ Public Class ImplRPObjectif
             l_objConn.BeginTrans()
             l_objComm.ActiveConnection = l_objConn
 
-            l_sSQLQuery = "select IDOBJ,DATE_INIT from RP_OBJECTIF"
+            l_sSQLQuery = "select IDOBJ,DATE_INIT from RP_OBJECTIF where OBJ_TYPE=2"
             l_objComm.CommandText = l_sSQLQuery
             l_objRS = l_objComm.Execute()
             If Not l_objRS.EOF Then
@@ -1618,7 +1618,7 @@ Public Class ImplRPObjectif
                                 " from ( " & _
                                 "   select VIR.CURRENCY_AMOUNT  " & _
                                 "   from VIR, RP_OBJECTIF_QUOTA  " & _
-                                "   left outer join RP_OBJECTIF on RP_OBJECTIF.IDOBJ = " & p_iIDOBJ & " and RP_OBJECTIF.OBJ_TYPE = 1  " & _
+                                "   left outer join RP_OBJECTIF on RP_OBJECTIF.IDOBJ = " & p_iIDOBJ & " and RP_OBJECTIF.OBJ_TYPE = 2  " & _
                                 "   where RP_OBJECTIF.IDOBJ = RP_OBJECTIF_QUOTA.IDOBJ And VIR.VIR_TYPE = RP_OBJECTIF.VIR_TYPE  " & _
                                 "   and (VIR.STATUS<>13 and VIR.STATUS<>10002 and VIR.STATUS<>10005 and VIR.STATUS<>10006)  " & _
                                 "   and VIR.BANKEMET=RP_OBJECTIF_QUOTA.BANQUE and ((VIR.VIR_TYPE<>6 and VIR.PAYEUR=RP_OBJECTIF_QUOTA.PAYEUR) or (VIR.VIR_TYPE=6 and VIR.PAYE=RP_OBJECTIF_QUOTA.PAYEUR)) and VIR.ACCT_FROM=RP_OBJECTIF_QUOTA.CPTE  " & _
@@ -2016,7 +2016,7 @@ Public Class ImplRPObjectif
                             " from ( " & _
                             "   select VIR.CURRENCY_AMOUNT  " & _
                             "   from VIR, RP_OBJECTIF_QUOTA  " & _
-                            "   left outer join RP_OBJECTIF on RP_OBJECTIF.IDOBJ = " & p_iIDOBJ & " and RP_OBJECTIF.OBJ_TYPE = 1  " & _
+                            "   left outer join RP_OBJECTIF on RP_OBJECTIF.IDOBJ = " & p_iIDOBJ & " and RP_OBJECTIF.OBJ_TYPE = 2  " & _
                             "   where RP_OBJECTIF.IDOBJ = RP_OBJECTIF_QUOTA.IDOBJ And VIR.VIR_TYPE = RP_OBJECTIF.VIR_TYPE  " & _
                             "   and VIR.BANKEMET=RP_OBJECTIF_QUOTA.BANQUE and ((VIR.VIR_TYPE<>6 and VIR.PAYEUR=RP_OBJECTIF_QUOTA.PAYEUR) or (VIR.VIR_TYPE=6 and VIR.PAYE=RP_OBJECTIF_QUOTA.PAYEUR)) and VIR.ACCT_FROM=RP_OBJECTIF_QUOTA.CPTE  " & _
                             "  and VIR.REC_DATE between " & l_sDateMin & " and " & l_sDateMax & "  and VIR.VPNAME = '" & l_sVPName & "'  " & _

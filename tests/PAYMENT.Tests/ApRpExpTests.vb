@@ -58,6 +58,15 @@ Public Class ApRpExpTests
     End Sub
 
     <Fact>
+    Public Sub DeletingAllTasksKeepsTheOnesRemovedFromTheSelection()
+        Dim ap As Object = NewHost(m_strEntity).AP()
+        Dim idAp As String = ap.APSERIES().CreateSerie(Values("APLABEL", "s", "DATATYPE", "1", "APLEVEL", "0")).ToString()
+        Dim ids() As String = {"1", "2", "3"}.Select(Function(r) ap.APTASK().CreateTask(Values("IDAP", idAp, "TASKRANK", r, "TASKLABEL", "t" & r, "TASKTYPE", "5", "RUNTASK", "1")).ToString()).ToArray()
+        Assert.False(ap.APTASK().DelTask(Values("IDAP", idAp, "NB_REF_ALL", "ALL", "NB_REF_RQ", String.Join(",", ids), "NB_REF_RMV", "x&id=" & ids(1))))
+        Assert.Equal(ids(1) & " 1", Sql("SELECT GROUP_CONCAT(CONCAT(IDTASK, ' ', TASKPOS)) FROM AP_TASK WHERE IDAP = " & idAp))
+    End Sub
+
+    <Fact>
     Public Sub PurgesArePlannedChangedAndOnlyInactiveOnesDeleted()
         Dim purges As Object = NewHost(m_strEntity).AP().APPURGE()
         Dim id As String = purges.CreatePurge(Values("APLABEL", "p", "DATATYPE", "2", "APSTATUS", "1", "IDCATLST", "21", "STARTDATE", "05/05/2030",
@@ -115,6 +124,21 @@ Public Class ApRpExpTests
         Assert.Equal(idBatch, Tag(ap.APSERIES().LstHstSeries("1", "10"), "idbatch"))
         Dim hst As String = ap.APSERIES().EditHstSeries(idAp, idBatch, "1", "10")
         Assert.Equal({"ctrl", "0", idTask}, {Tag(hst, "label"), Tag(hst, "s"), Tag(hst, "idtask")})
+    End Sub
+
+    <Fact>
+    Public Sub RunBatchesEachUsersTransfersApartAndOnlyOnce()
+        Dim ap As Object = NewHost(m_strEntity).AP()
+        ap.APSERIES().CreateSerie(Values("APLABEL", "run", "DATATYPE", "2", "APLEVEL", "0", "APSTATUS", "1", "IDCATLST", m_iId.ToString()))
+        Dim u1 As String = "1" & m_strEntity, u2 As String = "2" & m_strEntity
+        Dim pending As String = "INSERT INTO VIR_TMP (VPNAME,IDCAT,VIR_TYPE,VUNAME) VALUES ('E'," & m_iId & ",2,'{0}')"
+        Sql(String.Format(pending, u1), String.Format(pending, u2))
+        ap.APRUN().AssoBatchWithAp(0)
+        ' A later run batches only the new transfer.
+        Sql(String.Format(pending, u1))
+        ap.APRUN().AssoBatchWithAp(0)
+        Assert.Equal(String.Format("{0}:{0} {0}:{0} {1}:{1}", u1, u2),
+                     Sql("SELECT GROUP_CONCAT(CONCAT(B.VUNAME, ':', IFNULL((SELECT GROUP_CONCAT(V.VUNAME) FROM VIR_TMP V WHERE V.IDBATCH = B.IDBATCH), '')) ORDER BY B.VUNAME, B.IDBATCH SEPARATOR ' ') FROM PAYBATCH B WHERE B.VUNAME IN ('" & u1 & "','" & u2 & "')"))
     End Sub
 
     <Fact>
@@ -245,6 +269,33 @@ Public Class ApRpExpTests
         Assert.Equal("25 240|75 160", Sql(lastPool))
         Assert.True(rp.RunAllQuotas())
         Assert.Equal("1|100", Sql(lastQuota))
+    End Sub
+
+    <Fact>
+    Public Sub QuotaIsRefusedForTransfersInACurrencyWithoutRate()
+        Dim quota As Integer = m_iId
+        Sql("INSERT INTO DEVISE_REF_WEB (VPNAME,DEVISE) VALUES ('E','EUR')",
+            "INSERT INTO VIR (VPNAME,VIR_TYPE,IDCAT,PAYEUR,BANKEMET,ACCT_FROM,AMOUNT,CURRENCY_AMOUNT,REC_DATE,STATUS) VALUES ('E',1,1,'P1','B1','C1',100,'USD',NOW(),4)",
+            "INSERT INTO RP_OBJECTIF (IDOBJ,OBJ_TYPE,VIR_TYPE,DATE_INIT,VPNAME,MANUAL_INIT) VALUES (" & quota & ",2,1,'2020-01-01','E',0)",
+            "INSERT INTO RP_OBJECTIF_QUOTA (IDOBJ,IDCPTEQUOTA,PAYEUR,BANQUE,CPTE,EXPRESSION,HORIZON,QUOTA) VALUES (" & quota & "," & quota & "1,'P1','B1','C1',1,1,1000)")
+        Dim ex As Exception = Record.Exception(Sub() NewHost(m_strEntity).RP().RPObjectif().RunQuota(quota))
+        ' RunQuota drops its connection with the transaction still open (ADO would close it there): it is
+        ' given back, and the objective goes, so that the other tests' table locks and runs over every
+        ' objective do not meet them.
+        GC.Collect() : GC.WaitForPendingFinalizers() : MySqlConnector.MySqlConnection.ClearAllPools()
+        Sql("DELETE FROM RP_OBJECTIF WHERE IDOBJ = " & quota)
+        Assert.Contains("Missing devise conversion for USD", ex?.GetBaseException().Message)
+    End Sub
+
+    <Fact>
+    Public Sub RunsOverAllObjectivesCalculateOnlyObjectivesOfTheirType()
+        Dim pool As Integer = m_iId, quota As Integer = m_iId + 1
+        Sql("INSERT INTO DEVISE_REF_WEB (VPNAME,DEVISE) VALUES ('E','EUR')",
+            "INSERT INTO RP_OBJECTIF (IDOBJ,OBJ_TYPE,VIR_TYPE,DATE_INIT,VPNAME,MANUAL_INIT) VALUES (" & pool & ",1,1,'2020-01-01','E',0),(" & quota & ",2,1,'2020-01-01','E',0)")
+        Dim rp As Object = NewHost(m_strEntity).RP().RPObjectif()
+        Assert.True(rp.RunAllPools())
+        Assert.True(rp.RunAllQuotas())
+        Assert.Equal(pool & "," & quota, Sql("SELECT GROUP_CONCAT(IDOBJ ORDER BY IDOBJ) FROM RP_OBJECTIF_JOB WHERE IDOBJ IN (" & pool & "," & quota & ")"))
     End Sub
 
     <Fact>
