@@ -2346,6 +2346,12 @@ Public Class ImplAPTASK
 					m_insertModmassrm(p_arrValues, l_cmdWork, l_lngIdTask)
 				ElseIf String.Compare(p_arrValues.Item("TASKTYPE").ToString, "9") = 0 Then
 					m_insertMiseadispoCp(p_arrValues, l_cmdWork, l_lngIdTask)
+				ElseIf String.Compare(p_arrValues.Item("TASKTYPE").ToString, "10") = 0 Then
+					m_insertRegrpop(p_arrValues, l_cmdWork, l_lngIdTask)
+				ElseIf String.Compare(p_arrValues.Item("TASKTYPE").ToString, "11") = 0 Then
+					m_insertTranslatopfi(p_arrValues, l_cmdWork, l_lngIdTask)
+				ElseIf String.Compare(p_arrValues.Item("TASKTYPE").ToString, "12") = 0 Then
+					m_insertTranslatopcp(p_arrValues, l_cmdWork, l_lngIdTask)
 				ElseIf String.Compare(p_arrValues.Item("TASKTYPE").ToString, "13") = 0 Then
 					m_insertGenXuFile(p_arrValues, l_cmdWork, l_lngIdTask)
 				End If

@@ -58,6 +58,16 @@ Public Class ApRpExpTests
     End Sub
 
     <Fact>
+    Public Sub TasksOfTypes10To12KeepTheirSettingsOnCreation()
+        Dim ap As Object = NewHost(m_strEntity).AP()
+        Dim idAp As String = ap.APSERIES().CreateSerie(Values("APLABEL", "s", "DATATYPE", "1", "APLEVEL", "0")).ToString()
+        For Each setting As String() In {({"10", "regrpoprpt"}), ({"11", "translatopfirpt"}), ({"12", "translatopcprpt"})}
+            Dim idTask As String = ap.APTASK().CreateTask(Values("IDAP", idAp, "TASKRANK", setting(0), "TASKLABEL", "t", "TASKTYPE", setting(0), "RUNTASK", "1", setting(1), "1")).ToString()
+            Assert.Equal(setting(1) & " 1", Sql("SELECT CONCAT_WS(' ', DATANAME, TSHORT) FROM AP_TASK_DATA WHERE IDTASK = " & idTask))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub DeletingAllTasksKeepsTheOnesRemovedFromTheSelection()
         Dim ap As Object = NewHost(m_strEntity).AP()
         Dim idAp As String = ap.APSERIES().CreateSerie(Values("APLABEL", "s", "DATATYPE", "1", "APLEVEL", "0")).ToString()
