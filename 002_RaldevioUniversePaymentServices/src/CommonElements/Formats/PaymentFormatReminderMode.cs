@@ -249,7 +249,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.Formats
         CheckRemitOrderingCustomerAndPay = 60,
         PostalAllotmentPresentPayBeneficiary = 70,
         PostalAllotmentPayRecipient = 80,
-        PostalAllotmentPayDomicile = 80,
+        PostalAllotmentPayDomicile = 90,
         PostalAllotmentPresentPayBeneficiaryAndPayer = 100,
     }
 
