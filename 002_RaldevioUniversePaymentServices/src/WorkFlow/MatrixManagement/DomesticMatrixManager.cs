@@ -52,6 +52,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
         {
             private static readonly PaymentMatrixManager m_instance;
 
+            private static readonly object m_reloadLock = new object();
+
             static Nested()
             {
                 m_instance = new PaymentMatrixManager();
@@ -65,14 +67,25 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
                 get
                 {
                     // A pending version change triggers a full reload on the next read of
-                    // Instance, not when the change is signalled. The check and the reset are not
-                    // synchronized with each other.
-                    if (isRefreshNeeded)
+                    // Instance, not when the change is signalled. The check and the reset run
+                    // under a lock.
+                    lock (m_reloadLock)
                     {
-                        m_instance.Load();
-                        // The flag is cleared only after Load returns, so a Load that throws
-                        // leaves the reload pending for the next read.
-                        isRefreshNeeded = false;
+                        if (isRefreshNeeded)
+                        {
+                            // The flag is cleared before Load, so a change signalled during the
+                            // reload stays pending; a Load that throws sets it again for the next read.
+                            isRefreshNeeded = false;
+                            try
+                            {
+                                m_instance.Load();
+                            }
+                            catch
+                            {
+                                isRefreshNeeded = true;
+                                throw;
+                            }
+                        }
                     }
 
                     return m_instance;
