@@ -113,11 +113,9 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
             formats.AddFormat(
                 FormatsEnum.BACS, "BACS", "BACS", 17, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_BACS);
             formats.AddFormat(
-                FormatsEnum.BACS, "BACS", "BACS", 13, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_BGCS);
+                FormatsEnum.BGCS, "BGCS", "BGCS", 13, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_BGCS);
             formats.AddFormat(
-                FormatsEnum.BACS, "BACS", "BACS", 13, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_BGCS);
-            formats.AddFormat(
-                FormatsEnum.BACS, "CBI_PC", "SETIF", 14, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_CBI_PC);
+                FormatsEnum.CBI_PC, "CBI_PC", "SETIF", 14, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_CBI_PC);
             formats.AddFormat(
                 FormatsEnum.CIRI128, "CIRI 128", "LAYOUT 128", 22, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_CIRI128);
             formats.AddFormat(
@@ -133,7 +131,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
             formats.AddFormat(
                 FormatsEnum.MT103, "MT103", "MT103", 7, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_MT103);
             formats.AddFormat(
-                FormatsEnum.MT103, "MT103", "MT103", 9, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_PAYMUL);
+                FormatsEnum.PAYMUL, "PAYMUL", "PAYMUL", 9, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_PAYMUL);
             formats.AddFormat(
                 FormatsEnum.PAYORD, "PAYORD", "PAYORD 91.2 dom", 8, TransactionCategories.DomesticTransfer, VB6FormatsEnum.PAI_FMT_DOM_PAYORD);
             formats.AddFormat(
@@ -164,13 +162,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
             formats.AddFormat(
                 FormatsEnum.ACH_PPD, "ACH PPD", "ACH PPD", 124, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_ACH_PPD);
             formats.AddFormat(
-                FormatsEnum.AEB32, "AEB32", "AEB 32", 116, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_AEB34);
+                FormatsEnum.AEB34, "AEB34", "AEB 34", 116, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_AEB34);
             formats.AddFormat(
                 FormatsEnum.AFB160, "AFB160", "AFB 160 dom", 110, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_AFB160);
             formats.AddFormat(
                 FormatsEnum.AFB320VF, "AFB320VF", "AFB320 VF", 727, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_AFB320VF);
             formats.AddFormat(
-                FormatsEnum.AFB320VF, "AFB320VF", "AFB320 VF", 114, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_CBI_PC);
+                FormatsEnum.CBI_PC, "CBI_PC", "SETIF", 114, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_CBI_PC);
             formats.AddFormat(
                 FormatsEnum.CIRI128, "CIRI 128", "LAYOUT 128", 122, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_CIRI128);
             formats.AddFormat(
@@ -183,8 +181,6 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
                 FormatsEnum.MT102, "MT102", "MT102", 106, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_MT102);
             formats.AddFormat(
                 FormatsEnum.PAYORD, "PAYORD", "PAYORD 91.2 dom", 108, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_PAYORD);
-            formats.AddFormat(
-                FormatsEnum.PS2, "PS2", "PS2", 115, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_PS2);
             formats.AddFormat(
                 FormatsEnum.PS2, "PS2", "PS2", 115, TransactionCategories.TreasuryTransfer, VB6FormatsEnum.PAI_FMT_TRE_PS2);
 
