@@ -198,7 +198,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement {
 			format.AddRegim(RegimsEnum.Option8, "Option8", "Option8", 487);
 			format.AddRegim(RegimsEnum.Option9, "Option9", "Option9", 488);
 			format.AddRegim(RegimsEnum.Option10, "Option10", "Option10", 489);
-			format.AddRegim(RegimsEnum.Standard, "Standart", "Standart", 490);
+			format.AddRegim(RegimsEnum.Standard, "Standart", "Standart", 468);
 		}
 
 		/// <summary>
@@ -395,7 +395,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement {
 			format.AddRegim(RegimsEnum.Option2, "Option2", "Option2", 251);
 			format.AddRegim(RegimsEnum.Option3, "Option3", "Option3", 252);
 			format.AddRegim(RegimsEnum.OptionTreasury, "OptionTreasury", "Standart", 210);
-			format.AddRegim(RegimsEnum.OptionGrouping, "Option Grouping", "Option 1", 210);
+			format.AddRegim(RegimsEnum.OptionGrouping, "Option Grouping", "Option 1", 250);
 		}
 
 		/// <summary>
