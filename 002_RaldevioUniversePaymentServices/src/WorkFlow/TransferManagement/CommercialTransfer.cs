@@ -536,8 +536,9 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         public decimal GetInvoicesTotal()
         {
             decimal resultAmount = 0M;
-            // This walks the cached enumerator and never resets it, so once it is exhausted a
-            // second call loops zero times and returns 0.
+            // This walks the cached enumerator after resetting it, so every call starts from the
+            // first invoice.
+            Invoices.Reset();
             while (Invoices.MoveNext())
             {
                 CommecialInvoice commecialInvoice = Invoices.Current;
