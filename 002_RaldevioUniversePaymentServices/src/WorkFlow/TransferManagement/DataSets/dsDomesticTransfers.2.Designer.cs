@@ -339,6 +339,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                                 this.columnPAYMENT_CODE,
                                 this.columnSITE_NUMBER}, false));
                 this.columnPAYMENT_ID.AutoIncrement = true;
+                this.columnPAYMENT_ID.AutoIncrementSeed = -1;
+                this.columnPAYMENT_ID.AutoIncrementStep = -1;
                 this.columnPAYMENT_ID.AllowDBNull = false;
                 this.columnPAYMENT_ID.Unique = true;
                 this.columnPAYMENT_CODE.AllowDBNull = false;
