@@ -18,8 +18,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
 	DomesticTransferFilter, DomesticTransferManager.DomesticTransferAccessor>
 	{
 		/// <summary>
-		/// Set by DoDeleteInstance and never reset here, so once any delete has run on this
-		/// manager, later saves skip AddSetupInfo for SEPA transfers as well.
+		/// Set by DoDeleteInstance while a delete runs, so saves made during the delete skip
+		/// AddSetupInfo for SEPA transfers.
 		/// </summary>
 		protected bool isDeleteInstance = false;
 
@@ -158,18 +158,25 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
 		}
 
 		/// <summary>
-		/// The base delete runs first, then the flag is set that stops setup info being added on
-		/// later saves.
+		/// The flag that stops setup info being added is raised only for the duration of the
+		/// base delete.
 		/// </summary>
 		protected override void DoDeleteInstance(int pkValue)
 		{
-			base.DoDeleteInstance(pkValue);
 			isDeleteInstance = true;
+			try
+			{
+				base.DoDeleteInstance(pkValue);
+			}
+			finally
+			{
+				isDeleteInstance = false;
+			}
 		}
 
 		/// <summary>
 		/// Setup info is written only for SEPA transfers with Status above zero, and only while no
-		/// delete has run on this manager.
+		/// delete is in progress on this manager.
 		/// </summary>
 		protected override void DoSaveInstanceChangesToDataSet(DomesticTransfer instance)
 		{
