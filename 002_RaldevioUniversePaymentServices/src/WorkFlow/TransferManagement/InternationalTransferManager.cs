@@ -12,8 +12,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
     public class InternationalTransferManager : Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.PaymentEntityManager< InternationalTransfer,Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSets.dsInternationalTransfers, InternationalTransferFilter,Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.InternationalTransferManager.InternationalTransferAccessor >
     {
         /// <summary>
-        /// Set by DoDeleteInstance and never reset here, so after one delete no later save on this
-        /// manager records SEPA setup data.
+        /// Set by DoDeleteInstance while a delete runs, so saves made during the delete do not
+        /// record SEPA setup data.
         /// </summary>
         protected bool isDeleteInstance;
 
@@ -41,10 +41,16 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
 
         protected override void DoDeleteInstance(int pkValue)
         {
-            base.DoDeleteInstance(pkValue);
-            // The flag is raised after the base delete, so it only applies to saves that follow
-            // the delete.
+            // The flag is raised only for the duration of the base delete.
             this.isDeleteInstance = true;
+            try
+            {
+                base.DoDeleteInstance(pkValue);
+            }
+            finally
+            {
+                this.isDeleteInstance = false;
+            }
         }
 
         /// <summary>
@@ -56,7 +62,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             base.DoSaveInstanceChangesToDataSet(instance);
 
             // Setup info is recorded only for a non-null SEPA transfer whose status is not Blank,
-            // and only while no delete has happened on this manager.
+            // and only while no delete is in progress on this manager.
             if (instance != null && instance.IsSEPA && !this.isDeleteInstance && instance.Status != TransactionStatuses.Blank)
             {
                 this.AddSetupInfo(instance, "PAYMENT");
