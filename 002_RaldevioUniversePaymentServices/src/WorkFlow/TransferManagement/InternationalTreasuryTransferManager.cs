@@ -234,12 +234,12 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             }
 
             /// <summary>
-            /// Declared int but read with GetInt16Value, so only values within the Int16 range come
+            /// Declared int and read with GetInt32Value, so values within the Int32 range come
             /// back from this getter.
             /// </summary>
             public int GetTransferID()
             {
-                return Database.GetInt16Value(CurrChildRow["INTRAGRP_TRANSFER_ID"]);
+                return Database.GetInt32Value(CurrChildRow["INTRAGRP_TRANSFER_ID"]);
             }
 
             public short GetSiteNumberInt()
