@@ -422,9 +422,11 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
                     return;
                 AccountIDLookupValues accountIDLookup = AccountIDLookupValues.GetLookupValue(value);
                 THPPayeeAccountID = accountIDLookup.AccId;
-                // Assumes THPPayeeAccountEntity is already set. The setter does not load it, so a
-                // null entity throws here.
-                THPPayeeAccountEntity.SelectedItemType = accountIDLookup.bafItemType;
+                // The account entity is loaded here if needed. The item type is set only when an
+                // account entity was found.
+                SetTHPPayeeAccountEntity();
+                if (THPPayeeAccountEntity != null)
+                    THPPayeeAccountEntity.SelectedItemType = accountIDLookup.bafItemType;
                 m_THPPayeeAccountLookupValue = value;
             }
         }
