@@ -57,9 +57,9 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			if (this.doInitialize == true)
 			{
 				base.InitializeRules();
-				// Reading ExternalRules here creates the helper the first time it is needed.
-				this.AddCheckRule(10, this.ExternalRules.ReferenceRequiredValidation);
-				this.AddCheckRule(10, this.ExternalRules.RequiredBeneficiaryValidation);
+				// The rules read ExternalRules when they run, so they use the helper of the current check.
+				this.AddCheckRule(10, () => this.ExternalRules.ReferenceRequiredValidation());
+				this.AddCheckRule(10, () => this.ExternalRules.RequiredBeneficiaryValidation());
 				this.AddCheckRule(20, this.AllocationOfChargesValidation);
 				this.AddCheckRule(20, this.MethodOfPaymentCommentValidation);
 				this.AddCheckRule(30, this.InvoicesValidation);
