@@ -339,7 +339,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             // No allocation-of-charges or reminder-mode arrays are set for XML, so those fields
             // keep whatever the base initialization assigned.
             this.methodsOfPayment = ruleValidator.ConvertArray<Services.CommonElements.Formats.MethodOfPayment_Int_XML, InternationalMethodOfPayment>(typeof(Services.CommonElements.Formats.MethodOfPayment_Int_XML));
-            this.purposeTypes = ruleValidator.ConvertArray<Services.CommonElements.Formats.Purpose_Int_XML, PurposeType>(typeof(Services.CommonElements.Formats.Purpose_Int_SCTINT));
+            this.purposeTypes = ruleValidator.ConvertArray<Services.CommonElements.Formats.Purpose_Int_XML, PurposeType>(typeof(Services.CommonElements.Formats.Purpose_Int_XML));
         }
 
 
