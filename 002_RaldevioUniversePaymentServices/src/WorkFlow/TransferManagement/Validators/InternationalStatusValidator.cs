@@ -44,7 +44,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			{
 				base.InitializeRules();
 
-				AddCheckRule(10, PaymentInternationalRules.ReferenceRequiredValidation);
+				AddCheckRule(10, () => PaymentInternationalRules.ReferenceRequiredValidation());
 				AddCheckRule(10, RequiredBeneficiaryValidation);
 				AddCheckRule(20, RateValidation);
 			}
