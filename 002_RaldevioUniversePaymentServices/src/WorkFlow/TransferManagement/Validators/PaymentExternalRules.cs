@@ -199,12 +199,11 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
         public bool CurrencyCodeSEPAValidation()
         {
-            // This reads the field, not the CurrencyManager property. When no manager has been
-            // injected, the check is skipped and the method returns true instead of falling back
-            // to the shared instance.
-            if (currencyManager != null)
+            // This reads the CurrencyManager property, so when no manager has been injected the
+            // shared instance is used.
+            if (CurrencyManager != null)
             {
-                if (!currencyManager.IsEUR(Transfer.CurrencyCode))
+                if (!CurrencyManager.IsEUR(Transfer.CurrencyCode))
                 {
                     Transfer.AddWarning("Invalid currency");
                     return false;
