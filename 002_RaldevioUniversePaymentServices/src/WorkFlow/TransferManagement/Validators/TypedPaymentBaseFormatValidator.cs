@@ -378,14 +378,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             {
                 if (IsCountriesAmmountRuleValid(payeeAccountBranchCountry))
                 {
-                    if (string.IsNullOrEmpty(Transfer.CompanyCode))                        
+                    if (string.IsNullOrEmpty(Transfer.CountryCode))                        
                     {
                         Transfer.AddWarning(base.ValidationMessages.CountryCodeMandatory);                       
                         return false;
                     }
-                    // Under the same rule, the company code must be present and must differ from
+                    // Under the same rule, the country code must be present and must differ from
                     // the payee branch country, compared ordinally and case-sensitively.
-                    if (String.CompareOrdinal(Transfer.CompanyCode, payeeAccountBranchCountry) == 0)
+                    if (String.CompareOrdinal(Transfer.CountryCode, payeeAccountBranchCountry) == 0)
                     {
                         Transfer.AddWarning("Invalid country");
                         return false;
