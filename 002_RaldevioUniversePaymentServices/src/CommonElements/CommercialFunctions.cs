@@ -100,7 +100,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 	public class CommercialFunctionManager: BaseEntityManagerWithDefAccessor<CommercialFunction, dsCommercialFunction, string, CommercialFunctionFilter>, IVersionChangeNotification
 	{
 		/// <summary>
-		/// Set by OnVersionChaged and cleared after the next reload; it is static so the nested
+		/// Set by OnVersionChaged and cleared when the next reload starts; it is static so the nested
 		/// holder can read it without an instance.
 		/// </summary>
 		internal static bool isRefreshNeeded = false;
@@ -126,6 +126,8 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 			//static Nested for static construтor
 			static readonly CommercialFunctionManager instance;
 
+			private static readonly object m_reloadLock = new object();
+
 			static Nested()
 			{
 				instance = new CommercialFunctionManager();
@@ -142,11 +144,21 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 				{
 					// A version change only sets a flag; the reload happens on the next access, so
 					// the list is reloaded at most once however many notices arrive.
-					if (isRefreshNeeded)
+					lock (m_reloadLock)
 					{
-						instance.Load();
-
-						isRefreshNeeded = false;
+						if (isRefreshNeeded)
+						{
+							isRefreshNeeded = false;
+							try
+							{
+								instance.Load();
+							}
+							catch
+							{
+								isRefreshNeeded = true;
+								throw;
+							}
+						}
 					}
 
 					return instance;

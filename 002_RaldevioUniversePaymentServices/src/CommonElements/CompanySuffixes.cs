@@ -180,8 +180,8 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
     public class CompanySuffixManager : BaseEntityManagerWithDefAccessor<CompanySuffix, dsCompanySuffixes, int, CompanySuffixFilter>, IVersionChangeNotification
     {
         /// <summary>
-        /// Set by OnVersionChaged; the next access to Instance reloads the cached suffixes and
-        /// clears it.
+        /// Set by OnVersionChaged; the next access to Instance clears it and reloads the cached
+        /// suffixes.
         /// </summary>
         private static bool isRefreshNeeded;
 
@@ -208,6 +208,8 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
         {
             static readonly CompanySuffixManager m_Inst;
 
+            private static readonly object m_reloadLock = new object();
+
             static Nested()
             {
                 m_Inst = new CompanySuffixManager();
@@ -222,11 +224,21 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
                 {
                     // The reload is deferred to the next access, so a version notice itself
                     // touches no data.
-                    if (CompanySuffixManager.isRefreshNeeded)
+                    lock (m_reloadLock)
                     {
-                        m_Inst.Load();
-
-                        CompanySuffixManager.isRefreshNeeded = false;
+                        if (CompanySuffixManager.isRefreshNeeded)
+                        {
+                            CompanySuffixManager.isRefreshNeeded = false;
+                            try
+                            {
+                                m_Inst.Load();
+                            }
+                            catch
+                            {
+                                CompanySuffixManager.isRefreshNeeded = true;
+                                throw;
+                            }
+                        }
                     }
 
                     return m_Inst;

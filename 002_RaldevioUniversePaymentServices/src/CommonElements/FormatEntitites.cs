@@ -185,6 +185,8 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
         {
             private static readonly FormatManager m_Instance = new FormatManager();
 
+            private static readonly object m_reloadLock = new object();
+
             static Nested()
             {
                 m_Instance.Load();
@@ -197,10 +199,21 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
                     // The flag is checked on each read, so a version change is picked up lazily by
                     // whichever caller next asks for the instance; reads in between still see the
                     // old data.
-                    if (isRefreshNeeded)
+                    lock (m_reloadLock)
                     {
-                        m_Instance.Load();
-                        isRefreshNeeded = false;
+                        if (isRefreshNeeded)
+                        {
+                            isRefreshNeeded = false;
+                            try
+                            {
+                                m_Instance.Load();
+                            }
+                            catch
+                            {
+                                isRefreshNeeded = true;
+                                throw;
+                            }
+                        }
                     }
 
                     return m_Instance;
@@ -209,7 +222,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
         }
 
         /// <summary>
-        /// Set by OnVersionChaged and cleared only after a reload, so several notifications before
+        /// Set by OnVersionChaged and cleared when a reload starts, so several notifications before
         /// the next access cause a single reload.
         /// </summary>
         private static bool isRefreshNeeded = false;

@@ -319,6 +319,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
         { 
             private static readonly PaymentProfileManager m_Inst;
 
+            private static readonly object m_reloadLock = new object();
+
             static Nested()
             {
                 m_Inst = new PaymentProfileManager();
@@ -333,12 +335,23 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
                 get
                 {
                     // The reload is deferred to the next read instead of running inside the
-                    // notification. The check and reset are not synchronized, so two concurrent
-                    // reads may both reload.
-                    if (isRefreshNeeded)
+                    // notification. The check and the reset run under a lock, so two concurrent
+                    // reads reload once.
+                    lock (m_reloadLock)
                     {
-                        m_Inst.ReLoad();
-                        isRefreshNeeded = false;
+                        if (isRefreshNeeded)
+                        {
+                            isRefreshNeeded = false;
+                            try
+                            {
+                                m_Inst.ReLoad();
+                            }
+                            catch
+                            {
+                                isRefreshNeeded = true;
+                                throw;
+                            }
+                        }
                     }
                     return m_Inst;
                 }
@@ -350,7 +363,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
         }
         
         /// <summary>
-        /// Set by OnVersionChaged and cleared after ReLoad in Nested.instance.
+        /// Set by OnVersionChaged and cleared when ReLoad starts in Nested.instance.
         /// </summary>
         static bool isRefreshNeeded = false;
 
