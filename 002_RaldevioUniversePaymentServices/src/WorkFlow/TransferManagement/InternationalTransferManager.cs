@@ -272,9 +272,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
 
             public int GetTransferID()
             {
-                // The column is read as a 16-bit value, so the returned int can never exceed the
-                // Int16 range.
-                return Database.GetInt16Value(this.CurrChildRow["INTERNAT_TRANSFER_ID"]);
+                return Database.GetInt32Value(this.CurrChildRow["INTERNAT_TRANSFER_ID"]);
             }
 
             public short GetSiteNumberInt()
