@@ -423,6 +423,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 // and so on inside this table. These values exist only in memory until the store
                 // supplies its own.
                 this.columnPAYMENT_ID.AutoIncrement = true;
+                this.columnPAYMENT_ID.AutoIncrementSeed = -1;
+                this.columnPAYMENT_ID.AutoIncrementStep = -1;
                 // PAYMENT_ID, PAYMENT_CODE, SITE_NUMBER and EXPORTED must each hold a value before
                 // a row is added. A row left as DBNull in any of them throws
                 // NoNullAllowedException on Rows.Add.

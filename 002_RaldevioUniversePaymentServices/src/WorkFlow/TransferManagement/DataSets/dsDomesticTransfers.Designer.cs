@@ -305,6 +305,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnDOMESTIC_TRANSFER_ID}, true));
                 this.columnDOMESTIC_TRANSFER_ID.AutoIncrement = true;
+                this.columnDOMESTIC_TRANSFER_ID.AutoIncrementSeed = -1;
+                this.columnDOMESTIC_TRANSFER_ID.AutoIncrementStep = -1;
                 this.columnDOMESTIC_TRANSFER_ID.AllowDBNull = false;
                 this.columnDOMESTIC_TRANSFER_ID.Unique = true;
                 this.columnPAYMENT_CODE.AllowDBNull = false;

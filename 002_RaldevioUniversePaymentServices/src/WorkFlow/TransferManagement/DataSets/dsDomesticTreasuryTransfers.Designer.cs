@@ -399,6 +399,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint2", new global::System.Data.DataColumn[] {
                                 this.columnPAYMENT_CODE}, false));
                 this.columnPAYMENT_ID.AutoIncrement = true;
+                this.columnPAYMENT_ID.AutoIncrementSeed = -1;
+                this.columnPAYMENT_ID.AutoIncrementStep = -1;
                 this.columnPAYMENT_ID.AllowDBNull = false;
                 this.columnPAYMENT_ID.Unique = true;
                 this.columnPAYMENT_CODE.AllowDBNull = false;

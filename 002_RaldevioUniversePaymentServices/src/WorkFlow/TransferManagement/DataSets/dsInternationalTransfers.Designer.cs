@@ -499,6 +499,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint2", new global::System.Data.DataColumn[] {
                                 columnPAYMENT_CODE}, false));
                 columnPAYMENT_ID.AutoIncrement = true;
+                columnPAYMENT_ID.AutoIncrementSeed = -1;
+                columnPAYMENT_ID.AutoIncrementStep = -1;
                 columnPAYMENT_ID.AllowDBNull = false;
                 columnPAYMENT_ID.Unique = true;
                 columnPAYMENT_CODE.AllowDBNull = false;

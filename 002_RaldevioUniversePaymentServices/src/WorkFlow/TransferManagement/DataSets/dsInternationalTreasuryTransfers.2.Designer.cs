@@ -556,6 +556,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint1", new global::System.Data.DataColumn[] {
                                 this.columnINTRAGRP_TRANSFER_ID}, true));
                 this.columnINTRAGRP_TRANSFER_ID.AutoIncrement = true;
+                this.columnINTRAGRP_TRANSFER_ID.AutoIncrementSeed = -1;
+                this.columnINTRAGRP_TRANSFER_ID.AutoIncrementStep = -1;
                 this.columnINTRAGRP_TRANSFER_ID.AllowDBNull = false;
                 this.columnINTRAGRP_TRANSFER_ID.Unique = true;
                 this.columnPAYMENT_CODE.AllowDBNull = false;
