@@ -38,7 +38,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
         protected override void InitializeRules() {
             base.InitializeRules();
 
-            AddCheckRule((short)10, PaymentBaseRules.ReferenceRequiredValidation);
+            AddCheckRule((short)10, () => PaymentBaseRules.ReferenceRequiredValidation());
             AddCheckRule((short)10, CmpBeneficiaryRequeredValidation);
             AddCheckRule((short)20, RateValidation);
             AddCheckRule((short)20, CurrencyBuyFlagAndTextValidation);

@@ -343,14 +343,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			AddCheckRule(20, CurrencyCodeValidation);
 			// Method groups on DomesticRules are bound to the instance that exists at
 			// registration. Reading the property here creates that instance.
-			AddCheckRule(20, DomesticRules.Reason3ACHValidation);
+			AddCheckRule(20, () => DomesticRules.Reason3ACHValidation());
 
-			AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-			AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-			AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-			AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-			AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
-			AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+			AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+			AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+			AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+			AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+			AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
+			AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
 			AddCheckRule(40, FreeTextValidation);
 
 			// Registered after the group 40 rules but carries group 30.
@@ -386,16 +386,16 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
 
 			AddCheckRule(20, CurrencyCodeValidation);
-			AddCheckRule(20, DomesticRules.Reason3ACHValidation);
+			AddCheckRule(20, () => DomesticRules.Reason3ACHValidation());
 
-			AddCheckRule(40, DomesticRules.ReminderFlagValidation);
+			AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
 			// Unlike CCDP, CCD also checks the bank reminder flag combo text.
-			AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-			AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-			AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-			AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-			AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
-			AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+			AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+			AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+			AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+			AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+			AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
+			AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
 			AddCheckRule(40, FreeTextValidation);
 
 			AddCheckRule(30, InvoicesValidation);
@@ -430,15 +430,15 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
 
 			AddCheckRule(20, CurrencyCodeValidation);
-			AddCheckRule(20, DomesticRules.Reason3ACHValidation);
+			AddCheckRule(20, () => DomesticRules.Reason3ACHValidation());
 
-			AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-			AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-			AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-			AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-			AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-			AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
-			AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+			AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+			AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+			AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+			AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+			AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+			AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
+			AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
 			AddCheckRule(40, FreeTextValidation);
 
 			AddCheckRule(30, InvoicesValidation);
@@ -473,15 +473,15 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
 
 			AddCheckRule(20, CurrencyCodeValidation);
-			AddCheckRule(20, DomesticRules.Reason3ACHValidation);
+			AddCheckRule(20, () => DomesticRules.Reason3ACHValidation());
 
-			AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-			AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-			AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-			AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-			AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-			AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
-			AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+			AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+			AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+			AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+			AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+			AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+			AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
+			AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
 			AddCheckRule(40, FreeTextValidation);
 
 			AddCheckRule(30, InvoicesValidation);

@@ -41,11 +41,11 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             base.InitializeRules();
 
             this.AddCheckRule(10, AccountFormatTypeValidation);
-            this.AddCheckRule(10, ExternalRules.IssuingBranchBICcodeSEPAValidation);
-            this.AddCheckRule(10, ExternalRules.CreditAccountBICcodeSEPAValidation);
-            this.AddCheckRule(20, ExternalRules.CurrencyCodeSEPAValidation);
-            this.AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-            this.AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
+            this.AddCheckRule(10, () => ExternalRules.IssuingBranchBICcodeSEPAValidation());
+            this.AddCheckRule(10, () => ExternalRules.CreditAccountBICcodeSEPAValidation());
+            this.AddCheckRule(20, () => ExternalRules.CurrencyCodeSEPAValidation());
+            this.AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
         }
 
         /// <summary>

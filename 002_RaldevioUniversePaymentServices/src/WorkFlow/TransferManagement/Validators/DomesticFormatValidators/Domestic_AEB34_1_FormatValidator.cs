@@ -30,17 +30,17 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
         {
             base.InitializeRules();
 
-            this.AddCheckRule(10, ExternalRules.ReferenceRequiredValidation);
+            this.AddCheckRule(10, () => ExternalRules.ReferenceRequiredValidation());
             this.AddCheckRule(10, this.DebitAccountIDIssuingBranchValidation);
             this.AddCheckRule(20, this.AmountMaxValueValidation);
             this.AddCheckRule(20, this.CurrencyCodeValidation);
-            this.AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-            this.AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-            this.AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-            this.AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-            this.AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-            this.AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
-            this.AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+            this.AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+            this.AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
             // Group 60 runs the checks that depend on the transfer as a whole: the Direct value,
             // the purpose for large amounts, and the economic and country data.
             this.AddCheckRule(60, this.DirectValidation);

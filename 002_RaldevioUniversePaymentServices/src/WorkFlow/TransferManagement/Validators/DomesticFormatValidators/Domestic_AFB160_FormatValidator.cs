@@ -39,12 +39,12 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             this.AddCheckRule(20, this.Reason1Validation);
             // This format has no BankReminderFlagComboTextValidation, unlike the other domestic
             // formats shown.
-            this.AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-            this.AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-            this.AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-            this.AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-            this.AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
-            this.AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+            this.AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
             this.AddCheckRule(40, this.InvoicesValidation);
             this.AddCheckRule(40, this.FreeTextValidation);
             this.AddCheckRule(60, this.DomesticCountryCodeEconomicTypeValidation);

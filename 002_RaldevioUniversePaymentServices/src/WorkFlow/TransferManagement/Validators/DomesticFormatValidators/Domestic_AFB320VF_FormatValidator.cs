@@ -29,12 +29,12 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             this.AddCheckRule(10, this.ApplicantAndPayerValidation);
             this.AddCheckRule(10, this.DebitAccountIDIssuingBranchValidation);
             this.AddCheckRule(20, this.CurrencyCodeValidation);
-            this.AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-            this.AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-            this.AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-            this.AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-            this.AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-            this.AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
+            this.AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+            this.AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
           
             this.AddCheckRule(40, this.FreeTextValidation);
             // Invoices are checked in group 30, separate from the flag rules in group 40, even

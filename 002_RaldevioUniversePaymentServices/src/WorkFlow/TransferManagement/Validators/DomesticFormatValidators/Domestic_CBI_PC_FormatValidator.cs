@@ -31,13 +31,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             this.AddCheckRule(20, this.CurrencyCodeValidation);
             // Fails the transfer when the reason lines are empty.
             this.AddCheckRule(20, this.EmptyReasonsRequiredValidation);
-            this.AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-            this.AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-            this.AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-            this.AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-            this.AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-            this.AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
-            this.AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+            this.AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+            this.AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
+            this.AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
             // Invoice checks are registered in group 30, so their group differs from the group-40
             // flag rules listed above them.
             this.AddCheckRule(30, this.InvoicesValidation);

@@ -34,7 +34,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			base.InitializeRules();
 
 			// This order should be according to the order of Actions in CIRI128
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.ReferenceRequiredValidation);
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.ReferenceRequiredValidation());
 			AddCheckRule((short)(RuleCategoryOrdinal.Required), ApplicantAndPayerValidation);
 			AddCheckRule((short)(RuleCategoryOrdinal.Required), DebitAccountIDIssuingBranchValidation);
 			AddCheckRule((short)(RuleCategoryOrdinal.Required), MaxAmountValueValidation);
@@ -42,13 +42,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			AddCheckRule((short)(RuleCategoryOrdinal.Mandatory), CurrencyCodeValidation);
 			AddCheckRule((short)(RuleCategoryOrdinal.Mandatory), Reason4Validation);
 
-			AddCheckRule((short)(RuleCategoryOrdinal.Optional), DomesticRules.ReminderFlagValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Optional), DomesticRules.BankReminderFlagComboTextValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Optional), DomesticRules.BeneficiaryIDRequiredFlagValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Optional), DomesticRules.ExclusiveSettlementFlagValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Optional), DomesticRules.ContractSettlementFlagValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Optional), DomesticRules.IntercompanyFlagValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Optional), DomesticRules.PriorityFlagValidation);
+			AddCheckRule((short)(RuleCategoryOrdinal.Optional), () => DomesticRules.ReminderFlagValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Optional), () => DomesticRules.BankReminderFlagComboTextValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Optional), () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Optional), () => DomesticRules.ExclusiveSettlementFlagValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Optional), () => DomesticRules.ContractSettlementFlagValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Optional), () => DomesticRules.IntercompanyFlagValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Optional), () => DomesticRules.PriorityFlagValidation());
 			AddCheckRule((short)(RuleCategoryOrdinal.Optional), FreeTextValidation);
 
 			AddCheckRule((short)(RuleCategoryOrdinal.Warning), InvoicesValidation);

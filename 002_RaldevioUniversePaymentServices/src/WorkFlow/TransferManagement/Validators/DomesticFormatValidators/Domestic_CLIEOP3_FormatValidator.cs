@@ -60,13 +60,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             // content is checked on the next line.
             AddCheckRule(StatusCheck.ValidStatus.Inserted, new StatusCheck(Reason1RequiredValidation));
             AddCheckRule(StatusCheck.ValidStatus.Inserted, new StatusCheck(Reason1Validation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ReminderFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BankReminderFlagComboTextValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BeneficiaryIDRequiredFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ExclusiveSettlementFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ContractSettlementFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.IntercompanyFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.PriorityFlagValidation));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ReminderFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BankReminderFlagComboTextValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BeneficiaryIDRequiredFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ExclusiveSettlementFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ContractSettlementFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.IntercompanyFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.PriorityFlagValidation()));
             AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(InvoicesValidation));
             AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(FreeTextValidation));
             // This check is registered for every status rather than a single stage.

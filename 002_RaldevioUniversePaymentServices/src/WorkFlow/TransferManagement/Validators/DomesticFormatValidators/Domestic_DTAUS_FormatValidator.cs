@@ -53,13 +53,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             AddCheckRule(StatusCheck.ValidStatus.Inserted, new StatusCheck(CurrencyCodeValidation));
             AddCheckRule(StatusCheck.ValidStatus.Inserted, new StatusCheck(Reason1Validation));
             // No invoice or free text checks are registered for DTAUS, unlike CLIEOP3.
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ReminderFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BankReminderFlagComboTextValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BeneficiaryIDRequiredFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ExclusiveSettlementFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ContractSettlementFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.IntercompanyFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.PriorityFlagValidation));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ReminderFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BankReminderFlagComboTextValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BeneficiaryIDRequiredFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ExclusiveSettlementFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ContractSettlementFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.IntercompanyFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.PriorityFlagValidation()));
             AddCheckRule(StatusCheck.ValidStatus.All, new StatusCheck(DomesticCountryCodeEconomicTypeValidation));
         }
     }

@@ -42,17 +42,17 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
             // For security reasons, validate that we can have access to the accounts involved with this transfer
             // Apply these validation rules
-            AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(ExternalRules.ReferenceRequiredValidation));
+            AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(() => ExternalRules.ReferenceRequiredValidation()));
             AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(ApplicantAndPayerValidation));
             AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(DebitAccountIDIssuingBranchValidation));
             AddCheckRule(StatusCheck.ValidStatus.Inserted, new StatusCheck(CurrencyCodeValidation));
             // The priority check is registered before the reminder checks here, which is a
             // different order from the other formats.
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.PriorityFlagValidation));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.PriorityFlagValidation()));
             // The combined reminder flag and text check is used instead of the plain reminder flag
             // check.
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ReminderFlagComboTextValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BankReminderFlagComboTextValidation));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ReminderFlagComboTextValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BankReminderFlagComboTextValidation()));
             AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(InvoicesValidation));
             AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(FreeTextValidation));
             AddCheckRule(StatusCheck.ValidStatus.All, new StatusCheck(DomesticCountryCodeEconomicTypeValidation));

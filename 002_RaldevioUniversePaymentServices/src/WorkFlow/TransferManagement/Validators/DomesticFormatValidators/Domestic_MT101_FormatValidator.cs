@@ -45,7 +45,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             // Apply these validation rules
             AddCheckRule(StatusCheck.ValidStatus.Inserted, new StatusCheck(CurrencyCodeValidation));
             // The combined reminder flag and text check runs once the transfer is Validated.
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ReminderFlagComboTextValidation));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ReminderFlagComboTextValidation()));
         }
     }
 #pragma warning restore 1591 // control->Missing XML comment for publicly visible type or member

@@ -43,18 +43,18 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
             // For security reasons, validate that we can have access to the accounts involved with this transfer
             // Apply these validation rules
-            AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(ExternalRules.ReferenceRequiredValidation));
+            AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(() => ExternalRules.ReferenceRequiredValidation()));
             AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(ApplicantAndPayerValidation));
             AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(DebitAccountIDIssuingBranchValidation));
             AddCheckRule(StatusCheck.ValidStatus.Inserted, new StatusCheck(CurrencyCodeValidation));
             // The flag checks run in the same order as CLIEOP3 once the transfer is Validated.
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ReminderFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BankReminderFlagComboTextValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BeneficiaryIDRequiredFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ExclusiveSettlementFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ContractSettlementFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.IntercompanyFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.PriorityFlagValidation));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ReminderFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BankReminderFlagComboTextValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BeneficiaryIDRequiredFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ExclusiveSettlementFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ContractSettlementFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.IntercompanyFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.PriorityFlagValidation()));
             AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(InvoicesValidation));
             AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(FreeTextValidation));
             // This check is registered for every status.

@@ -49,13 +49,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(ApplicantAndPayerInterchangeIssuerFlagValidation));
             AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(DebitAccountIDIssuingBranchValidation));
             AddCheckRule(StatusCheck.ValidStatus.Inserted, new StatusCheck(CurrencyCodeValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ReminderFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BankReminderFlagComboTextValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BeneficiaryIDRequiredFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ExclusiveSettlementFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ContractSettlementFlagValidation));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ReminderFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BankReminderFlagComboTextValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BeneficiaryIDRequiredFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ExclusiveSettlementFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ContractSettlementFlagValidation()));
             // No intercompany flag check and no free text check are registered for PAYORD.
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.PriorityFlagValidation));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.PriorityFlagValidation()));
             AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(InvoicesValidation));
             AddCheckRule(StatusCheck.ValidStatus.All, new StatusCheck(DomesticCountryCodeEconomicTypeValidation));
         }

@@ -42,17 +42,17 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
             // For security reasons, validate that we can have access to the accounts involved with this transfer
             // Apply these validation rules
-            AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(ExternalRules.ReferenceRequiredValidation));
+            AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(() => ExternalRules.ReferenceRequiredValidation()));
             AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(ApplicantAndPayerValidation));
             AddCheckRule(StatusCheck.ValidStatus.New, new StatusCheck(DebitAccountIDIssuingBranchValidation));
             AddCheckRule(StatusCheck.ValidStatus.Inserted, new StatusCheck(CurrencyCodeValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ReminderFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BankReminderFlagComboTextValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.BeneficiaryIDRequiredFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ExclusiveSettlementFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.ContractSettlementFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.IntercompanyFlagValidation));
-            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(DomesticRules.PriorityFlagValidation));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ReminderFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BankReminderFlagComboTextValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.BeneficiaryIDRequiredFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ExclusiveSettlementFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.ContractSettlementFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.IntercompanyFlagValidation()));
+            AddCheckRule(StatusCheck.ValidStatus.Validated, new StatusCheck(() => DomesticRules.PriorityFlagValidation()));
             // Invoices are checked at the Update status here, while the other formats check them
             // at Validated.
             AddCheckRule(StatusCheck.ValidStatus.Update, new StatusCheck(InvoicesValidation));

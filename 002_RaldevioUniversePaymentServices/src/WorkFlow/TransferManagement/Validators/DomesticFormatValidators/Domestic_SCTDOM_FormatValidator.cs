@@ -28,26 +28,26 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		{
 			base.InitializeRules();
 
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.ReferenceRequiredValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.DebitAccountFormatTypeSEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.CreditAccountFormatTypeSEPAValidation);
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.ReferenceRequiredValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.DebitAccountFormatTypeSEPAValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.CreditAccountFormatTypeSEPAValidation());
 			// This rule checks the credit account branches against each other. The next two rules
 			// check the debit and credit branch countries one by one.
 			AddCheckRule((short)(RuleCategoryOrdinal.Required), CreditAccountBranchCountriesSEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.DebitAccountBranchCountrySEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.CreditAccountBranchCountrySEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.DebitAccountBICcodeSEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.IssuingBranchBICcodeSEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.PayerDescriptionSEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.PayeeDescriptionSEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.CreditAccountBICcodeSEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.ApplicantDescriptionSEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Mandatory), ExternalRules.CurrencyCodeSEPAValidation);
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.DebitAccountBranchCountrySEPAValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.CreditAccountBranchCountrySEPAValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.DebitAccountBICcodeSEPAValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.IssuingBranchBICcodeSEPAValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.PayerDescriptionSEPAValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.PayeeDescriptionSEPAValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.CreditAccountBICcodeSEPAValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.ApplicantDescriptionSEPAValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Mandatory), () => ExternalRules.CurrencyCodeSEPAValidation());
 			AddCheckRule((short)(RuleCategoryOrdinal.Optional), FreeTextValidation);
 			AddCheckRule((short)(RuleCategoryOrdinal.Optional), InvoicesSEPAValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Optional), DomesticRules.BeneficiaryIDRequiredFlagValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Optional), DomesticRules.ReminderFlagValidation);
-			AddCheckRule((short)(RuleCategoryOrdinal.Optional), DomesticRules.BankReminderFlagComboTextValidation);
+			AddCheckRule((short)(RuleCategoryOrdinal.Optional), () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Optional), () => DomesticRules.ReminderFlagValidation());
+			AddCheckRule((short)(RuleCategoryOrdinal.Optional), () => DomesticRules.BankReminderFlagComboTextValidation());
 		}
 
 		protected bool CreditAccountBranchCountriesSEPAValidation()

@@ -29,7 +29,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			base.InitializeRules();
 
 			// This order should be according to the order of Actions in XML_VDOM
-			AddCheckRule((short)(RuleCategoryOrdinal.Required), ExternalRules.ReferenceRequiredValidation);
+			AddCheckRule((short)(RuleCategoryOrdinal.Required), () => ExternalRules.ReferenceRequiredValidation());
 		}
 	}
 }

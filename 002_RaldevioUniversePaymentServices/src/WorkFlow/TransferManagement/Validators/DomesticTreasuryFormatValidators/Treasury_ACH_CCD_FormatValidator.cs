@@ -34,15 +34,15 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             AddCheckRule(10, ApplicantAndPayerValidation);
             AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
 
-            AddCheckRule(20, DomesticRules.Reason3ACHValidation);
+            AddCheckRule(20, () => DomesticRules.Reason3ACHValidation());
 
-            AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-            AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-            AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-            AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-            AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-            AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
-            AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+            AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+            AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+            AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+            AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+            AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+            AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
+            AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
             AddCheckRule(40, FreeTextValidation);
 
             AddCheckRule(60, DomesticCountryCodeEconomicTypeValidation);

@@ -25,19 +25,19 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
             // This format checks for a required reference at priority 10 instead of the
             // applicant/payer check.
-            AddCheckRule(10, PaymantBaseRules.ReferenceRequiredValidation);
+            AddCheckRule(10, () => PaymantBaseRules.ReferenceRequiredValidation());
             AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
 
             // The reason is checked by the format-specific DomesticReason2Validation rule at
             // priority 20.
-            AddCheckRule(20, DomesticRules.DomesticReason2Validation);
+            AddCheckRule(20, () => DomesticRules.DomesticReason2Validation());
 
-            AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-            AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-            AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-            AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-            AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-            AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+            AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+            AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+            AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+            AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+            AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+            AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
             AddCheckRule(40, FreeTextValidation);
 
             AddCheckRule(60, DomesticCountryCodeEconomicTypeValidation);

@@ -37,13 +37,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             // value has to be assigned before the rules run.
             AddCheckRule(20, Reason1Validation);
 
-            AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-            AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-            AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-            AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-            AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-            AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
-            AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+            AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+            AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+            AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+            AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+            AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+            AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
+            AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
             AddCheckRule(40, FreeTextValidation);
 
             AddCheckRule(60, DomesticCountryCodeEconomicTypeValidation);

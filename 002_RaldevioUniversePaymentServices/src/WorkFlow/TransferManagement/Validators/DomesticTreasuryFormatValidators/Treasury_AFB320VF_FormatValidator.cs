@@ -27,12 +27,12 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             // flag rule is not registered.
             AddCheckRule(10, ApplicantAndPayerValidation);
             AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
-            AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-            AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-            AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-            AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-            AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-            AddCheckRule(40, DomesticRules.IntercompanyFlagValidation);
+            AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+            AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+            AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+            AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+            AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+            AddCheckRule(40, () => DomesticRules.IntercompanyFlagValidation());
             AddCheckRule(40, FreeTextValidation);
         }
     }

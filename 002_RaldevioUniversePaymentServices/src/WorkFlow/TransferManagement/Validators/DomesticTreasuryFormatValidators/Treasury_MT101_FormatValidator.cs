@@ -26,7 +26,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
             // The reminder flag here goes through the combo-text variant instead of
             // ReminderFlagValidation, which the other formats use.
-            AddCheckRule(40, DomesticRules.ReminderFlagComboTextValidation);
+            AddCheckRule(40, () => DomesticRules.ReminderFlagComboTextValidation());
         }
     }
 }

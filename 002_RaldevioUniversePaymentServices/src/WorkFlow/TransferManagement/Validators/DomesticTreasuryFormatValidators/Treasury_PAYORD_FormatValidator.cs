@@ -29,12 +29,12 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             // Replaces ApplicantAndPayerValidation for this format; both run at priority 10
             // alongside the branch check.
             AddCheckRule(10, ApplicantAndPayerInterchangeIssuerFlagValidation);
-            AddCheckRule(40, DomesticRules.ReminderFlagValidation);
-            AddCheckRule(40, DomesticRules.BankReminderFlagComboTextValidation);
-            AddCheckRule(40, DomesticRules.BeneficiaryIDRequiredFlagValidation);
-            AddCheckRule(40, DomesticRules.ExclusiveSettlementFlagValidation);
-            AddCheckRule(40, DomesticRules.ContractSettlementFlagValidation);
-            AddCheckRule(40, DomesticRules.PriorityFlagValidation);
+            AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
+            AddCheckRule(40, () => DomesticRules.BankReminderFlagComboTextValidation());
+            AddCheckRule(40, () => DomesticRules.BeneficiaryIDRequiredFlagValidation());
+            AddCheckRule(40, () => DomesticRules.ExclusiveSettlementFlagValidation());
+            AddCheckRule(40, () => DomesticRules.ContractSettlementFlagValidation());
+            AddCheckRule(40, () => DomesticRules.PriorityFlagValidation());
             // FreeTextValidation is not registered for this format, so the last check is the
             // priority-60 country code economic type check.
             AddCheckRule(60, DomesticCountryCodeEconomicTypeValidation);

@@ -26,7 +26,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
         {
             base.InitializeRules();
 
-            AddCheckRule(10, PaymantBaseRules.ReferenceRequiredValidation);
+            AddCheckRule(10, () => PaymantBaseRules.ReferenceRequiredValidation());
             // Both account format types and both branch countries have to pass the SEPA checks at
             // priority 10, before the priority-20 currency check runs.
             AddCheckRule(10, SEPADebitAccountFormatTypeValidation);

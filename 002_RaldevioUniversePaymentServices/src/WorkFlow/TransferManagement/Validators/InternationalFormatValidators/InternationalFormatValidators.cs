@@ -45,17 +45,17 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             AddCheckRule(Rule.Priority1, EqualApplicantPayorIssuingBranchValidation);
 
             AddCheckRule(Rule.Priority2, CurrencyBuyFlagAndTextValidation);
-            AddCheckRule(Rule.Priority2, InternationalRules.AmountInTransactionCurrencyFlagValidation);
+            AddCheckRule(Rule.Priority2, () => InternationalRules.AmountInTransactionCurrencyFlagValidation());
 
-            AddCheckRule(Rule.Priority4, InternationalRules.ReminderFlagComboTextValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BankReminderFlagComboTextValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BeneficiaryIDRequiredFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.ExclusiveSettlementFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.ContractSettlementFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.NettingFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.PriorityFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.RTGSFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BilateralInstructionFlagAndTextValidation);
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ReminderFlagComboTextValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BankReminderFlagComboTextValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BeneficiaryIDRequiredFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ExclusiveSettlementFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ContractSettlementFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.NettingFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.PriorityFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.RTGSFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
             AddCheckRule(Rule.Priority4, InvoicesValidation);
 
             AddCheckRule(Rule.Priority6, EconomicTypeValidation);
@@ -92,15 +92,15 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             AddCheckRule(Rule.Priority1, BeneficiaryPayeeValidation);
 
             AddCheckRule(Rule.Priority2, CurrencyBuyFlagAndTextValidation);
-            AddCheckRule(Rule.Priority2, InternationalRules.AmountInTransactionCurrencyFlagValidation);
+            AddCheckRule(Rule.Priority2, () => InternationalRules.AmountInTransactionCurrencyFlagValidation());
 
-            AddCheckRule(Rule.Priority4, InternationalRules.ReminderFlagComboTextValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BankReminderFlagComboTextValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.ContractSettlementFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.IntercompanyFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.NettingFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.RTGSFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BilateralInstructionFlagAndTextValidation);
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ReminderFlagComboTextValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BankReminderFlagComboTextValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ContractSettlementFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.IntercompanyFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.NettingFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.RTGSFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
             AddCheckRule(Rule.Priority4, InvoicesValidation);
 
             AddCheckRule(Rule.Priority6, EconomicTypeValidation);
@@ -171,14 +171,14 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             AddCheckRule(Rule.Priority1, DebitAccountIDIssuingBranchValidation);
             AddCheckRule(Rule.Priority1, EqualApplicantPayorIssuingBranchValidation);
 
-            AddCheckRule(Rule.Priority2, InternationalRules.AmountInTransactionCurrencyFlagValidation);
+            AddCheckRule(Rule.Priority2, () => InternationalRules.AmountInTransactionCurrencyFlagValidation());
             AddCheckRule(Rule.Priority2, CurrencyBuyFlagAndTextValidation);
 
-            AddCheckRule(Rule.Priority4, InternationalRules.ReminderFlagComboTextValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BankReminderFlagComboTextValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BeneficiaryIDRequiredFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.ExclusiveSettlementFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BilateralInstructionFlagAndTextValidation);
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ReminderFlagComboTextValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BankReminderFlagComboTextValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BeneficiaryIDRequiredFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ExclusiveSettlementFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
             AddCheckRule(Rule.Priority4, InvoicesValidation);
 
             AddCheckRule(Rule.Priority6, EconomicTypeValidation);
@@ -215,19 +215,19 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             // RFT uses its own currency-buy rule, which takes no text into account. Any set buy
             // flag is rejected.
             AddCheckRule(Rule.Priority2, CurrencyBuyFlagValidation);
-            AddCheckRule(Rule.Priority2, InternationalRules.AmountInTransactionCurrencyFlagValidation);
+            AddCheckRule(Rule.Priority2, () => InternationalRules.AmountInTransactionCurrencyFlagValidation());
 
-            AddCheckRule(Rule.Priority4, InternationalRules.ReminderFlagComboTextValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BankReminderFlagComboTextValidation);
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ReminderFlagComboTextValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BankReminderFlagComboTextValidation());
             AddCheckRule(Rule.Priority2, Reason1RequiredValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BeneficiaryIDRequiredFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.ExclusiveSettlementFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.ContractSettlementFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.IntercompanyFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.NettingFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.PriorityFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.RTGSFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BilateralInstructionFlagAndTextValidation);
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BeneficiaryIDRequiredFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ExclusiveSettlementFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ContractSettlementFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.IntercompanyFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.NettingFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.PriorityFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.RTGSFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
             AddCheckRule(Rule.Priority4, InvoicesValidation);
 
             AddCheckRule(Rule.Priority6, EconomicTypeValidation);
@@ -280,28 +280,28 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             // SCTINT replaces the generic account checks with SEPA-specific ones. These cover
             // account format type, branch country and BIC for both the debit and credit sides,
             // plus the issuing-branch BIC and the descriptions for payer, payee and applicant.
-            AddCheckRule(Rule.Priority1, ExternalRules.DebitAccountFormatTypeSEPAValidation);
-            AddCheckRule(Rule.Priority1, ExternalRules.DebitAccountBranchCountrySEPAValidation);
-            AddCheckRule(Rule.Priority1, ExternalRules.CreditAccountFormatTypeSEPAValidation);
-            AddCheckRule(Rule.Priority1, ExternalRules.CreditAccountBranchCountrySEPAValidation);
-            AddCheckRule(Rule.Priority1, ExternalRules.DebitAccountBICcodeSEPAValidation);
-            AddCheckRule(Rule.Priority1, ExternalRules.IssuingBranchBICcodeSEPAValidation);
-            AddCheckRule(Rule.Priority1, ExternalRules.PayerDescriptionSEPAValidation);
-            AddCheckRule(Rule.Priority1, ExternalRules.PayeeDescriptionSEPAValidation);
-            AddCheckRule(Rule.Priority1, ExternalRules.CreditAccountBICcodeSEPAValidation);
-            AddCheckRule(Rule.Priority1, ExternalRules.ApplicantDescriptionSEPAValidation);
+            AddCheckRule(Rule.Priority1, () => ExternalRules.DebitAccountFormatTypeSEPAValidation());
+            AddCheckRule(Rule.Priority1, () => ExternalRules.DebitAccountBranchCountrySEPAValidation());
+            AddCheckRule(Rule.Priority1, () => ExternalRules.CreditAccountFormatTypeSEPAValidation());
+            AddCheckRule(Rule.Priority1, () => ExternalRules.CreditAccountBranchCountrySEPAValidation());
+            AddCheckRule(Rule.Priority1, () => ExternalRules.DebitAccountBICcodeSEPAValidation());
+            AddCheckRule(Rule.Priority1, () => ExternalRules.IssuingBranchBICcodeSEPAValidation());
+            AddCheckRule(Rule.Priority1, () => ExternalRules.PayerDescriptionSEPAValidation());
+            AddCheckRule(Rule.Priority1, () => ExternalRules.PayeeDescriptionSEPAValidation());
+            AddCheckRule(Rule.Priority1, () => ExternalRules.CreditAccountBICcodeSEPAValidation());
+            AddCheckRule(Rule.Priority1, () => ExternalRules.ApplicantDescriptionSEPAValidation());
 
             // SEPA restricts the currency, so the generic amount-in-transaction-currency flag rule
             // is not registered for this format.
-            AddCheckRule(Rule.Priority2, ExternalRules.CurrencyCodeSEPAValidation);
+            AddCheckRule(Rule.Priority2, () => ExternalRules.CurrencyCodeSEPAValidation());
             AddCheckRule(Rule.Priority2, AmountMinValueValidation);
 
-            AddCheckRule(Rule.Priority4, InternationalRules.ReminderFlagComboTextValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BankReminderFlagComboTextValidation);
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ReminderFlagComboTextValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BankReminderFlagComboTextValidation());
             AddCheckRule(Rule.Priority4, InvoicesValidationSCTINT);
-            AddCheckRule(Rule.Priority4, InternationalRules.NettingFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.RTGSFlagValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BilateralInstructionFlagAndTextValidation);
+            AddCheckRule(Rule.Priority4, () => InternationalRules.NettingFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.RTGSFlagValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
         }
         /// <summary>
         /// Only the sixth invoice line is inspected. Lines 1 to 5 are not examined by this rule.
@@ -354,8 +354,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             AddCheckRule(Rule.Priority2, Reason4Validation);
             AddCheckRule(Rule.Priority2, CurrencyBuyFlagAndTextValidation);
 
-            AddCheckRule(Rule.Priority4, InternationalRules.ReminderFlagComboTextValidation);
-            AddCheckRule(Rule.Priority4, InternationalRules.BankReminderFlagComboTextValidation);
+            AddCheckRule(Rule.Priority4, () => InternationalRules.ReminderFlagComboTextValidation());
+            AddCheckRule(Rule.Priority4, () => InternationalRules.BankReminderFlagComboTextValidation());
             AddCheckRule(Rule.Priority4, InvoicesValidation);
         }
 

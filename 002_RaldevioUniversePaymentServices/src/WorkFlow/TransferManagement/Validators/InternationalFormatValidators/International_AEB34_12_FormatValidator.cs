@@ -40,13 +40,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			base.InitializeRules();
 
 			AddCheckRule(10, AccountFormatTypeValidation);
-			AddCheckRule(10, ExternalRules.IssuingBranchBICcodeSEPAValidation);
-			AddCheckRule(10, ExternalRules.CreditAccountBICcodeSEPAValidation);
+			AddCheckRule(10, () => ExternalRules.IssuingBranchBICcodeSEPAValidation());
+			AddCheckRule(10, () => ExternalRules.CreditAccountBICcodeSEPAValidation());
 
-			AddCheckRule(20, ExternalRules.CurrencyCodeSEPAValidation);
+			AddCheckRule(20, () => ExternalRules.CurrencyCodeSEPAValidation());
 
-			AddCheckRule(40, InternationalRules.ReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BankReminderFlagComboTextValidation);
+			AddCheckRule(40, () => InternationalRules.ReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BankReminderFlagComboTextValidation());
 		}
 		#endregion
 

@@ -36,17 +36,17 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			// Group 10 holds the account and branch checks, run with those the base adds.
 			AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
 
-			AddCheckRule(20, InternationalRules.AmountInTransactionCurrencyFlagValidation);
+			AddCheckRule(20, () => InternationalRules.AmountInTransactionCurrencyFlagValidation());
 			// Large amounts need purpose text; the limit lives in the base
 			// PurposeForLargAmountValidation.
 			AddCheckRule(20, PurposeForLargAmountValidation);
 
 			AddCheckRule(40, InvoicesValidation);
 			AddCheckRule(40, DirectValidation);
-			AddCheckRule(40, InternationalRules.NettingFlagValidation);
-			AddCheckRule(40, InternationalRules.PriorityFlagValidation);
-			AddCheckRule(40, InternationalRules.RTGSFlagValidation);
-			AddCheckRule(40, InternationalRules.BilateralInstructionFlagAndTextValidation);
+			AddCheckRule(40, () => InternationalRules.NettingFlagValidation());
+			AddCheckRule(40, () => InternationalRules.PriorityFlagValidation());
+			AddCheckRule(40, () => InternationalRules.RTGSFlagValidation());
+			AddCheckRule(40, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
 			// Economic and country mandatory checks are added last, in group 60.
 			AddCheckRule(60, EconomicMandatoryAEB34_1Validation);
 			AddCheckRule(60, CountryMandatoryAEB34_1Validation);

@@ -44,16 +44,16 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			AddCheckRule(20, Reason1RequiredValidation);
 			AddCheckRule(20, CurrencyBuyFlagAndTextValidation);
 
-			AddCheckRule(40, InternationalRules.ReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BankReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BeneficiaryIDRequiredFlagValidation);
-			AddCheckRule(40, InternationalRules.ExclusiveSettlementFlagValidation);
-			AddCheckRule(40, InternationalRules.ContractSettlementFlagValidation);
-			AddCheckRule(40, InternationalRules.IntercompanyFlagValidation);
-			AddCheckRule(40, InternationalRules.NettingFlagValidation);
-			AddCheckRule(40, InternationalRules.PriorityFlagValidation);
-			AddCheckRule(40, InternationalRules.RTGSFlagValidation);
-			AddCheckRule(40, InternationalRules.BilateralInstructionFlagAndTextValidation);
+			AddCheckRule(40, () => InternationalRules.ReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BankReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BeneficiaryIDRequiredFlagValidation());
+			AddCheckRule(40, () => InternationalRules.ExclusiveSettlementFlagValidation());
+			AddCheckRule(40, () => InternationalRules.ContractSettlementFlagValidation());
+			AddCheckRule(40, () => InternationalRules.IntercompanyFlagValidation());
+			AddCheckRule(40, () => InternationalRules.NettingFlagValidation());
+			AddCheckRule(40, () => InternationalRules.PriorityFlagValidation());
+			AddCheckRule(40, () => InternationalRules.RTGSFlagValidation());
+			AddCheckRule(40, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
 			AddCheckRule(40, InvoicesValidation);
 			// The economic type is validated against the payee account branch country.
 			AddCheckRule(60, EconomicTypeValidation);

@@ -33,16 +33,16 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			AddCheckRule(10, IssuingBranchValidation);
 			AddCheckRule(10, BeneficiaryPayeeValidation);
 			AddCheckRule(20, Reason1RequiredValidation);
-			AddCheckRule(40, InternationalRules.ReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BankReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BeneficiaryIDRequiredFlagValidation);
-			AddCheckRule(40, InternationalRules.ExclusiveSettlementFlagValidation);
-			AddCheckRule(40, InternationalRules.ContractSettlementFlagValidation);
-			AddCheckRule(40, InternationalRules.IntercompanyFlagValidation);
-			AddCheckRule(40, InternationalRules.BilateralInstructionFlagAndTextValidation);
-			AddCheckRule(40, InternationalRules.PriorityFlagValidation);
-			AddCheckRule(40, InternationalRules.NettingFlagValidation);
-			AddCheckRule(40, InternationalRules.RTGSFlagValidation);
+			AddCheckRule(40, () => InternationalRules.ReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BankReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BeneficiaryIDRequiredFlagValidation());
+			AddCheckRule(40, () => InternationalRules.ExclusiveSettlementFlagValidation());
+			AddCheckRule(40, () => InternationalRules.ContractSettlementFlagValidation());
+			AddCheckRule(40, () => InternationalRules.IntercompanyFlagValidation());
+			AddCheckRule(40, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
+			AddCheckRule(40, () => InternationalRules.PriorityFlagValidation());
+			AddCheckRule(40, () => InternationalRules.NettingFlagValidation());
+			AddCheckRule(40, () => InternationalRules.RTGSFlagValidation());
 			AddCheckRule(60, EconomicTypeValidation);
 			AddCheckRule(60, CountryCodeValidation);
 		}

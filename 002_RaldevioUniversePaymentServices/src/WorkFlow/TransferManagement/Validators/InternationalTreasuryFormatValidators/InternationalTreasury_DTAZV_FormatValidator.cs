@@ -24,13 +24,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			AddCheckRule(10, ApplicantAndPayerValidation);
 			AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
 			AddCheckRule(10, BeneficiaryPayeeValidation);
-			AddCheckRule(20, InternationalRules.AmountInTransactionCurrencyFlagValidation);
-			AddCheckRule(40, InternationalRules.ReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BankReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.ContractSettlementFlagValidation);
-			AddCheckRule(40, InternationalRules.IntercompanyFlagValidation);
-			AddCheckRule(40, InternationalRules.NettingFlagValidation);
-			AddCheckRule(40, InternationalRules.RTGSFlagValidation);
+			AddCheckRule(20, () => InternationalRules.AmountInTransactionCurrencyFlagValidation());
+			AddCheckRule(40, () => InternationalRules.ReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BankReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.ContractSettlementFlagValidation());
+			AddCheckRule(40, () => InternationalRules.IntercompanyFlagValidation());
+			AddCheckRule(40, () => InternationalRules.NettingFlagValidation());
+			AddCheckRule(40, () => InternationalRules.RTGSFlagValidation());
 			// At level 60, country code and economic type are needed only across residency,
 			// replacing the separate economic type and country checks.
 			AddCheckRule(60, InternationalCountryCodeEconomicTypeEmptyValidation);

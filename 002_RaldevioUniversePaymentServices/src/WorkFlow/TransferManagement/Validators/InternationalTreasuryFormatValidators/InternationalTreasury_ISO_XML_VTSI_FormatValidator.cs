@@ -27,8 +27,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			base.InitializeRules();
 
 			AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
-			AddCheckRule(40, InternationalRules.ReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BilateralInstructionFlagAndTextValidation);
+			AddCheckRule(40, () => InternationalRules.ReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
 			AddCheckRule(40, IDRequiredFlagValidation);
 			AddCheckRule(40, PayeeNoticeValidation);
 			AddCheckRule(40, PayeeBankNoticeValidation);

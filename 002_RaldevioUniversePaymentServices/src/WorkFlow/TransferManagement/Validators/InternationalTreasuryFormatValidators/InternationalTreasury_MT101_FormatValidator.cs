@@ -26,12 +26,12 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
 			// Level 10 here holds only the debit account and issuing branch check.
 			AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
-			AddCheckRule(20, InternationalRules.AmountInTransactionCurrencyFlagValidation);
-			AddCheckRule(40, InternationalRules.ReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BankReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BeneficiaryIDRequiredFlagValidation);
-			AddCheckRule(40, InternationalRules.ExclusiveSettlementFlagValidation);
-			AddCheckRule(40, InternationalRules.BilateralInstructionFlagAndTextValidation);
+			AddCheckRule(20, () => InternationalRules.AmountInTransactionCurrencyFlagValidation());
+			AddCheckRule(40, () => InternationalRules.ReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BankReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BeneficiaryIDRequiredFlagValidation());
+			AddCheckRule(40, () => InternationalRules.ExclusiveSettlementFlagValidation());
+			AddCheckRule(40, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
 			// Both economic type and country code are checked against the payee account's branch
 			// country.
 			AddCheckRule(60, EconomicTypeValidation);

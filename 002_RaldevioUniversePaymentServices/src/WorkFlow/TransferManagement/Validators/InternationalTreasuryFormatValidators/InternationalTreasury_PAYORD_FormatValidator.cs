@@ -25,16 +25,16 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			// Uses the interchange issuer variant of the applicant and payer check instead of the
 			// plain one.
 			AddCheckRule(10, ApplicantAndPayerInterchangeIssuerFlagValidation);
-			AddCheckRule(20, InternationalRules.AmountInTransactionCurrencyFlagValidation);
-			AddCheckRule(40, InternationalRules.ReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BankReminderFlagComboTextValidation);
-			AddCheckRule(40, InternationalRules.BeneficiaryIDRequiredFlagValidation);
-			AddCheckRule(40, InternationalRules.ExclusiveSettlementFlagValidation);
-			AddCheckRule(40, InternationalRules.ContractSettlementFlagValidation);
-			AddCheckRule(40, InternationalRules.PriorityFlagValidation);
-			AddCheckRule(40, InternationalRules.BilateralInstructionFlagAndTextValidation);
-			AddCheckRule(40, InternationalRules.NettingFlagValidation);
-			AddCheckRule(40, InternationalRules.RTGSFlagValidation);
+			AddCheckRule(20, () => InternationalRules.AmountInTransactionCurrencyFlagValidation());
+			AddCheckRule(40, () => InternationalRules.ReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BankReminderFlagComboTextValidation());
+			AddCheckRule(40, () => InternationalRules.BeneficiaryIDRequiredFlagValidation());
+			AddCheckRule(40, () => InternationalRules.ExclusiveSettlementFlagValidation());
+			AddCheckRule(40, () => InternationalRules.ContractSettlementFlagValidation());
+			AddCheckRule(40, () => InternationalRules.PriorityFlagValidation());
+			AddCheckRule(40, () => InternationalRules.BilateralInstructionFlagAndTextValidation());
+			AddCheckRule(40, () => InternationalRules.NettingFlagValidation());
+			AddCheckRule(40, () => InternationalRules.RTGSFlagValidation());
 			// Only economic type is checked at level 60; no country code rule is registered for
 			// this format.
 			AddCheckRule(60, EconomicTypeValidation);
