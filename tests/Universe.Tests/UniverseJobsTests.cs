@@ -20,6 +20,7 @@ using Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services.Accounts;
 using Raldevio.Universe.Setup.Services.AccountsID;
@@ -176,7 +177,8 @@ namespace Universe.Tests
                 invoices.SaveInstanceChangesToDataSet(invoice);
             }
             invoices.SaveAllChangesToDB();
-            Assert.Equal(70m, Load(new CommercialTransferManager(), transfer.PaymentID).GetInvoicesTotal());
+            var loaded = Load(new CommercialTransferManager(), transfer.PaymentID);
+            Assert.Equal(new[] { 70m, 70m }, new[] { loaded.GetInvoicesTotal(), loaded.GetInvoicesTotal() });
         }
 
         // Job 2: a transfer found by its reference, from the database; an unknown reference finds nothing.
@@ -300,7 +302,16 @@ namespace Universe.Tests
             Assert.False(tooLong.IsFormatValid());
             Assert.Contains("Reference", tooLong.Warnings);
 
-            // a valid SEPA transfer keeps, once saved, the BIC codes its validation copied; the other one none
+            // one status validator checks two commercial transfers in turn; only the second lacks its reference
+            var checker = PaymentCustomValidatorFactory.Instanstance.CreateStatusValidator(TransactionCategories.Commercial);
+            var cm = new CommercialTransferManager();
+            var noReference = New(cm, "M16", null, 0m);
+            checker.Validate(New(cm, "M16", "REF" + Run, 0m));
+            checker.Validate(noReference);
+            Assert.Contains("Reference", noReference.Warnings);
+
+            // a SEPA transfer in another currency than euro is refused; a valid SEPA transfer keeps, once saved
+            // after a delete on the same manager, the BIC codes its validation copied; the deleted one none
             Func<string, DomesticTransfer> sepaTo = payee =>
             {
                 var t = New(m, "D16", "SEPA" + Run, 10m);
@@ -318,7 +329,13 @@ namespace Universe.Tests
             Assert.Equal(EntityValidationStatus.OK, sepa.IsValid());
             Assert.NotEqual(EntityValidationStatus.OK, foreign.IsValid());
             Assert.Contains("allowed inside one country", foreign.Warnings);
-            foreach (var t in new[] { valid, sepa }) Save(m, t);
+            var dollars = sepaTo("P16");
+            dollars.CurrencyCode = "USD";
+            dollars.IsValid();
+            Assert.Contains("Invalid currency", dollars.Warnings);
+            Save(m, valid);
+            m.DeleteInstance(valid.PaymentID);
+            Save(m, sepa);
             Func<string, object> bics = code => Database.Instance.ExecuteScalar("SELECT CONCAT_WS(',', DEB_ACC_BIC_CODE, CRE_ACC_BIC_CODE, BRANCH_ACC_BIC_CODE) FROM PAYMENT_SEPA_ADDINFO WHERE PAYMENT_CODE = @k",
                 new[] { new System.Collections.Generic.KeyValuePair<string, object>("@k", code) });
             Assert.Equal(new object[] { "BANKFRPP,BANKFRPQ,BANKFRPP", null, "BANKFRPQ" },
