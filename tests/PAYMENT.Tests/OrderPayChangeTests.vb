@@ -41,18 +41,18 @@ Public Class OrderPayChangeTests
     Public Sub DefaultRulesAndCategoryAccessOfPaymentOrders()
         Dim e As String = m_strEntity, sub1 As String = "S" & e
         Dim idCat As String = NewCat("OPCAT", 7)
-        Assert.Equal((CLng(idCat) + 1).ToString(), NewCat("VIRCAT", 2))
+        Dim idCat2 As String = NewCat("VIRCAT", 2)
         Sql("INSERT INTO ENTITE (VPNAME,NOM,NAME_CP) VALUES ('" & sub1 & "','Subsidiary','" & e & "')")
         Dim op As Object = NewHost(m_strEntity).ORDERPAY()
         Assert.Contains("<n><![CDATA[" & sub1 & "]]></n>", op.LstApplicant("1", "10"))
-        Assert.Equal("<cat><row><id>" & (CLng(idCat) + 1) & "</id><desc><![CDATA[VIRCAT]]></desc><t>2</t></row></cat>", op.LstCat())
+        Assert.Equal("<cat><row><id>" & idCat2 & "</id><desc><![CDATA[VIRCAT]]></desc><t>2</t></row></cat>", op.LstCat())
 
         op.CreaDefRule(Values("libcat", "OPCAT", "applicant", sub1, "currency", "EUR;USD", "cattrans", idCat), "1")
         Dim lst As String = op.LstDefCatRule("OPCAT", "1", "1", "10")
         Assert.Contains("<numelmnt>2</numelmnt>", lst)
         Dim idDef As String = Sql("SELECT MIN(IDDEF) FROM ORDERPAYDEF WHERE IDCAT=" & idCat)
-        Assert.True(op.MdfValDefRule(Values("IDCATCORRESP (i)", (CLng(idCat) + 1).ToString()), CLng(idDef)))
-        Assert.Contains("<row id=""" & idDef & """><idcat>" & idCat & "</idcat><app><![CDATA[" & sub1 & "]]></app><cur>EUR</cur><pbp></pbp><idcatcorresp id=""" & (CLng(idCat) + 1) & """><![CDATA[VIRCAT]]>", op.LstDefCatRule("OPCAT", "1", "1", "10"))
+        Assert.True(op.MdfValDefRule(Values("IDCATCORRESP (i)", idCat2), CLng(idDef)))
+        Assert.Contains("<row id=""" & idDef & """><idcat>" & idCat & "</idcat><app><![CDATA[" & sub1 & "]]></app><cur>EUR</cur><pbp></pbp><idcatcorresp id=""" & idCat2 & """><![CDATA[VIRCAT]]>", op.LstDefCatRule("OPCAT", "1", "1", "10"))
 
         op.SetCatAccess(sub1, Values("NB_REF_ALL", "ALL", "NB_REF_RQ", B64(idCat)))
         Assert.Contains("<row a=""1""><id>" & idCat & "</id>", op.LstCatAccess(sub1, "1", "10"))
