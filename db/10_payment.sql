@@ -1876,7 +1876,7 @@ CREATE TABLE WMSTATUS_S_TFI (
 -- ---------------------------------------------------------------------------------------------
 DELIMITER //
 
--- Series run request (ImplAPRUN.2.vb, after the batch/series association): every batch newly
+-- Series run request (ImplAPRUN.AssoBatchWithAp.vb, after the batch/series association): every batch newly
 -- linked to a series (AP_EXEC, STATUS 0) gets one history row per task of the series, pending
 -- (STATUS 0), which RunApSeries then picks up.
 DROP PROCEDURE IF EXISTS RunRequest//
@@ -1890,7 +1890,7 @@ BEGIN
     AND NOT EXISTS (SELECT 1 FROM AP_EXEC_HST H WHERE H.IDAP = AP_EXEC.IDAP AND H.IDBATCH = AP_EXEC.IDBATCH);
 END//
 
--- Level I check of one pending task of a batch (ImplAPRUN.3.vb): 0 lets the task go on.
+-- Level I check of one pending task of a batch (ImplAPRUN.RunApSeries.vb): 0 lets the task go on.
 -- 1: the batch is not linked to a series of this entity and data type; 2: the batch is held
 -- (ISLOCKBY set); 3: an earlier task of the same series (lower TASKPOS) is not finished
 -- (history STATUS 2) for this batch.
@@ -1912,7 +1912,7 @@ BEGIN
   END IF;
 END//
 
--- Level II check of a task (ImplAPRUN.3/.4/.5/.6.vb): 1 when the task may run now. RUNTASK 1 runs
+-- Level II check of a task (ImplAPRUN.RunApSeries/.DeleteMandat/.DeleteBenef/.DeleteVir.vb): 1 when the task may run now. RUNTASK 1 runs
 -- at once, 0 runs by its planning (AP_TASK_CAL: the start day and hour are reached), 2 (manual)
 -- waits for the user.
 DROP FUNCTION IF EXISTS RunApLevelII//

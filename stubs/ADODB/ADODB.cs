@@ -15,7 +15,7 @@ namespace ADODB
 
     public enum ExecuteOptionEnum { adExecuteUnknown = -1, adExecuteNoRecords = 128 }
 
-    /// <summary>The name the code gives to ExecuteOptionEnum at ImplAPRUN.3.vb:176 and 491.</summary>
+    /// <summary>The name the code gives to ExecuteOptionEnum at ImplAPRUN.RunApSeries.vb:176 and 491.</summary>
     public enum CommandExecuteOptionEnum { adExecuteNoRecords = ExecuteOptionEnum.adExecuteNoRecords }
 
     public enum CommandTypeEnum { adCmdUnspecified = -1, adCmdText = 1, adCmdStoredProc = 4, adCmdUnknown = 8 }

@@ -10,10 +10,10 @@ namespace COMMONPAY
 
 namespace Sage.Eb.Sync.Data
 {
-    /// <summary>Database server type of Dsn_FiType (ImplAPRUN.9.vb).</summary>
+    /// <summary>Database server type of Dsn_FiType (ImplAPRUN.MigrData.vb).</summary>
     public enum DATABASE_TYPE : short { ORACLE = 2 }
 
-    /// <summary>Database server type of Dsn_FiType (ImplAPRUN.11.vb).</summary>
+    /// <summary>Database server type of Dsn_FiType (ImplAPRUN.UpgradeData.vb).</summary>
     public enum ServerType : short { SERVER_ORACLE = 2 }
 }
 

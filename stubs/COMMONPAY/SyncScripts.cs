@@ -1,5 +1,5 @@
 // Stand-in for the maker's trigger and procedure script generators of Sage.Eb.Sync.Data (SqlServer,
-// Oracle), used by ImplAPRUN.8/.9/.11 to write the synchronisation triggers and the migration and
+// Oracle), used by ImplAPRUN.SyncData/.MigrData/.UpgradeData to write the synchronisation triggers and the migration and
 // upgrade procedures between the SYS and UNI schemas. Written from the callers: the mapping
 // recordset has the columns NAME, CHILDOF, FORMULITE, WINSERTED, ELM_INSERTED_IDTAB, ELM_INSERTED,
 // ELM_INSERTED_NAT, ELM_INSERTED_LNG, ELM_TO_INSERT, ELM_TO_INSERT_LNG, ELM_TO_INSERT_PK,
