@@ -1958,7 +1958,7 @@ BEGIN
                 IF(p_iReq = 1, '', ' AND (VIR.REPARTI IS NULL OR VIR.REPARTI <> 1)'));
 END//
 
--- Rank of a direct debit on its mandate (ImplCONSTITUTE.6/.7.vb): 0 without a mandate, 1 for
+-- Rank of a direct debit on its mandate (ImplCONSTITUTE.RemiseChqPrelev/.LastCtrlBeforeSend.vb): 0 without a mandate, 1 for
 -- the first debit of the mandate (no earlier, not cancelled debit), 2 for the following ones.
 DROP FUNCTION IF EXISTS GroupPrelevByRank//
 CREATE FUNCTION GroupPrelevByRank(p_lngIdTrsVir BIGINT) RETURNS INT
