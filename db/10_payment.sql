@@ -2009,7 +2009,7 @@ BEGIN
   RETURN IF(EXISTS (SELECT 1 FROM STATUS_VIR WHERE IDTRSVIR = p_lngIdTrsVir AND STATUS = 2 AND STATUS_VUNAME = p_strVuName), 1, 0);
 END//
 
--- One piece of third-party data by export field key (ImplEXP.7.vb, ImplORDERPAY.6.vb): 227/229
+-- One piece of third-party data by export field key (ImplEXP.InitField.vb, ImplORDERPAY.6.vb): 227/229
 -- label, 27 bank town, 28 bank country, 29 BIC. An occasional third party (flag 1) is held on
 -- the transaction itself, any other one in BENEF (name, entity).
 DROP FUNCTION IF EXISTS getBenefData//
@@ -2026,7 +2026,7 @@ BEGIN
           FROM BENEF WHERE BENEF_NAME = p_strName AND VPNAME = p_strVpName LIMIT 1);
 END//
 
--- IBAN check digits (ImplEXP.2/.7.vb) for a country code and a BBAN: 98 - (BBAN + country +
+-- IBAN check digits (ImplEXP.MdteConstraint/.InitField.vb) for a country code and a BBAN: 98 - (BBAN + country +
 -- "00", letters as 10..35) mod 97, two digits.
 DROP FUNCTION IF EXISTS CALCULCLEIBAN//
 CREATE FUNCTION CALCULCLEIBAN(p_strCountry VARCHAR(10), p_strRib VARCHAR(100)) RETURNS VARCHAR(2)

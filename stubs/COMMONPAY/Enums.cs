@@ -4,7 +4,7 @@
 
 namespace COMMONPAY
 {
-    /// <summary>Database server type of Dsn_FiType (ImplEXP.2.vb).</summary>
+    /// <summary>Database server type of Dsn_FiType (ImplEXP.MdteConstraint.vb).</summary>
     public enum DsnFiType : short { SqlServer = 1, Oracle = 2, DB2 = 3 }
 }
 
