@@ -2009,7 +2009,7 @@ BEGIN
   RETURN IF(EXISTS (SELECT 1 FROM STATUS_VIR WHERE IDTRSVIR = p_lngIdTrsVir AND STATUS = 2 AND STATUS_VUNAME = p_strVuName), 1, 0);
 END//
 
--- One piece of third-party data by export field key (ImplEXP.InitField.vb, ImplORDERPAY.6.vb): 227/229
+-- One piece of third-party data by export field key (ImplEXP.InitField.vb, ImplORDERPAY.InsertBenefFact.vb): 227/229
 -- label, 27 bank town, 28 bank country, 29 BIC. An occasional third party (flag 1) is held on
 -- the transaction itself, any other one in BENEF (name, entity).
 DROP FUNCTION IF EXISTS getBenefData//
@@ -2099,7 +2099,7 @@ BEGIN
 END//
 
 -- Reference currency of an entity (DEVISE_REF_WEB), as ORDERPAY.AvailOpManuCp compares amounts with the
--- validation and authorization thresholds for type 3 (ImplORDERPAY.8.vb).
+-- validation and authorization thresholds for type 3 (ImplORDERPAY.AvailOpManuCp.vb).
 DROP FUNCTION IF EXISTS GETDEVREF//
 CREATE FUNCTION GETDEVREF(p_strVpName VARCHAR(35)) RETURNS VARCHAR(10) READS SQL DATA
   RETURN (SELECT MAX(DEVISE) FROM DEVISE_REF_WEB WHERE VPNAME = p_strVpName)//

@@ -19,10 +19,10 @@ namespace Sage.Eb.Sync.Data
 
 namespace CONSTANTES
 {
-    /// <summary>Database server type of Dsn_FiType (ImplORDERPAY.6.vb).</summary>
+    /// <summary>Database server type of Dsn_FiType (ImplORDERPAY.InsertBenefFact.vb).</summary>
     public enum enumFIType : short { ORA = 2 }
 
-    /// <summary>Transaction type (VIR_TYPE) of a batch; a Short in the database (ImplORDERPAY.6.vb).</summary>
+    /// <summary>Transaction type (VIR_TYPE) of a batch; a Short in the database (ImplORDERPAY.InsertBenefFact.vb).</summary>
     public enum enumVIRTYPE : short { }
 }
 

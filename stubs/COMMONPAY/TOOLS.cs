@@ -22,7 +22,7 @@ namespace COMMONPAY
 {
     public partial class TOOLS
     {
-        /// <summary>Locale ids compared with GetThreadLocale (ImplORDERPAY.7.vb).</summary>
+        /// <summary>Locale ids compared with GetThreadLocale (ImplORDERPAY.TranslatOpToVir.vb).</summary>
         public enum CLocaleId { CEnglish_United_States = 1033 }
 
         /// <summary>A selection above this many items is handed to an asynchronous job by goAsyncMode.</summary>
