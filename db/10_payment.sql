@@ -381,7 +381,7 @@ CREATE TABLE CPTE (
   CODEAGENCE VARCHAR(100) NULL,
   COMPTE VARCHAR(100) NULL,
   COMPTE_ACTIF INT NULL,
-  -- The vdom control (ImplIMP.23.vb, .26.vb) finds the debit account by COMPTE or by its split criterion.
+  -- The vdom control (ImplIMP.CtrlII_Vdom.vb, .CtrlII_Vcom.vb) finds the debit account by COMPTE or by its split criterion.
   CRITERE_ECLATEMENT VARCHAR(100) NULL,
   DEVISE VARCHAR(10) NULL,
   FORMAT_COMPTE INT NULL,
@@ -1976,7 +1976,7 @@ BEGIN
                     AND (OP_DATE < v_dtOp OR (OP_DATE = v_dtOp AND IDTRSVIR < p_lngIdTrsVir))), 2, 1);
 END//
 
--- Same rank for a debit still in the import table (ImplIMP.30.vb): debits already stored in VIR
+-- Same rank for a debit still in the import table (ImplIMP.SameInfoTestUnit.vb): debits already stored in VIR
 -- for the mandate, and earlier ones of VIR_TMP, make it 2.
 DROP FUNCTION IF EXISTS GroupPrelevByRankOnVirTmp//
 CREATE FUNCTION GroupPrelevByRankOnVirTmp(p_lngIdTrsVir BIGINT) RETURNS INT

@@ -28,6 +28,6 @@ namespace CONSTANTES
 
 namespace CommonTools
 {
-    /// <summary>Transaction marker handed to FreeDbContext by the import (ImplIMP.3.vb).</summary>
+    /// <summary>Transaction marker handed to FreeDbContext by the import (ImplIMP.CtrlBenef.vb).</summary>
     public enum BaseCnx { impBdd = 1 }
 }
