@@ -596,7 +596,7 @@ Public Class ImplAPPURGE
                 p_strXml.Append(l_dtCurrentDate.ToString("MM"))
                 p_strXml.Append("</p3_month_1>")
 
-                If GetThreadLocale() = 1033 Then
+                If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
 
                     p_strXml.Append("<startdate>")
                     p_strXml.Append(l_dtCurrentDate.ToString("MM/dd/yyyy"))
@@ -990,7 +990,7 @@ Public Class ImplAPPURGE
             l_strSQL.Append("{ts '")
             l_strSQL.Append(l_arrDate(2))
             l_strSQL.Append("-")
-            If GetThreadLocale() = 1033 Then
+            If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                 If l_arrDate(0).Length = 1 Then l_strSQL.Append("0")
                 l_strSQL.Append(l_arrDate(0))
                 l_strSQL.Append("-")
@@ -1399,7 +1399,7 @@ Public Class ImplAPPURGE
                         l_strSQL.Append("{ts '")
                         l_strSQL.Append(l_arrDate(2))
                         l_strSQL.Append("-")
-                        If GetThreadLocale() = 1033 Then
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                             If l_arrDate(0).Length = 1 Then l_strSQL.Append("0")
                             l_strSQL.Append(l_arrDate(0))
                             l_strSQL.Append("-")
@@ -1777,7 +1777,7 @@ Public Class ImplAPPURGE
                 If Not String.IsNullOrEmpty(l_oRs.Fields("TDATETIME").Value.ToString()) Then
 
                     p_strXml.Append("<" & l_oRs.Fields("DATANAME").Value.ToString().ToLower() & ">")
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         p_strXml.Append(CDate(l_oRs.Fields("TDATETIME").Value).ToString("MM/dd/yyyy"))
                     Else
                         p_strXml.Append(CDate(l_oRs.Fields("TDATETIME").Value).ToString("dd/MM/yyyy"))
@@ -1819,7 +1819,7 @@ Public Class ImplAPPURGE
                 If Not String.IsNullOrEmpty(l_oRs.Fields("STARTDAYHOUR").Value.ToString()) Then
                     p_strXml.Append("<starthour>" & CDate(l_oRs.Fields("STARTDAYHOUR").Value).ToString("HH:mm") & "</starthour>")
                     p_strXml.Append("<startdate>")
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         p_strXml.Append(CDate(l_oRs.Fields("STARTDAYHOUR").Value).ToString("MM/dd/yyyy"))
                     Else
                         p_strXml.Append(CDate(l_oRs.Fields("STARTDAYHOUR").Value).ToString("dd/MM/yyyy"))
@@ -1865,7 +1865,7 @@ Public Class ImplAPPURGE
                     If Not String.IsNullOrEmpty(l_oRs.Fields("TDATETIME").Value.ToString()) Then
 
                         p_strXml.Append("<" & l_oRs.Fields("DATANAME").Value.ToString().ToLower() & ">")
-                        If GetThreadLocale() = 1033 Then
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                             p_strXml.Append(CDate(l_oRs.Fields("TDATETIME").Value).ToString("MM/dd/yyyy"))
                         Else
                             p_strXml.Append(CDate(l_oRs.Fields("TDATETIME").Value).ToString("dd/MM/yyyy"))

@@ -1111,7 +1111,7 @@ Public Class ImplAPSERIES
 
                     strXml.Append("<dateb>")
                     If Not String.IsNullOrEmpty(arrRes.GetValue(2, p_iIndRow).ToString) Then
-                        If GetThreadLocale() = 1033 Then
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                             strXml.Append(CDate(arrRes.GetValue(2, p_iIndRow)).ToString("MM/dd/yyyy HH:mm:ss"))
                         Else
                             strXml.Append(CDate(arrRes.GetValue(2, p_iIndRow)).ToString("dd/MM/yyyy HH:mm:ss"))
@@ -1121,7 +1121,7 @@ Public Class ImplAPSERIES
 
                     strXml.Append("<datee>")
                     If Not String.IsNullOrEmpty(arrRes.GetValue(3, p_iIndRow).ToString) Then
-                        If GetThreadLocale() = 1033 Then
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                             strXml.Append(CDate(arrRes.GetValue(3, p_iIndRow)).ToString("MM/dd/yyyy HH:mm:ss"))
                         Else
                             strXml.Append(CDate(arrRes.GetValue(3, p_iIndRow)).ToString("dd/MM/yyyy HH:mm:ss"))

@@ -246,7 +246,7 @@ Public Class ImplAPTASK
 				p_strXml.Append("<p3_month_1>")
 				p_strXml.Append(l_date.ToString("MM"))
 				p_strXml.Append("</p3_month_1>")
-				If GetThreadLocale = 1033 Then
+				If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 					p_strXml.Append("<startdate>")
 					p_strXml.Append(l_date.ToString("MM/dd/yyyy"))
 					p_strXml.Append("</startdate>")
@@ -380,7 +380,7 @@ Public Class ImplAPTASK
 						p_strXml.Append("<")
 						p_strXml.Append(l_rs.Fields("DATANAME").Value.ToString().ToLower())
 						p_strXml.Append(">")
-						If GetThreadLocale = 1033 Then
+						If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 							p_strXml.Append(CDate(l_rs.Fields("TDATETIME").Value).ToString("MM/dd/yyyy"))
 						Else
 							p_strXml.Append(CDate(l_rs.Fields("TDATETIME").Value).ToString("dd/MM/yyyy"))
@@ -427,7 +427,7 @@ Public Class ImplAPTASK
 							p_strXml.Append(CDate(l_rs.Fields("STARTDAYHOUR").Value).ToString("HH:mm"))
 							p_strXml.Append("</starthour>")
 							p_strXml.Append("<startdate>")
-							If GetThreadLocale = 1033 Then
+							If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 								p_strXml.Append(CDate(l_rs.Fields("STARTDAYHOUR").Value).ToString("MM/dd/yyyy"))
 							Else
 								p_strXml.Append(CDate(l_rs.Fields("STARTDAYHOUR").Value).ToString("dd/MM/yyyy"))
@@ -472,7 +472,7 @@ Public Class ImplAPTASK
 								p_strXml.Append("<")
 								p_strXml.Append(l_rs.Fields("DATANAME").Value.ToString().ToLower())
 								p_strXml.Append(">")
-								If GetThreadLocale = 1033 Then
+								If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 									p_strXml.Append(CDate(l_rs.Fields("TDATETIME").Value).ToString("MM/dd/yyyy"))
 								Else
 									p_strXml.Append(CDate(l_rs.Fields("TDATETIME").Value).ToString("dd/MM/yyyy"))
@@ -814,7 +814,7 @@ Public Class ImplAPTASK
 					l_strSQL.Append("{ts '")
 					l_strSQL.Append(m_SqlNum(l_arrDATE(2)))
 					l_strSQL.Append("-")
-					If GetThreadLocale = 1033 Then
+					If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 						If l_arrDATE(0).Length = 1 Then
 							l_strSQL.Append("0")
 						End If
@@ -882,7 +882,7 @@ Public Class ImplAPTASK
 					l_strSQL.Append("{ts '")
 					l_strSQL.Append(m_SqlNum(l_arrDATE(2)))
 					l_strSQL.Append("-")
-					If GetThreadLocale = 1033 Then
+					If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 						If l_arrDATE(0).Length = 1 Then
 							l_strSQL.Append("0")
 						End If
@@ -1140,7 +1140,7 @@ Public Class ImplAPTASK
 					l_strSQL.Append("{ts '")
 					l_strSQL.Append(m_SqlNum(l_arrDATE(2)))
 					l_strSQL.Append("-")
-					If GetThreadLocale = 1033 Then
+					If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 						If l_arrDATE(0).Length = 1 Then
 							l_strSQL.Append("0")
 						End If
@@ -1208,7 +1208,7 @@ Public Class ImplAPTASK
 					l_strSQL.Append("{ts '")
 					l_strSQL.Append(m_SqlNum(l_arrDATE(2)))
 					l_strSQL.Append("-")
-					If GetThreadLocale = 1033 Then
+					If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 						If l_arrDATE(0).Length = 1 Then
 							l_strSQL.Append("0")
 						End If
@@ -1657,7 +1657,7 @@ Public Class ImplAPTASK
 					l_strSQL.Append("{ts '")
 					l_strSQL.Append(m_SqlNum(l_arrStartDay(2)))
 					l_strSQL.Append("-")
-					If GetThreadLocale = 1033 Then
+					If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 						If l_arrStartDay(0).Length = 1 Then
 							l_strSQL.Append("0")
 						End If
@@ -1950,7 +1950,7 @@ Public Class ImplAPTASK
 								l_strSQL.Append("{ts '")
 								l_strSQL.Append(m_SqlNum(l_arrStartDay(2)))
 								l_strSQL.Append("-")
-								If GetThreadLocale = 1033 Then
+								If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 									If l_arrStartDay(0).Length = 1 Then
 										l_strSQL.Append("0")
 									End If

@@ -468,7 +468,7 @@ Public Class ImplCHANGE
                     p_strXml.Append("]]></ref>")
 
                     p_strXml.Append("<opdate><![CDATA[")
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         p_strXml.Append(CDate(vVirs.GetValue(3, i)).ToString("MM/dd/yyyy"))
                     Else
                         p_strXml.Append(CDate(vVirs.GetValue(3, i)).ToString("dd/MM/yyyy"))
@@ -839,7 +839,7 @@ Public Class ImplCHANGE
                 strDateModSQL.Append("{ts '")
                 strDateModSQL.Append(vDate(2))
                 strDateModSQL.Append("-")
-                If GetThreadLocale() = 1033 Then
+                If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                     If vDate(0).Length = 1 Then
                         strDateModSQL.Append("0")
                     End If
@@ -910,7 +910,7 @@ Public Class ImplCHANGE
                     strDateModSQL.Append("{ts '")
                     strDateModSQL.Append(vDate(2))
                     strDateModSQL.Append("-")
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         If vDate(0).Length = 1 Then
                             strDateModSQL.Append("0")
                         End If
@@ -1464,7 +1464,7 @@ Public Class ImplCHANGE
                 strDateModSQL.Append("{ts '")
                 strDateModSQL.Append(vDate(2))
                 strDateModSQL.Append("-")
-                If GetThreadLocale() = 1033 Then
+                If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                     If vDate(0).Length = 1 Then
                         strDateModSQL.Append("0")
                     End If
@@ -1541,7 +1541,7 @@ Public Class ImplCHANGE
                     strDateModSQL.Append("{ts '")
                     strDateModSQL.Append(vDate(2))
                     strDateModSQL.Append("-")
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         If vDate(0).Length = 1 Then
                             strDateModSQL.Append("0")
                         End If
@@ -1765,7 +1765,7 @@ Public Class ImplCHANGE
                     strSQL.Append("{ts '")
                     strSQL.Append(vDate(2))
                     strSQL.Append("-")
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         If vDate(0).Length = 1 Then
                             strSQL.Append("0")
                         End If
@@ -2025,7 +2025,7 @@ Public Class ImplCHANGE
                         strDepartVirs.Append(vVirs.GetValue(8, i).ToString)
                         strDepartVirs.Append("</currency_amount>")
                         strDepartVirs.Append("<op_date>")
-                        If GetThreadLocale() = 1033 Then
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                             strDepartVirs.Append(CDate(vVirs.GetValue(9, i)).ToString("MM/dd/yyyy"))
                         Else
                             strDepartVirs.Append(CDate(vVirs.GetValue(9, i)).ToString("dd/MM/yyyy"))
@@ -2235,7 +2235,7 @@ Public Class ImplCHANGE
                         strDepartVirs.Append(vVirs.GetValue(8, i).ToString)
                         strDepartVirs.Append("</currency_amount>")
                         strDepartVirs.Append("<op_date>")
-                        If GetThreadLocale() = 1033 Then
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                             strDepartVirs.Append(CDate(vVirs.GetValue(9, i)).ToString("MM/dd/yyyy"))
                         Else
                             strDepartVirs.Append(CDate(vVirs.GetValue(9, i)).ToString("dd/MM/yyyy"))
@@ -2400,7 +2400,7 @@ Public Class ImplCHANGE
                             strReturnXml.Append(oRs.Fields("REFERENCE").Value.ToString)
                             strReturnXml.Append("]]></ref>")
                             strReturnXml.Append("<d>")
-                            If GetThreadLocale() = 1033 Then
+                            If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                                 strReturnXml.Append(CDate(oRs.Fields("OP_DATE").Value).ToString("MM/dd/yyyy"))
                             Else
                                 strReturnXml.Append(CDate(oRs.Fields("OP_DATE").Value).ToString("dd/MM/yyyy"))
@@ -2545,7 +2545,7 @@ Public Class ImplCHANGE
                                     strReturnXml.Append(oRs.Fields("REFERENCE").Value.ToString)
                                     strReturnXml.Append("]]></ref>")
                                     strReturnXml.Append("<d>")
-                                    If GetThreadLocale() = 1033 Then
+                                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                                         strReturnXml.Append(CDate(oRs.Fields("OP_DATE").Value).ToString("MM/dd/yyyy"))
                                     Else
                                         strReturnXml.Append(CDate(oRs.Fields("OP_DATE").Value).ToString("dd/MM/yyyy"))
@@ -2592,7 +2592,7 @@ Public Class ImplCHANGE
                 strReturnXml.Append(strIdBatch)
                 strReturnXml.Append("</idbatch>")
                 strReturnXml.Append("<date>")
-                If GetThreadLocale() = 1033 Then
+                If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                     strReturnXml.Append(Date.Now.ToString("MM/dd/yyyy HH:mm:ss"))
                 Else
                     strReturnXml.Append(Date.Now.ToString("dd/MM/yyyy HH:mm:ss"))
@@ -2793,7 +2793,7 @@ Public Class ImplCHANGE
                         strDepartVirs.Append(vVirs.GetValue(8, i).ToString)
                         strDepartVirs.Append("</currency_amount>")
                         strDepartVirs.Append("<op_date>")
-                        If GetThreadLocale() = 1033 Then
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                             strDepartVirs.Append(CDate(vVirs.GetValue(9, i)).ToString("MM/dd/yyyy"))
                         Else
                             strDepartVirs.Append(CDate(vVirs.GetValue(9, i)).ToString("dd/MM/yyyy"))
@@ -2961,7 +2961,7 @@ Public Class ImplCHANGE
                             strReturnXml.Append(oRs.Fields("REFERENCE").Value.ToString)
                             strReturnXml.Append("]]></ref>")
                             strReturnXml.Append("<d>")
-                            If GetThreadLocale() = 1033 Then
+                            If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                                 strReturnXml.Append(CDate(oRs.Fields("OP_DATE").Value).ToString("MM/dd/yyyy"))
                             Else
                                 strReturnXml.Append(CDate(oRs.Fields("OP_DATE").Value).ToString("dd/MM/yyyy"))
@@ -3109,7 +3109,7 @@ Public Class ImplCHANGE
                                     strReturnXml.Append(oRs.Fields("REFERENCE").Value.ToString)
                                     strReturnXml.Append("]]></ref>")
                                     strReturnXml.Append("<d>")
-                                    If GetThreadLocale() = 1033 Then
+                                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                                         strReturnXml.Append(CDate(oRs.Fields("OP_DATE").Value).ToString("MM/dd/yyyy"))
                                     Else
                                         strReturnXml.Append(CDate(oRs.Fields("OP_DATE").Value).ToString("dd/MM/yyyy"))
@@ -3157,7 +3157,7 @@ Public Class ImplCHANGE
                 strReturnXml.Append(strIdBatch)
                 strReturnXml.Append("</idbatch>")
                 strReturnXml.Append("<date>")
-                If GetThreadLocale() = 1033 Then
+                If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                     strReturnXml.Append(Date.Now.ToString("MM/dd/yyyy HH:mm:ss"))
                 Else
                     strReturnXml.Append(Date.Now.ToString("dd/MM/yyyy HH:mm:ss"))

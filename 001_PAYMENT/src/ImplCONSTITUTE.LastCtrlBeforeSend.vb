@@ -235,7 +235,7 @@ Inherits BASE
 
                   ' Locale 1033 gets month-first dates in the report; every other locale gets
                   ' day-first.
-                  If GetThreadLocale() = 1033 Then
+                  If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
 
                     l_strFomatOpDate = CDate(l_oDbRS.Fields("OP_DATE").Value).ToString("MM/dd/yyyy")
                   Else

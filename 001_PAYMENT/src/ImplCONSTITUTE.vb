@@ -365,7 +365,7 @@ Partial Public Class ImplCONSTITUTE
                 If Not String.IsNullOrEmpty(Ors.Fields("OP_DATE").Value.ToString()) Then
                     ' LCID 1033 is English (United States), which gets month first. Every
                     ' other thread locale gets day first.
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         p_oRptFile.Write(CDate(Ors.Fields("OP_DATE").Value.ToString).ToString("MM/dd/yyyy"))
                     Else
                         p_oRptFile.Write(CDate(Ors.Fields("OP_DATE").Value.ToString).ToString("dd/MM/yyyy"))

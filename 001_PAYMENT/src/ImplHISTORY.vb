@@ -139,7 +139,7 @@ Public Class ImplHISTORY
                     l_strRequest.Append(l_ArrRecordSet.GetValue(3, index).ToString())
                     l_strRequest.Append("</status>")
 
-                    If GetThreadLocale = 1033 Then
+                    If GetThreadLocale = CLocaleId.CEnglish_United_States Then
                         l_strDate = CDate(l_ArrRecordSet.GetValue(4, index)).ToString("MM/dd/yyyy")
                     Else
                         l_strDate = CDate(l_ArrRecordSet.GetValue(4, index)).ToString("dd/MM/yyyy")
@@ -261,7 +261,7 @@ Public Class ImplHISTORY
                 l_strRequest.Append("<item i=" & Chr(34))
                 l_strRequest.Append(l_objRecordset("IDREMISE").Value)
                 l_strRequest.Append(Chr(34) & ">")
-                If GetThreadLocale = 1033 Then
+                If GetThreadLocale = CLocaleId.CEnglish_United_States Then
                     l_strDate = CDate(l_objRecordset("STATUS_DATE").Value).ToString("MM/dd/yyyy HH:mm:ss")
                 Else
                     l_strDate = CDate(l_objRecordset("STATUS_DATE").Value).ToString("dd/MM/yyyy HH:mm:ss")
@@ -754,7 +754,7 @@ Public Class ImplHISTORY
                     l_strRequest.Append("]]></reference>")
 
                     If Not (l_ArrRecordSet.GetValue(6, index) Is System.DBNull.Value) Then
-                        If GetThreadLocale = 1033 Then
+                        If GetThreadLocale = CLocaleId.CEnglish_United_States Then
                             l_strDate = CDate(l_ArrRecordSet.GetValue(6, index)).ToString("MM/dd/yyyy")
                         Else
                             l_strDate = CDate(l_ArrRecordSet.GetValue(6, index)).ToString("dd/MM/yyyy")
@@ -856,7 +856,7 @@ Public Class ImplHISTORY
 
                     If String.Compare(p_strType, "6") = 0 Then
                         If (l_ArrRecordSet.GetValue(19, index) IsNot System.DBNull.Value) Then
-                            If GetThreadLocale = 1033 Then
+                            If GetThreadLocale = CLocaleId.CEnglish_United_States Then
                                 l_strDate = CDate(l_ArrRecordSet.GetValue(19, index)).ToString("MM/dd/yyyy HH:mm:ss")
                             Else
                                 l_strDate = CDate(l_ArrRecordSet.GetValue(19, index)).ToString("dd/MM/yyyy HH:mm:ss")
@@ -1217,7 +1217,7 @@ Public Class ImplHISTORY
                 l_strRequest.Append("<status>")
                 l_strRequest.Append(l_objRecordset("STATUS").Value)
                 l_strRequest.Append("</status>")
-                If GetThreadLocale = 1033 Then
+                If GetThreadLocale = CLocaleId.CEnglish_United_States Then
                     l_strDate = CDate(l_objRecordset("STATUS_DATE").Value).ToString("MM/dd/yyyy HH:mm:ss")
                 Else
                     l_strDate = CDate(l_objRecordset("STATUS_DATE").Value).ToString("dd/MM/yyyy HH:mm:ss")
@@ -1230,7 +1230,7 @@ Public Class ImplHISTORY
                 l_strRequest.Append(l_objRecordset("STATUS_FULLVUNAME").Value)
                 l_strRequest.Append("]]></status_fullvuname>")
                 If (Not l_objRecordset("OP_DATE").Value Is DBNull.Value) Then
-                    If GetThreadLocale = 1033 Then
+                    If GetThreadLocale = CLocaleId.CEnglish_United_States Then
                         l_strDate = CDate(l_objRecordset("OP_DATE").Value).ToString("MM/dd/yyyy")
                     Else
                         l_strDate = CDate(l_objRecordset("OP_DATE").Value).ToString("dd/MM/yyyy")

@@ -248,7 +248,7 @@ Public Class ImplMANDATS
                     strXml.Append("]]></payeur>")
                     strXml.Append("<datesign>")
                     If arrValues.GetValue(5, i) IsNot DBNull.Value Then
-                        If GetThreadLocale() = 1033 Then 'English(United-States) Locale ID (LCID)
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then 'English(United-States) Locale ID (LCID)
                             strXml.Append(CDate(arrValues.GetValue(5, i)).ToString("MM/dd/yyyy"))
                         Else
                             strXml.Append(CDate(arrValues.GetValue(5, i)).ToString("dd/MM/yyyy"))
@@ -496,7 +496,7 @@ Public Class ImplMANDATS
                 p_strXml.Append("<DATESIGN><![CDATA[")
 
                 If arrVal.GetValue(6, 0) IsNot DBNull.Value Then
-                    If GetThreadLocale() = 1033 Then 'English(United-States) Locale ID (LCID)
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then 'English(United-States) Locale ID (LCID)
                         p_strXml.Append(CDate(arrVal.GetValue(6, 0).ToString).ToString("MM/dd/yyyy"))
                     Else
                         p_strXml.Append(CDate(arrVal.GetValue(6, 0).ToString).ToString("dd/MM/yyyy"))
@@ -519,7 +519,7 @@ Public Class ImplMANDATS
 
                 p_strXml.Append("<DATEMIGR><![CDATA[")
                 If arrVal.GetValue(11, 0) IsNot DBNull.Value Then
-                    If GetThreadLocale() = 1033 Then 'English(United-States) Locale ID (LCID)
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then 'English(United-States) Locale ID (LCID)
                         p_strXml.Append(CDate(arrVal.GetValue(11, 0).ToString).ToString("MM/dd/yyyy"))
                     Else
                         p_strXml.Append(CDate(arrVal.GetValue(11, 0).ToString).ToString("dd/MM/yyyy"))
@@ -800,7 +800,7 @@ Public Class ImplMANDATS
                 arrTmp = m_SplitDate(p_oValues.Item("DATESIGN").ToString)
                 strSQL.Append(arrTmp(2))
                 strSQL.Append("-")
-                If GetThreadLocale() = 1033 Then
+                If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                     If arrTmp(0).Length = 1 Then
                         strSQL.Append("0")
                     End If
@@ -841,7 +841,7 @@ Public Class ImplMANDATS
                 arrTmp = m_SplitDate(p_oValues.Item("DATEMIGR").ToString)
                 strSQL.Append(arrTmp(2))
                 strSQL.Append("-")
-                If GetThreadLocale() = 1033 Then
+                If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                     If arrTmp(0).Length = 1 Then
                         strSQL.Append("0")
                     End If
@@ -1108,7 +1108,7 @@ Public Class ImplMANDATS
                     arrTmp = m_SplitDate(p_oValues.Item("DATESIGN").ToString)
                     strSQL.Append(arrTmp(2))
                     strSQL.Append("-")
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         If arrTmp(0).Length = 1 Then
                             strSQL.Append("0")
                         End If
@@ -1148,7 +1148,7 @@ Public Class ImplMANDATS
                     arrTmp = m_SplitDate(p_oValues.Item("DATEMIGR").ToString)
                     strSQL.Append(arrTmp(2))
                     strSQL.Append("-")
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         If arrTmp(0).Length = 1 Then
                             strSQL.Append("0")
                         End If
@@ -1570,7 +1570,7 @@ Public Class ImplMANDATS
                     strXml.Append(arrValues.GetValue(3, i).ToString)
                     strXml.Append("]]></payeur>")
                     strXml.Append("<datecrea>")
-                    If GetThreadLocale() = 1033 Then 'English(United-States) Locale ID (LCID)
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then 'English(United-States) Locale ID (LCID)
                         strXml.Append(CDate(arrValues.GetValue(4, i)).ToString("MM/dd/yyyy HH:mm:ss"))
                     Else
                         strXml.Append(CDate(arrValues.GetValue(4, i)).ToString("dd/MM/yyyy HH:mm:ss"))
@@ -3324,7 +3324,7 @@ Public Class ImplMANDATS
                 If Gen_Rpt Then
                     strXmlFis.Append("<date>")
 
-                    If GetThreadLocale() = 1033 Then 'English(United-States) Locale ID (LCID)
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then 'English(United-States) Locale ID (LCID)
 
                         strXmlFis.Append(Date.Now.ToString("MM/dd/yyyy HH:mm:ss", Globalization.DateTimeFormatInfo.InvariantInfo))
                     Else
@@ -3535,7 +3535,7 @@ Public Class ImplMANDATS
                     strXml.Append("]]></cpt>")
                     strXml.Append("<date>")
                     If arrValues.GetValue(4, i) IsNot DBNull.Value Then
-                        If GetThreadLocale() = 1033 Then 'English(United-States) Locale ID (LCID)
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then 'English(United-States) Locale ID (LCID)
                             strXml.Append(CDate(arrValues.GetValue(4, i)).ToString("MM/dd/yyyy"))
                         Else
                             strXml.Append(CDate(arrValues.GetValue(4, i)).ToString("dd/MM/yyyy"))

@@ -221,7 +221,7 @@ Partial Public Class ImplORDERPAY
                         ' Timestamps follow the thread locale: day 5 of month 3 gives 03/05/yyyy
                         ' for 1033 and 05/03/yyyy otherwise.
                         If l_oRs.Fields(l_intIndex).Type = DataTypeEnum.adDBTimeStamp Then
-                            If GetThreadLocale() = 1033 Then
+                            If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                                 l_strXml.Append(CType(l_oRs.Fields(l_intIndex).Value, Date).ToString("MM/dd/yyyy"))
                             Else
                                 l_strXml.Append(CType(l_oRs.Fields(l_intIndex).Value, Date).ToString("dd/MM/yyyy"))
@@ -578,7 +578,7 @@ Partial Public Class ImplORDERPAY
             l_lngIdVir = CType(l_oRs.Fields("IDTRSVIR").Value, Long)
 
             ' Creation time is shown month-first for locale 1033, day-first otherwise.
-            If GetThreadLocale() = 1033 Then
+            If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                 l_rDbDate = CType(l_oRs.Fields("DATE_TIME_CREAT").Value, Date)
                 l_strDate = l_rDbDate.ToString("MM/dd/yyyy HH:mm:ss")
 

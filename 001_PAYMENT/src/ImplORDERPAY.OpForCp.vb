@@ -288,7 +288,7 @@ Partial Public Class ImplORDERPAY
 
                         ' Under thread locale 1033 the date is written month first, and otherwise
                         ' day first.
-                        If GetThreadLocale() = 1033 Then 'Anglais
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then 'Anglais
                             Dim oOpDate As Date
                             ' A null OP_DATE makes CDate throw, which aborts the whole handover
                             ' and raises [16016].
@@ -514,7 +514,7 @@ Partial Public Class ImplORDERPAY
                     If p_lngIdBatch <> Nothing AndAlso Not String.IsNullOrEmpty(p_strRptFileName) Then
                         'Here, the batch was created, report file is needed
 
-                        If GetThreadLocale() = 1033 Then 'Anglais
+                        If GetThreadLocale() = CLocaleId.CEnglish_United_States Then 'Anglais
                             sOpDate = CType(rstIdCat("OP_DATE").Value, Date).ToString("MM/dd/yyyy")
                         Else 'les autres
                             sOpDate = CType(rstIdCat("OP_DATE").Value, Date).ToString("dd/MM/yyyy")

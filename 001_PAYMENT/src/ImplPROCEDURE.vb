@@ -98,7 +98,7 @@ Inherits BASE
                 ' 1033 is the en-US locale id, which gets month-first dates; every other locale
                 ' gets day-first. In a .NET custom format, "/" is replaced by the current
                 ' culture's date separator.
-                If GetThreadLocale() = 1033 Then 'ANG
+                If GetThreadLocale() = CLocaleId.CEnglish_United_States Then 'ANG
                     l_strRes.Append("<op_date>")
                     ' CDate fails on a null OP_DATE, which aborts the whole list with [17000].
                     l_strRes.Append(CDate(l_rs.Fields("OP_DATE").Value).ToString("MM/dd/yyyy"))
@@ -215,7 +215,7 @@ Inherits BASE
                 l_strRes.Append("<cat><![CDATA[")
                 l_strRes.Append(l_rs.Fields("LIBELLE").Value.ToString)
                 l_strRes.Append("]]></cat>")
-                If GetThreadLocale() = 1033 Then 'ANG
+                If GetThreadLocale() = CLocaleId.CEnglish_United_States Then 'ANG
                     l_strRes.Append("<dcrea>")
                     l_strRes.Append(CDate(l_rs.Fields("REC_DATE").Value).ToString("MM/dd/yyyy"))
                     l_strRes.Append("</dcrea>")

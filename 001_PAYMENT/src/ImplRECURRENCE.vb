@@ -105,7 +105,7 @@ l_sbSqlQuery.Append(" LEFT OUTER JOIN MANDAT ON MANDAT.IDMANDAT = VIR_RECCUR.IDM
 
               'Write in buffer
               l_sbStringBuilder.Append("<datedeb>")
-              if GetThreadLocale() = 1033 then
+              if GetThreadLocale() = CLocaleId.CEnglish_United_States then
 		   l_sbStringBuilder.Append(CDate(l_rs.Fields("REC_START_DATE").Value).ToString("MM/dd/yyyy"))
               else
 		   l_sbStringBuilder.Append(CDate(l_rs.Fields("REC_START_DATE").Value).ToString("dd/MM/yyyy"))
@@ -115,7 +115,7 @@ l_sbSqlQuery.Append(" LEFT OUTER JOIN MANDAT ON MANDAT.IDMANDAT = VIR_RECCUR.IDM
               l_sbStringBuilder.Append("<dateend>")
               if l_rs.Fields("REC_END_DATE").Value IsNot System.DBNull.Value then
 			l_strDateEnd = CDate(l_rs.Fields("REC_END_DATE").Value)
-               if GetThreadLocale() = 1033 then
+               if GetThreadLocale() = CLocaleId.CEnglish_United_States then
                   l_sbStringBuilder.Append(l_strDateEnd.ToString("MM/dd/yyyy"))
                else
                   l_sbStringBuilder.Append(l_strDateEnd.ToString("dd/MM/yyyy"))
@@ -153,7 +153,7 @@ l_sbSqlQuery.Append(" LEFT OUTER JOIN MANDAT ON MANDAT.IDMANDAT = VIR_RECCUR.IDM
             		   l_sbStringBuilder.Append("</r>")
              l_sbStringBuilder.Append("<d>")
                  l_strDateEcheance = CDate(l_objArrayEcheance.GetValue(1,l_lngRows))
-                 if GetThreadLocale() = 1033 then
+                 if GetThreadLocale() = CLocaleId.CEnglish_United_States then
                  	l_sbStringBuilder.Append(l_strDateEcheance.ToString("MM/dd/yyyy"))
                  else
                  	l_sbStringBuilder.Append(l_strDateEcheance.ToString("dd/MM/yyyy"))
@@ -168,7 +168,7 @@ l_sbSqlQuery.Append(" LEFT OUTER JOIN MANDAT ON MANDAT.IDMANDAT = VIR_RECCUR.IDM
                		l_sbStringBuilder.Append("</a>")
                		l_sbStringBuilder.Append("<d>")
                  	if l_objArrayEcheance.GetValue(6,l_lngRows) IsNot System.DBNull.Value then
-                if GetThreadLocale() = 1033 then
+                if GetThreadLocale() = CLocaleId.CEnglish_United_States then
                     	l_sbStringBuilder.Append(CDate(l_objArrayEcheance.GetValue(6,l_lngRows)).ToString("MM/dd/yyyy"))
                  	else
                     	l_sbStringBuilder.Append(CDate(l_objArrayEcheance.GetValue(6,l_lngRows)).ToString("dd/MM/yyyy"))
@@ -204,7 +204,7 @@ l_sbSqlQuery.Append(" LEFT OUTER JOIN MANDAT ON MANDAT.IDMANDAT = VIR_RECCUR.IDM
                     l_sbStringBuilder.Append("<d>")
     						   l_strDateEcheance = NextDateEcheance(l_strDateEcheance,l_strIntervalRec,l_strTypeRec)
 
-    						   If GetThreadLocale() = 1033 then
+    						   If GetThreadLocale() = CLocaleId.CEnglish_United_States then
                         l_sbStringBuilder.Append(l_strDateEcheance.ToString("MM/dd/yyyy"))
                      Else
                         l_sbStringBuilder.Append(l_strDateEcheance.ToString("dd/MM/yyyy"))
@@ -220,7 +220,7 @@ l_sbSqlQuery.Append(" LEFT OUTER JOIN MANDAT ON MANDAT.IDMANDAT = VIR_RECCUR.IDM
                        l_sbStringBuilder.Append(l_strRank)
                        l_sbStringBuilder.Append("</r>")
                        l_sbStringBuilder.Append("<d>")
-                       If GetThreadLocale() = 1033 then
+                       If GetThreadLocale() = CLocaleId.CEnglish_United_States then
                           l_sbStringBuilder.Append(l_strDateEcheance.ToString("MM/dd/yyyy"))
                        Else
                           l_sbStringBuilder.Append(l_strDateEcheance.ToString("dd/MM/yyyy"))
@@ -304,7 +304,7 @@ End Function
               l_sbSqlQuery.Append(l_arrDate(2))
               l_sbSqlQuery.Append("-")
 
-              If GetThreadLocale() = 1033 then
+              If GetThreadLocale() = CLocaleId.CEnglish_United_States then
                  If l_arrDate(0).Length = 1 Then l_sbSqlQuery.Append("0")
                  l_sbSqlQuery.Append(l_arrDate(0))
                  l_sbSqlQuery.Append("-")
