@@ -316,7 +316,7 @@ Public Class ImplAPTASK
 		Private Sub m_ViewModTask(ByRef p_oCmd As ADODB.Command, ByVal p_strXml As StringBuilder, ByVal p_strIdAp As String, ByVal p_strIdTask As String)
 			Dim l_strSQL As New System.Text.StringBuilder("", 1024)
 			Dim l_rs As ADODB.Recordset = Nothing
-			Dim l_strDropmyoffline As Integer = -1
+			Dim l_iRunTask As Integer = -1
 			Dim l_lngIdCal As Long = 0
 			Try
 				''''''''''''''''''''''''''''''
@@ -345,7 +345,7 @@ Public Class ImplAPTASK
 					p_strXml.Append("<modegestbatch>")
 					p_strXml.Append(l_rs.Fields("MODEGESTBATCH").Value.ToString)
 					p_strXml.Append("</modegestbatch>")
-					l_strDropmyoffline = CInt(l_rs.Fields("RUNTASK").Value)
+					l_iRunTask = CInt(l_rs.Fields("RUNTASK").Value)
 				End If
 				l_rs.Close()
 				l_rs = Nothing
@@ -414,7 +414,7 @@ Public Class ImplAPTASK
 				''''''''''''''''''''''''''''''''''''''''''''''
 				' recuperer les infos sur la planification
 				''''''''''''''''''''''''''''''''''''''''''''''
-				If l_strDropmyoffline = 0 Then
+				If l_iRunTask = 0 Then
 					l_strSQL.Append("SELECT * FROM AP_TASK_CAL WHERE IDTASK =")
 					l_strSQL.Append(m_SqlNum(p_strIdTask))
 					p_oCmd.CommandText = l_strSQL.ToString

@@ -287,7 +287,7 @@ Partial Public Class ImplIMP
         Dim l_strVtsSamePayor As String
         Dim l_strVtsSamedebitedAccount As String
         Dim l_strVtsSameExecutionDate As String
-        Dim l_strVtsDameCurrency As String
+        Dim l_strVtsSameCurrency As String
         Dim l_strVtsSamePriority As String
         Dim l_strVtsSameFinality As String
         Dim l_strBfr As New System.Text.StringBuilder("", 256)
@@ -302,7 +302,7 @@ Partial Public Class ImplIMP
             l_strVtsSamePayor = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vtsamepayor", "NO")
             l_strVtsSamedebitedAccount = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vtsamedebitedaccount", "NO")
             l_strVtsSameExecutionDate = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vtsameexecutiondate", "NO")
-            l_strVtsDameCurrency = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vtsamecurrency", "NO")
+            l_strVtsSameCurrency = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vtsamecurrency", "NO")
             l_strVtsSamePriority = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vtsamepriority", "NO")
             l_strVtsSameFinality = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vtsamefinality", "NO")
             l_strVtsSameFeesImputation = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vtsamefeesimputation", "NO")
@@ -335,7 +335,7 @@ Partial Public Class ImplIMP
                 End If
                 l_strBfr.Append("VIR_TMP.OP_DATE")
             End If
-            If (String.Compare(l_strVtsDameCurrency, "YES") = 0) Then
+            If (String.Compare(l_strVtsSameCurrency, "YES") = 0) Then
                 If (l_strBfr.Length <> 0) Then
                     l_strBfr.Append(",")
                 End If
@@ -412,7 +412,7 @@ Partial Public Class ImplIMP
         Dim l_strVdSamePayor As String
         Dim l_strVdSamedebitedAccount As String
         Dim l_strVdSameExecutionDate As String
-        Dim l_strVdDameCurrency As String
+        Dim l_strVdSameCurrency As String
         Dim l_strVdSamePriority As String
         Dim l_strVdSameFinality As String
         Dim l_strVdSameRtgs As String
@@ -427,7 +427,7 @@ Partial Public Class ImplIMP
             l_strVdSamePayor = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vdsamepayor", "NO")
             l_strVdSamedebitedAccount = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vdsamedebitedaccount", "NO")
             l_strVdSameExecutionDate = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vdsameexecutiondate", "NO")
-            l_strVdDameCurrency = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vdsamecurrency", "NO")
+            l_strVdSameCurrency = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vdsamecurrency", "NO")
             l_strVdSamePriority = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vdsamepriority", "NO")
             l_strVdSameFinality = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vdsamefinality", "NO")
             l_strVdSameRtgs = MyBase.GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vdsamertgs", "NO")
@@ -459,7 +459,7 @@ Partial Public Class ImplIMP
                 End If
                 l_strBfr.Append("VIR_TMP.OP_DATE")
             End If
-            If (String.Compare(l_strVdDameCurrency, "YES") = 0) Then
+            If (String.Compare(l_strVdSameCurrency, "YES") = 0) Then
                 If (l_strBfr.Length <> 0) Then
                     l_strBfr.Append(",")
                 End If
