@@ -208,7 +208,7 @@ Partial Public Class ImplIMP
                 Exit Sub
             End If
 
-            m_strBicPaye = String.Copy(m_rs.Fields("NONRESIDENT").Value.ToString)
+            m_strBicPaye = m_rs.Fields("NONRESIDENT").Value.ToString
             ' The payee's name, address and city are kept for the USD / US check further down. A
             ' null column leaves the empty default, which counts as length 0 there.
             If m_rs.Fields("NOM").Value IsNot DBNull.Value Then m_strBanqueEmetNom = m_rs.Fields("NOM").Value.ToString
@@ -300,8 +300,8 @@ Partial Public Class ImplIMP
                 ' CODEPAYS and LIBBANK of that row drive the country checks and the issuing-bank
                 ' check below.
                 p_hashVal.Item("ACCT_FROM") = m_rs.Fields("COMPTE").Value.ToString.Trim
-                m_strPaysPayeur = String.Copy(m_rs.Fields("CODEPAYS").Value.ToString.Trim.ToString)
-                m_strLibBank = String.Copy(m_rs.Fields("LIBBANK").Value.ToString.Trim.ToString)
+                m_strPaysPayeur = m_rs.Fields("CODEPAYS").Value.ToString.Trim
+                m_strLibBank = m_rs.Fields("LIBBANK").Value.ToString.Trim
                 ' A debit account needs TYPE_TRANSACTION 2 or 3, and the credit account below
                 ' needs 1 or 3. Only type 3 accounts can therefore be used on both sides; a type 1
                 ' account can be credited but not debited.

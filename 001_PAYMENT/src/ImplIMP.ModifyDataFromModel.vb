@@ -142,7 +142,7 @@ Partial Public Class ImplIMP
             ' of them is applied.
             For l_nFieldCount = 0 To l_oRs.Fields.Count - 1
                 l_nTypeChamp = l_oRs.Fields(l_nFieldCount).Type
-                l_strFieldName = String.Copy(l_oRs.Fields(l_nFieldCount).Name.ToUpper)
+                l_strFieldName = l_oRs.Fields(l_nFieldCount).Name.ToUpper
 
                 ' LIBELLE and IDCAT come from the category join and are handled only by the
                 ' forced-category step. A template field that is null or empty never overwrites
@@ -179,8 +179,8 @@ Partial Public Class ImplIMP
 
                         ' Text fields are compared as strings; null values become empty strings
                         ' through ToString.
-                        l_strOldVal = String.Copy(p_objOldValRs.Fields(l_strFieldName).Value.ToString)
-                        l_strNewVal = String.Copy(l_oRs.Fields(l_strFieldName).Value.ToString.Trim)
+                        l_strOldVal = p_objOldValRs.Fields(l_strFieldName).Value.ToString
+                        l_strNewVal = l_oRs.Fields(l_strFieldName).Value.ToString.Trim
 
                         ' The template value is trimmed but the order's value is not, so an order
                         ' value made only of spaces counts as filled.
@@ -232,13 +232,13 @@ Partial Public Class ImplIMP
                             ' An ADO boolean converts to -1 for true and 0 for false, so
                             ' multiplying by -1 gives 1 or 0. The old value is therefore never an
                             ' empty string, and a boolean field only changes when forcing is "1".
-                            l_strOldVal = String.Copy((CType(p_objOldValRs.Fields(l_strFieldName).Value, Integer) * -1).ToString)
-                            l_strNewVal = String.Copy((CType(l_oRs.Fields(l_strFieldName).Value, Integer) * -1).ToString)
+                            l_strOldVal = (CType(p_objOldValRs.Fields(l_strFieldName).Value, Integer) * -1).ToString
+                            l_strNewVal = (CType(l_oRs.Fields(l_strFieldName).Value, Integer) * -1).ToString
                             If String.IsNullOrEmpty(l_strNewVal) = False Then
                                 If (String.IsNullOrEmpty(l_strOldVal) OrElse (String.Compare(p_strForceModelValues, "1") = 0)) Then
                                     ' Only a template value of 1 passes the 0 threshold. Listed
                                     ' fields can also pass 0, so forcing can clear them.
-                                    If (CType(l_strNewVal.ToString, Integer) > l_nShort) Then
+                                    If (CType(l_strNewVal, Integer) > l_nShort) Then
                                         If Gen_Rpt = True Then p_hwdFieldModFile.WriteLine("<item><label i=""{2}""/><old><![CDATA[{0}]]></old><new><![CDATA[{1}]]></new></item>", l_strOldVal, l_strNewVal, p_hashDesc.Item(l_strFieldName))
                                         l_objValStr.Append(l_strFieldName)
                                         l_objValStr.Append(" = ")
@@ -250,14 +250,14 @@ Partial Public Class ImplIMP
                             l_strOldVal = Nothing
                             l_strNewVal = Nothing
                         Else
-                            l_strOldVal = String.Copy(p_objOldValRs.Fields(l_strFieldName).Value.ToString)
-                            l_strNewVal = String.Copy(l_oRs.Fields(l_strFieldName).Value.ToString)
+                            l_strOldVal = p_objOldValRs.Fields(l_strFieldName).Value.ToString
+                            l_strNewVal = l_oRs.Fields(l_strFieldName).Value.ToString
                             If (String.IsNullOrEmpty(l_strNewVal) = False) Then
                                 If (String.IsNullOrEmpty(l_strOldVal) OrElse String.Compare(p_strForceModelValues, "1") = 0) Then
                                     ' The template value is parsed as a Double in the current
                                     ' culture before the threshold test. The original string is
                                     ' what goes to AmountToSql.
-                                    If (CType(l_strNewVal.ToString, Double) > l_nShort) Then
+                                    If (CType(l_strNewVal, Double) > l_nShort) Then
                                         If Gen_Rpt = True Then p_hwdFieldModFile.WriteLine("<item><label i=""{2}""/><old><![CDATA[{0}]]></old><new><![CDATA[{1}]]></new></item>", l_strOldVal, l_strNewVal, p_hashDesc.Item(l_strFieldName))
                                         l_objValStr.Append(l_strFieldName)
                                         l_objValStr.Append(" = ")
