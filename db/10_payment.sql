@@ -381,7 +381,7 @@ CREATE TABLE CPTE (
   CODEAGENCE VARCHAR(100) NULL,
   COMPTE VARCHAR(100) NULL,
   COMPTE_ACTIF INT NULL,
-  -- The vdom control (ImplIMP.23.vb, .26.vb) finds the debit account by COMPTE or by its split criterion.
+  -- The vdom control (ImplIMP.CtrlII_Vdom.vb, .CtrlII_Vcom.vb) finds the debit account by COMPTE or by its split criterion.
   CRITERE_ECLATEMENT VARCHAR(100) NULL,
   DEVISE VARCHAR(10) NULL,
   FORMAT_COMPTE INT NULL,
@@ -1876,7 +1876,7 @@ CREATE TABLE WMSTATUS_S_TFI (
 -- ---------------------------------------------------------------------------------------------
 DELIMITER //
 
--- Series run request (ImplAPRUN.2.vb, after the batch/series association): every batch newly
+-- Series run request (ImplAPRUN.AssoBatchWithAp.vb, after the batch/series association): every batch newly
 -- linked to a series (AP_EXEC, STATUS 0) gets one history row per task of the series, pending
 -- (STATUS 0), which RunApSeries then picks up.
 DROP PROCEDURE IF EXISTS RunRequest//
@@ -1890,7 +1890,7 @@ BEGIN
     AND NOT EXISTS (SELECT 1 FROM AP_EXEC_HST H WHERE H.IDAP = AP_EXEC.IDAP AND H.IDBATCH = AP_EXEC.IDBATCH);
 END//
 
--- Level I check of one pending task of a batch (ImplAPRUN.3.vb): 0 lets the task go on.
+-- Level I check of one pending task of a batch (ImplAPRUN.RunApSeries.vb): 0 lets the task go on.
 -- 1: the batch is not linked to a series of this entity and data type; 2: the batch is held
 -- (ISLOCKBY set); 3: an earlier task of the same series (lower TASKPOS) is not finished
 -- (history STATUS 2) for this batch.
@@ -1912,7 +1912,7 @@ BEGIN
   END IF;
 END//
 
--- Level II check of a task (ImplAPRUN.3/.4/.5/.6.vb): 1 when the task may run now. RUNTASK 1 runs
+-- Level II check of a task (ImplAPRUN.RunApSeries/.DeleteMandat/.DeleteBenef/.DeleteVir.vb): 1 when the task may run now. RUNTASK 1 runs
 -- at once, 0 runs by its planning (AP_TASK_CAL: the start day and hour are reached), 2 (manual)
 -- waits for the user.
 DROP FUNCTION IF EXISTS RunApLevelII//
@@ -1958,7 +1958,7 @@ BEGIN
                 IF(p_iReq = 1, '', ' AND (VIR.REPARTI IS NULL OR VIR.REPARTI <> 1)'));
 END//
 
--- Rank of a direct debit on its mandate (ImplCONSTITUTE.6/.7.vb): 0 without a mandate, 1 for
+-- Rank of a direct debit on its mandate (ImplCONSTITUTE.RemiseChqPrelev/.LastCtrlBeforeSend.vb): 0 without a mandate, 1 for
 -- the first debit of the mandate (no earlier, not cancelled debit), 2 for the following ones.
 DROP FUNCTION IF EXISTS GroupPrelevByRank//
 CREATE FUNCTION GroupPrelevByRank(p_lngIdTrsVir BIGINT) RETURNS INT
@@ -1976,7 +1976,7 @@ BEGIN
                     AND (OP_DATE < v_dtOp OR (OP_DATE = v_dtOp AND IDTRSVIR < p_lngIdTrsVir))), 2, 1);
 END//
 
--- Same rank for a debit still in the import table (ImplIMP.30.vb): debits already stored in VIR
+-- Same rank for a debit still in the import table (ImplIMP.SameInfoTestUnit.vb): debits already stored in VIR
 -- for the mandate, and earlier ones of VIR_TMP, make it 2.
 DROP FUNCTION IF EXISTS GroupPrelevByRankOnVirTmp//
 CREATE FUNCTION GroupPrelevByRankOnVirTmp(p_lngIdTrsVir BIGINT) RETURNS INT
@@ -2009,7 +2009,7 @@ BEGIN
   RETURN IF(EXISTS (SELECT 1 FROM STATUS_VIR WHERE IDTRSVIR = p_lngIdTrsVir AND STATUS = 2 AND STATUS_VUNAME = p_strVuName), 1, 0);
 END//
 
--- One piece of third-party data by export field key (ImplEXP.7.vb, ImplORDERPAY.6.vb): 227/229
+-- One piece of third-party data by export field key (ImplEXP.InitField.vb, ImplORDERPAY.InsertBenefFact.vb): 227/229
 -- label, 27 bank town, 28 bank country, 29 BIC. An occasional third party (flag 1) is held on
 -- the transaction itself, any other one in BENEF (name, entity).
 DROP FUNCTION IF EXISTS getBenefData//
@@ -2026,7 +2026,7 @@ BEGIN
           FROM BENEF WHERE BENEF_NAME = p_strName AND VPNAME = p_strVpName LIMIT 1);
 END//
 
--- IBAN check digits (ImplEXP.2/.7.vb) for a country code and a BBAN: 98 - (BBAN + country +
+-- IBAN check digits (ImplEXP.MdteConstraint/.InitField.vb) for a country code and a BBAN: 98 - (BBAN + country +
 -- "00", letters as 10..35) mod 97, two digits.
 DROP FUNCTION IF EXISTS CALCULCLEIBAN//
 CREATE FUNCTION CALCULCLEIBAN(p_strCountry VARCHAR(10), p_strRib VARCHAR(100)) RETURNS VARCHAR(2)
@@ -2099,7 +2099,7 @@ BEGIN
 END//
 
 -- Reference currency of an entity (DEVISE_REF_WEB), as ORDERPAY.AvailOpManuCp compares amounts with the
--- validation and authorization thresholds for type 3 (ImplORDERPAY.8.vb).
+-- validation and authorization thresholds for type 3 (ImplORDERPAY.AvailOpManuCp.vb).
 DROP FUNCTION IF EXISTS GETDEVREF//
 CREATE FUNCTION GETDEVREF(p_strVpName VARCHAR(35)) RETURNS VARCHAR(10) READS SQL DATA
   RETURN (SELECT MAX(DEVISE) FROM DEVISE_REF_WEB WHERE VPNAME = p_strVpName)//

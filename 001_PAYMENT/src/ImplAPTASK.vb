@@ -246,7 +246,7 @@ Public Class ImplAPTASK
 				p_strXml.Append("<p3_month_1>")
 				p_strXml.Append(l_date.ToString("MM"))
 				p_strXml.Append("</p3_month_1>")
-				If GetThreadLocale = 1033 Then
+				If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 					p_strXml.Append("<startdate>")
 					p_strXml.Append(l_date.ToString("MM/dd/yyyy"))
 					p_strXml.Append("</startdate>")
@@ -316,7 +316,7 @@ Public Class ImplAPTASK
 		Private Sub m_ViewModTask(ByRef p_oCmd As ADODB.Command, ByVal p_strXml As StringBuilder, ByVal p_strIdAp As String, ByVal p_strIdTask As String)
 			Dim l_strSQL As New System.Text.StringBuilder("", 1024)
 			Dim l_rs As ADODB.Recordset = Nothing
-			Dim l_strDropmyoffline As Integer = -1
+			Dim l_iRunTask As Integer = -1
 			Dim l_lngIdCal As Long = 0
 			Try
 				''''''''''''''''''''''''''''''
@@ -345,7 +345,7 @@ Public Class ImplAPTASK
 					p_strXml.Append("<modegestbatch>")
 					p_strXml.Append(l_rs.Fields("MODEGESTBATCH").Value.ToString)
 					p_strXml.Append("</modegestbatch>")
-					l_strDropmyoffline = CInt(l_rs.Fields("RUNTASK").Value)
+					l_iRunTask = CInt(l_rs.Fields("RUNTASK").Value)
 				End If
 				l_rs.Close()
 				l_rs = Nothing
@@ -380,7 +380,7 @@ Public Class ImplAPTASK
 						p_strXml.Append("<")
 						p_strXml.Append(l_rs.Fields("DATANAME").Value.ToString().ToLower())
 						p_strXml.Append(">")
-						If GetThreadLocale = 1033 Then
+						If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 							p_strXml.Append(CDate(l_rs.Fields("TDATETIME").Value).ToString("MM/dd/yyyy"))
 						Else
 							p_strXml.Append(CDate(l_rs.Fields("TDATETIME").Value).ToString("dd/MM/yyyy"))
@@ -414,7 +414,7 @@ Public Class ImplAPTASK
 				''''''''''''''''''''''''''''''''''''''''''''''
 				' recuperer les infos sur la planification
 				''''''''''''''''''''''''''''''''''''''''''''''
-				If l_strDropmyoffline = 0 Then
+				If l_iRunTask = 0 Then
 					l_strSQL.Append("SELECT * FROM AP_TASK_CAL WHERE IDTASK =")
 					l_strSQL.Append(m_SqlNum(p_strIdTask))
 					p_oCmd.CommandText = l_strSQL.ToString
@@ -427,7 +427,7 @@ Public Class ImplAPTASK
 							p_strXml.Append(CDate(l_rs.Fields("STARTDAYHOUR").Value).ToString("HH:mm"))
 							p_strXml.Append("</starthour>")
 							p_strXml.Append("<startdate>")
-							If GetThreadLocale = 1033 Then
+							If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 								p_strXml.Append(CDate(l_rs.Fields("STARTDAYHOUR").Value).ToString("MM/dd/yyyy"))
 							Else
 								p_strXml.Append(CDate(l_rs.Fields("STARTDAYHOUR").Value).ToString("dd/MM/yyyy"))
@@ -472,7 +472,7 @@ Public Class ImplAPTASK
 								p_strXml.Append("<")
 								p_strXml.Append(l_rs.Fields("DATANAME").Value.ToString().ToLower())
 								p_strXml.Append(">")
-								If GetThreadLocale = 1033 Then
+								If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 									p_strXml.Append(CDate(l_rs.Fields("TDATETIME").Value).ToString("MM/dd/yyyy"))
 								Else
 									p_strXml.Append(CDate(l_rs.Fields("TDATETIME").Value).ToString("dd/MM/yyyy"))
@@ -814,7 +814,7 @@ Public Class ImplAPTASK
 					l_strSQL.Append("{ts '")
 					l_strSQL.Append(m_SqlNum(l_arrDATE(2)))
 					l_strSQL.Append("-")
-					If GetThreadLocale = 1033 Then
+					If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 						If l_arrDATE(0).Length = 1 Then
 							l_strSQL.Append("0")
 						End If
@@ -882,7 +882,7 @@ Public Class ImplAPTASK
 					l_strSQL.Append("{ts '")
 					l_strSQL.Append(m_SqlNum(l_arrDATE(2)))
 					l_strSQL.Append("-")
-					If GetThreadLocale = 1033 Then
+					If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 						If l_arrDATE(0).Length = 1 Then
 							l_strSQL.Append("0")
 						End If
@@ -1140,7 +1140,7 @@ Public Class ImplAPTASK
 					l_strSQL.Append("{ts '")
 					l_strSQL.Append(m_SqlNum(l_arrDATE(2)))
 					l_strSQL.Append("-")
-					If GetThreadLocale = 1033 Then
+					If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 						If l_arrDATE(0).Length = 1 Then
 							l_strSQL.Append("0")
 						End If
@@ -1208,7 +1208,7 @@ Public Class ImplAPTASK
 					l_strSQL.Append("{ts '")
 					l_strSQL.Append(m_SqlNum(l_arrDATE(2)))
 					l_strSQL.Append("-")
-					If GetThreadLocale = 1033 Then
+					If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 						If l_arrDATE(0).Length = 1 Then
 							l_strSQL.Append("0")
 						End If
@@ -1657,7 +1657,7 @@ Public Class ImplAPTASK
 					l_strSQL.Append("{ts '")
 					l_strSQL.Append(m_SqlNum(l_arrStartDay(2)))
 					l_strSQL.Append("-")
-					If GetThreadLocale = 1033 Then
+					If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 						If l_arrStartDay(0).Length = 1 Then
 							l_strSQL.Append("0")
 						End If
@@ -1950,7 +1950,7 @@ Public Class ImplAPTASK
 								l_strSQL.Append("{ts '")
 								l_strSQL.Append(m_SqlNum(l_arrStartDay(2)))
 								l_strSQL.Append("-")
-								If GetThreadLocale = 1033 Then
+								If GetThreadLocale = CLocaleId.CEnglish_United_States Then
 									If l_arrStartDay(0).Length = 1 Then
 										l_strSQL.Append("0")
 									End If

@@ -4,30 +4,30 @@
 
 namespace COMMONPAY
 {
-    /// <summary>Database server type of Dsn_FiType (ImplEXP.2.vb).</summary>
+    /// <summary>Database server type of Dsn_FiType (ImplEXP.MdteConstraint.vb).</summary>
     public enum DsnFiType : short { SqlServer = 1, Oracle = 2, DB2 = 3 }
 }
 
 namespace Sage.Eb.Sync.Data
 {
-    /// <summary>Database server type of Dsn_FiType (ImplAPRUN.9.vb).</summary>
+    /// <summary>Database server type of Dsn_FiType (ImplAPRUN.MigrData.vb).</summary>
     public enum DATABASE_TYPE : short { ORACLE = 2 }
 
-    /// <summary>Database server type of Dsn_FiType (ImplAPRUN.11.vb).</summary>
+    /// <summary>Database server type of Dsn_FiType (ImplAPRUN.UpgradeData.vb).</summary>
     public enum ServerType : short { SERVER_ORACLE = 2 }
 }
 
 namespace CONSTANTES
 {
-    /// <summary>Database server type of Dsn_FiType (ImplORDERPAY.6.vb).</summary>
+    /// <summary>Database server type of Dsn_FiType (ImplORDERPAY.InsertBenefFact.vb).</summary>
     public enum enumFIType : short { ORA = 2 }
 
-    /// <summary>Transaction type (VIR_TYPE) of a batch; a Short in the database (ImplORDERPAY.6.vb).</summary>
+    /// <summary>Transaction type (VIR_TYPE) of a batch; a Short in the database (ImplORDERPAY.InsertBenefFact.vb).</summary>
     public enum enumVIRTYPE : short { }
 }
 
 namespace CommonTools
 {
-    /// <summary>Transaction marker handed to FreeDbContext by the import (ImplIMP.3.vb).</summary>
+    /// <summary>Transaction marker handed to FreeDbContext by the import (ImplIMP.CtrlBenef.vb).</summary>
     public enum BaseCnx { impBdd = 1 }
 }
