@@ -41,7 +41,7 @@ Public Class ImplCURRENCY
             sXML.Append(p_strNbRef.ToString())
             sXML.Append("]]></nb_ref>")
 
-            'BA-732 suite 2 ajout de la balise p_strNbRefRmv
+            'Ajout de la balise p_strNbRefRmv
             sXML.Append("<nb_ref_rmv><![CDATA[")
             sXML.Append(p_strNbRefRmv.ToString())
             sXML.Append("]]></nb_ref_rmv>")
@@ -310,7 +310,7 @@ Public Class ImplCURRENCY
         End Try
     End Sub
 
-    'BA-732 suite 2 ajout du param p_strNbRefRmv
+    'Ajout du param p_strNbRefRmv
     Public Sub ImplDelDev(ByVal p_strNbRef As String, ByVal p_strNbRefRmv As String, ByVal p_strNbRefAll As String, ByVal p_strNbRefRq As String)
 
         Dim l_oDBConn As ADODB.Connection = New ADODB.ConnectionClass
