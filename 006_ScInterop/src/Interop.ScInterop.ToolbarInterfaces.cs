@@ -368,7 +368,7 @@ namespace ScInterop
 
     /// <summary>
     /// A zoom Control interface is declared here; the zoom Handler interface is declared in
-    /// Interop.ScInterop.4.cs.
+    /// Interop.ScInterop.CoclassInterfaces.cs.
     /// </summary>
     [ComImport]
     [TypeLibTypeAttribute(0x10d0), GuidAttribute("64947D8B-2076-4518-8A1A-F63E7E508C8A")]
