@@ -104,13 +104,13 @@ namespace MANDATE
 								// happens.
 								if (!(rsRdo.EOF))
 								{
-									l_iRefusalSignChoice = Conversions.ToInteger(rsRdo.Fields[(object)"MDTEREFUSSIGNCHOICE"].Value);
-									l_iExpirationSignChoice = Conversions.ToInteger(rsRdo.Fields[(object)"MDTEEXPSIGNCHOICE"].Value);
-									l_iErrorSignChoice = Conversions.ToInteger(rsRdo.Fields[(object)"MDTEERRSIGNCHOICE"].Value);
-									l_strSIGNELECTWHERE = rsRdo.Fields[(object)"SIGNELECTWHERE"].Value.ToString();
+									l_iRefusalSignChoice = Conversions.ToInteger(rsRdo.Fields["MDTEREFUSSIGNCHOICE"].Value);
+									l_iExpirationSignChoice = Conversions.ToInteger(rsRdo.Fields["MDTEEXPSIGNCHOICE"].Value);
+									l_iErrorSignChoice = Conversions.ToInteger(rsRdo.Fields["MDTEERRSIGNCHOICE"].Value);
+									l_strSIGNELECTWHERE = rsRdo.Fields["SIGNELECTWHERE"].Value.ToString();
 									// Activation only tests that ACTIVESIGN is not NULL; any
 									// stored value, including 0, counts as active.
-									l_iActive = rsRdo.Fields[(object)"ACTIVESIGN"].Value == DBNull.Value ? 0 : 1;
+									l_iActive = rsRdo.Fields["ACTIVESIGN"].Value == DBNull.Value ? 0 : 1;
 
 
 									// Today's date without a time part, in the SQL of the
@@ -128,29 +128,29 @@ namespace MANDATE
 											l_strTODAY = " CAST(FLOOR(CAST( getdate() AS float)) AS datetime) ";
 											break;
 									}
-									if (rsRdo.Fields[(object)"IDICS"].Value == DBNull.Value)
+									if (rsRdo.Fields["IDICS"].Value == DBNull.Value)
 									{
 										// Certificates live under the install path in MdteCertif,
 										// in a subfolder named after IDICS when the row is tied to
 										// one.
-										o_OpenTrust.P12_AUTHENT_PATH = (this.Install_Path.EndsWith(@"\") ? this.Install_Path : this.Install_Path + @"\") + "MdteCertif\\" + rsRdo.Fields[(object)"CERTAUTHFILE"].Value.ToString();
-										o_OpenTrust.P12_SIGN_PATH = (this.Install_Path.EndsWith(@"\") ? this.Install_Path : this.Install_Path + @"\") + "MdteCertif\\" + rsRdo.Fields[(object)"CERTSIGNFILE"].Value.ToString();
+										o_OpenTrust.P12_AUTHENT_PATH = (this.Install_Path.EndsWith(@"\") ? this.Install_Path : this.Install_Path + @"\") + "MdteCertif\\" + rsRdo.Fields["CERTAUTHFILE"].Value.ToString();
+										o_OpenTrust.P12_SIGN_PATH = (this.Install_Path.EndsWith(@"\") ? this.Install_Path : this.Install_Path + @"\") + "MdteCertif\\" + rsRdo.Fields["CERTSIGNFILE"].Value.ToString();
 									}
 									else
 									{
-										o_OpenTrust.P12_AUTHENT_PATH = (this.Install_Path.EndsWith(@"\") ? this.Install_Path : this.Install_Path + @"\") + "MdteCertif\\" + rsRdo.Fields[(object)"IDICS"].Value.ToString() + "\\" + rsRdo.Fields[(object)"CERTAUTHFILE"].Value.ToString();
-										o_OpenTrust.P12_SIGN_PATH = (this.Install_Path.EndsWith(@"\") ? this.Install_Path : this.Install_Path + @"\") + "MdteCertif\\" + rsRdo.Fields[(object)"IDICS"].Value.ToString() + "\\" + rsRdo.Fields[(object)"CERTSIGNFILE"].Value.ToString();
+										o_OpenTrust.P12_AUTHENT_PATH = (this.Install_Path.EndsWith(@"\") ? this.Install_Path : this.Install_Path + @"\") + "MdteCertif\\" + rsRdo.Fields["IDICS"].Value.ToString() + "\\" + rsRdo.Fields["CERTAUTHFILE"].Value.ToString();
+										o_OpenTrust.P12_SIGN_PATH = (this.Install_Path.EndsWith(@"\") ? this.Install_Path : this.Install_Path + @"\") + "MdteCertif\\" + rsRdo.Fields["IDICS"].Value.ToString() + "\\" + rsRdo.Fields["CERTSIGNFILE"].Value.ToString();
 									}
-									o_OpenTrust.P12_AUTHENT_PWD = rsRdo.Fields[(object)"CERTAUTHPWD"].Value.ToString();
-									o_OpenTrust.P12_SIGN_PWD = rsRdo.Fields[(object)"CERTSIGNPWD"].Value.ToString();
-									o_OpenTrust.APPROVAL_URL_ROOT = rsRdo.Fields[(object)"APPURLROOT"].Value.ToString();
-									o_OpenTrust.PSM_CONNECTOR_URL = rsRdo.Fields[(object)"PSMCONNURL"].Value.ToString();
-									o_OpenTrust.WORKSPACE = rsRdo.Fields[(object)"WORKSPACE"].Value.ToString();
-									o_OpenTrust.APPID = rsRdo.Fields[(object)"APPID"].Value.ToString();
-									o_OpenTrust.SERVID = rsRdo.Fields[(object)"SERVERID"].Value.ToString();
+									o_OpenTrust.P12_AUTHENT_PWD = rsRdo.Fields["CERTAUTHPWD"].Value.ToString();
+									o_OpenTrust.P12_SIGN_PWD = rsRdo.Fields["CERTSIGNPWD"].Value.ToString();
+									o_OpenTrust.APPROVAL_URL_ROOT = rsRdo.Fields["APPURLROOT"].Value.ToString();
+									o_OpenTrust.PSM_CONNECTOR_URL = rsRdo.Fields["PSMCONNURL"].Value.ToString();
+									o_OpenTrust.WORKSPACE = rsRdo.Fields["WORKSPACE"].Value.ToString();
+									o_OpenTrust.APPID = rsRdo.Fields["APPID"].Value.ToString();
+									o_OpenTrust.SERVID = rsRdo.Fields["SERVERID"].Value.ToString();
 									// An empty or NULL SPARID is passed as null, not as an empty
 									// string.
-									o_OpenTrust.SPAREID = rsRdo.Fields[(object)"SPARID"].Value == DBNull.Value || string.IsNullOrEmpty(rsRdo.Fields[(object)"SPARID"].Value.ToString()) ? null : rsRdo.Fields[(object)"SPARID"].Value.ToString();
+									o_OpenTrust.SPAREID = rsRdo.Fields["SPARID"].Value == DBNull.Value || string.IsNullOrEmpty(rsRdo.Fields["SPARID"].Value.ToString()) ? null : rsRdo.Fields["SPARID"].Value.ToString();
 								}
 								rsRdo.Close();
 								rsRdo = null;
