@@ -10,7 +10,6 @@ namespace MANDATE
 	{
 		public int ImplGetSignPdfBatch(ref string p_strWarning)
 		{
-			int result = default;
 			StringBuilder l_strSQL = new StringBuilder("", 512);
 			Connection cnDta = new ConnectionClass();
 			ADODB.Command cmDta = new CommandClass();
@@ -33,8 +32,6 @@ namespace MANDATE
 			string l_strSIGNELECTWHERE = "";
 			string l_strTODAY = "";
 			int l_iActive = 0;
-
-			result = 0;
 
 			try
 			{
@@ -75,8 +72,7 @@ namespace MANDATE
 
 
 
-					int UpperBound = rsArray.GetLength(1) - 1;
-					for (rsCount = 0; rsCount <= UpperBound; ++rsCount)
+					for (rsCount = 0; rsCount <= rsArray.GetLength(1) - 1; ++rsCount)
 					{
 						try
 						{
@@ -324,8 +320,7 @@ namespace MANDATE
 				cnDta = null;
 
 
-				result = i;
-				return result;
+				return i;
 			}
 			catch (Exception e)
 			{
@@ -358,7 +353,7 @@ namespace MANDATE
 			}
 
 
-			return result;
+			return 0;
 		}
 	}
 }
