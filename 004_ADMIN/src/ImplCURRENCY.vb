@@ -95,7 +95,7 @@ Public Class ImplCURRENCY
                     sXML.Append("<cours>")
                     sXML.Append(Math.Round(AmountToDbl(l_var.GetValue(1, l_i).ToString), 5))
                     sXML.Append("</cours>")
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         sXML.Append("<date>")
                         sXML.Append(CDate(l_var.GetValue(2, l_i)).ToString("MM/dd/yyyy"))
                         sXML.Append("</date>")
