@@ -217,14 +217,14 @@ Public Class ImplCURRENCY
 
             'Sauvegarde de la liste des devises possibles
             If Not String.IsNullOrEmpty(p_strLstDev) Then
-                l_tabDev = p_strLstDev.Split(CChar(";"))
+                l_tabDev = p_strLstDev.Split(";"c)
 
 
                 For l_i = 0 To l_tabDev.GetLength(0) - 1
                     strSql.Append(" SELECT DEVISE FROM COURS_DEVISE_WEB WHERE VPNAME = '")
                     strSql.Append(Entity_Name)
                     strSql.Append("' AND DEVISE = '")
-                    strSql.Append(Replace(l_tabDev(l_i).ToString, "'", "''"))
+                    strSql.Append(Replace(l_tabDev(l_i), "'", "''"))
                     strSql.Append("'")
                     l_oDBCom.CommandText = strSql.ToString()
                     l_rs = l_oDBCom.Execute()
@@ -234,7 +234,7 @@ Public Class ImplCURRENCY
                         strSql.Append("INSERT INTO COURS_DEVISE_WEB (VPNAME,DEVISE,COURS) VALUES ('")
                         strSql.Append(Entity_Name)
                         strSql.Append("','")
-                        strSql.Append(Replace(l_tabDev(l_i).ToString, "'", "''"))
+                        strSql.Append(Replace(l_tabDev(l_i), "'", "''"))
                         strSql.Append("',1)")
                         l_oDBCom.CommandText = strSql.ToString()
                         l_oDBCom.Execute()
