@@ -41,7 +41,7 @@ Public Class ImplCURRENCY
             sXML.Append(p_strNbRef.ToString())
             sXML.Append("]]></nb_ref>")
 
-            'BA-732 suite 2 ajout de la balise p_strNbRefRmv
+            'Ajout de la balise p_strNbRefRmv
             sXML.Append("<nb_ref_rmv><![CDATA[")
             sXML.Append(p_strNbRefRmv.ToString())
             sXML.Append("]]></nb_ref_rmv>")
@@ -95,7 +95,7 @@ Public Class ImplCURRENCY
                     sXML.Append("<cours>")
                     sXML.Append(Math.Round(AmountToDbl(l_var.GetValue(1, l_i).ToString), 5))
                     sXML.Append("</cours>")
-                    If GetThreadLocale() = 1033 Then
+                    If GetThreadLocale() = CLocaleId.CEnglish_United_States Then
                         sXML.Append("<date>")
                         sXML.Append(CDate(l_var.GetValue(2, l_i)).ToString("MM/dd/yyyy"))
                         sXML.Append("</date>")
@@ -217,14 +217,14 @@ Public Class ImplCURRENCY
 
             'Sauvegarde de la liste des devises possibles
             If Not String.IsNullOrEmpty(p_strLstDev) Then
-                l_tabDev = p_strLstDev.Split(CChar(";"))
+                l_tabDev = p_strLstDev.Split(";"c)
 
 
                 For l_i = 0 To l_tabDev.GetLength(0) - 1
                     strSql.Append(" SELECT DEVISE FROM COURS_DEVISE_WEB WHERE VPNAME = '")
                     strSql.Append(Entity_Name)
                     strSql.Append("' AND DEVISE = '")
-                    strSql.Append(Replace(l_tabDev(l_i).ToString, "'", "''"))
+                    strSql.Append(Replace(l_tabDev(l_i), "'", "''"))
                     strSql.Append("'")
                     l_oDBCom.CommandText = strSql.ToString()
                     l_rs = l_oDBCom.Execute()
@@ -234,7 +234,7 @@ Public Class ImplCURRENCY
                         strSql.Append("INSERT INTO COURS_DEVISE_WEB (VPNAME,DEVISE,COURS) VALUES ('")
                         strSql.Append(Entity_Name)
                         strSql.Append("','")
-                        strSql.Append(Replace(l_tabDev(l_i).ToString, "'", "''"))
+                        strSql.Append(Replace(l_tabDev(l_i), "'", "''"))
                         strSql.Append("',1)")
                         l_oDBCom.CommandText = strSql.ToString()
                         l_oDBCom.Execute()
@@ -310,7 +310,7 @@ Public Class ImplCURRENCY
         End Try
     End Sub
 
-    'BA-732 suite 2 ajout du param p_strNbRefRmv
+    'Ajout du param p_strNbRefRmv
     Public Sub ImplDelDev(ByVal p_strNbRef As String, ByVal p_strNbRefRmv As String, ByVal p_strNbRefAll As String, ByVal p_strNbRefRq As String)
 
         Dim l_oDBConn As ADODB.Connection = New ADODB.ConnectionClass
