@@ -72,22 +72,22 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
                 return null;
             }
 
-            TransferModelLinkFilter trp = new TransferModelLinkFilter();
-            trp.AddExpression(trp.TransactionTypeFilter == (int)transfer.TransactionType);
-            trp.AddExpression(trp.TransactionCodeFilter == transfer.TransactionCode);
+            TransferModelLinkFilter filter = new TransferModelLinkFilter();
+            filter.AddExpression(filter.TransactionTypeFilter == (int)transfer.TransactionType);
+            filter.AddExpression(filter.TransactionCodeFilter == transfer.TransactionCode);
 
             // Each optional code gets masked when it is empty, so a link with only a transaction
             // code can match broader records.
-            trp.AddExpression(trp.CompanyCodeFilter.Equal(transfer.CompanyCode));
-            trp.CompanyCodeFilter.NullMasked = string.IsNullOrEmpty(transfer.CompanyCode);
-            trp.AddExpression(trp.BranchCodeFilter == transfer.BranchCode);
-            trp.BranchCodeFilter.NullMasked = string.IsNullOrEmpty(transfer.BranchCode);
-            trp.AddExpression(trp.AccountCodeFilter == transfer.AccountCode);
-            trp.AccountCodeFilter.NullMasked = string.IsNullOrEmpty(transfer.AccountCode);
+            filter.AddExpression(filter.CompanyCodeFilter.Equal(transfer.CompanyCode));
+            filter.CompanyCodeFilter.NullMasked = string.IsNullOrEmpty(transfer.CompanyCode);
+            filter.AddExpression(filter.BranchCodeFilter == transfer.BranchCode);
+            filter.BranchCodeFilter.NullMasked = string.IsNullOrEmpty(transfer.BranchCode);
+            filter.AddExpression(filter.AccountCodeFilter == transfer.AccountCode);
+            filter.AccountCodeFilter.NullMasked = string.IsNullOrEmpty(transfer.AccountCode);
 
             // Searches the data held in memory, so results reflect the last Load and not rows
             // saved since.
-            return SearchLoaded(trp);
+            return SearchLoaded(filter);
         }
 
         /// <summary>
@@ -152,30 +152,30 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
             // Reset first so that every failed path leaves templateCode null.
             templateCode = null;
 
-            TransferModelLinkFilter trp = new TransferModelLinkFilter();
-            trp.AddExpression(trp.TransactionTypeFilter == (int)trnType);
-            trp.AddExpression(trp.TransactionCodeFilter.Equal(trnCode));
+            TransferModelLinkFilter filter = new TransferModelLinkFilter();
+            filter.AddExpression(filter.TransactionTypeFilter == (int)trnType);
+            filter.AddExpression(filter.TransactionCodeFilter.Equal(trnCode));
 
-            trp.CompanyCodeFilter.NullMasked = string.IsNullOrEmpty(trnCode);
-            trp.AddExpression(trp.CompanyCodeFilter.Equal(companyCode));
+            filter.CompanyCodeFilter.NullMasked = string.IsNullOrEmpty(trnCode);
+            filter.AddExpression(filter.CompanyCodeFilter.Equal(companyCode));
 
-            trp.CompanyCodeFilter.NullMasked = string.IsNullOrEmpty(companyCode);
-            trp.AddExpression(trp.BranchCodeFilter == branchCode);
+            filter.CompanyCodeFilter.NullMasked = string.IsNullOrEmpty(companyCode);
+            filter.AddExpression(filter.BranchCodeFilter == branchCode);
 
-            trp.BranchCodeFilter.NullMasked = string.IsNullOrEmpty(branchCode);
-            trp.AddExpression(trp.AccountCodeFilter == accCode);
+            filter.BranchCodeFilter.NullMasked = string.IsNullOrEmpty(branchCode);
+            filter.AddExpression(filter.AccountCodeFilter == accCode);
 
-            trp.AccountCodeFilter.NullMasked = string.IsNullOrEmpty(accCode);
+            filter.AccountCodeFilter.NullMasked = string.IsNullOrEmpty(accCode);
 
-            AnAccessor dt = SearchLoaded(trp);
+            AnAccessor acc = SearchLoaded(filter);
 
-            if (dt == null || dt.Count == 0)
+            if (acc == null || acc.Count == 0)
             {
                 return false;
             }
 
             // When several rows match, only the current one is used.
-            templateCode = dt.Current != null ? dt.Current.TemplateCode : null;
+            templateCode = acc.Current != null ? acc.Current.TemplateCode : null;
 
             return !string.IsNullOrEmpty(templateCode);
         }
