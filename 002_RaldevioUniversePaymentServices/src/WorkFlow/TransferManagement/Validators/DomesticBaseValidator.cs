@@ -4,6 +4,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 	using Raldevio.Universe.Kernel.Entities;
 	using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;
 	using Raldevio.Universe.Payment.Core.Services.TransferManagement;
+	using Raldevio.Universe.Payment.Services.CommonElements;
 	using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement;
 	using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 	using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
@@ -56,13 +57,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
                 {
                     // The numeric arguments are message codes; 17 is for a number given with a
                     // non-phone mode.
-                    this.AddError("PayeeReminderNumber", 17, string.Empty);
+                    this.AddError("PayeeReminderNumber", (int)PaymentTransferErrorCode.NotAllowedReminderNumber, string.Empty);
                     result = EntityValidationStatus.Exception;
                 }
             }
             else if (this.Entity.PayeeReminderMode != 0)
             {
-                this.AddError("PayeeReminderNumber", 16, string.Empty);
+                this.AddError("PayeeReminderNumber", (int)PaymentTransferErrorCode.NotAllowedReminderMode, string.Empty);
                 result = EntityValidationStatus.Exception;
             }
             return result;
@@ -90,13 +91,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
                 // take the place of 17 and 16.
                 if (this.Entity.PayeeBankReminderMode != ReminderMode.RmdMode_Phone && !string.IsNullOrEmpty(this.Entity.PayeeBankReminderNumber))
                 {
-                    this.AddError("PayeeBankReminderNumber", 19, string.Empty);
+                    this.AddError("PayeeBankReminderNumber", (int)PaymentTransferErrorCode.NotAllowedBankReminderNumber, string.Empty);
                     result = EntityValidationStatus.Exception;
                 }
             }
             else if (this.Entity.PayeeBankReminderMode != 0)
             {
-                this.AddError("PayeeBankReminderNumber", 18, string.Empty);
+                this.AddError("PayeeBankReminderNumber", (int)PaymentTransferErrorCode.NotAllowedBankReminderMode, string.Empty);
                 result = EntityValidationStatus.Exception;
             }
             return result;

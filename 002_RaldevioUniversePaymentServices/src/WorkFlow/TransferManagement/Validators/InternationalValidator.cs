@@ -1,6 +1,7 @@
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
+using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators {
@@ -103,7 +104,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             // Text without the flag is an error; a set flag with empty text passes this check. For
             // example, flag false with text "X" is reported as Incorrect with error code 20.
             if (!Entity.BilateralInstructionFlag && !string.IsNullOrEmpty(Entity.BilateralInstructionText)) {
-                AddError("BilateralInstructionText", 20, string.Empty);
+                AddError("BilateralInstructionText", (int)PaymentTransferErrorCode.FieldMustBeEmpty, string.Empty);
                 return EntityValidationStatus.Incorrect;
             }
             return EntityValidationStatus.Correct;

@@ -189,8 +189,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             if ((!string.IsNullOrEmpty(Entity.DebitAccount) && !string.IsNullOrEmpty(Entity.CmpPayeeAccount)) && (string.CompareOrdinal(Entity.CmpPayeeAccount, Entity.DebitAccount) == 0))
             {
                 // Error 10 is set on both fields so that each of them shows the mismatch.
-                AddError("CmpPayeeAccount", 10, string.Empty);
-                AddError("DebitAccount", 10, string.Empty);
+                AddError("CmpPayeeAccount", (int)PaymentTransferErrorCode.MismatchTresuryPayorPayeeAccountCodes, string.Empty);
+                AddError("DebitAccount", (int)PaymentTransferErrorCode.MismatchTresuryPayorPayeeAccountCodes, string.Empty);
                 return EntityValidationStatus.Failed;
             }
             return EntityValidationStatus.Succeeded;
@@ -207,8 +207,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             {
                 return EntityValidationStatus.Succeeded;
             }
-            AddError("CmpPayeeCode", 11, Raldevio.Universe.Payment.Core.Services.SR.Reject_Desc_AccountNotCorrespodentToCompany);
-            AddError("CmpPayeeAccount", 11, Raldevio.Universe.Payment.Core.Services.SR.Reject_Desc_AccountNotCorrespodentToCompany);
+            AddError("CmpPayeeCode", (int)PaymentTransferErrorCode.MismatchAccountAndCompany, Raldevio.Universe.Payment.Core.Services.SR.Reject_Desc_AccountNotCorrespodentToCompany);
+            AddError("CmpPayeeAccount", (int)PaymentTransferErrorCode.MismatchAccountAndCompany, Raldevio.Universe.Payment.Core.Services.SR.Reject_Desc_AccountNotCorrespodentToCompany);
             return EntityValidationStatus.Failed;
         }
 
@@ -355,8 +355,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             // both fields.
             if (Entity.THPOccasionalFlag)
             {
-                AddError("CashFlag", 12, SR.Reject_Desc_OccIsNotCreatedForBalancingTrx);
-                AddError("THPOccasionalFlag", 12, SR.Reject_Desc_OccIsNotCreatedForBalancingTrx);
+                AddError("CashFlag", (int)PaymentTransferErrorCode.MismatchCashFlagAndTHPOccasionalFlag, SR.Reject_Desc_OccIsNotCreatedForBalancingTrx);
+                AddError("THPOccasionalFlag", (int)PaymentTransferErrorCode.MismatchCashFlagAndTHPOccasionalFlag, SR.Reject_Desc_OccIsNotCreatedForBalancingTrx);
                 status = EntityValidationStatus.Failed;
             }
             // Both checks run, so one call can report both errors.
