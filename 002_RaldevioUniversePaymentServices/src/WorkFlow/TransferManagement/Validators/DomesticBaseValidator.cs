@@ -61,7 +61,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
                     result = EntityValidationStatus.Exception;
                 }
             }
-            else if (this.Entity.PayeeReminderMode != 0)
+            else if (this.Entity.PayeeReminderMode != ReminderMode.RmdMode_None)
             {
                 this.AddError("PayeeReminderNumber", (int)PaymentTransferErrorCode.NotAllowedReminderMode, string.Empty);
                 result = EntityValidationStatus.Exception;
@@ -95,7 +95,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
                     result = EntityValidationStatus.Exception;
                 }
             }
-            else if (this.Entity.PayeeBankReminderMode != 0)
+            else if (this.Entity.PayeeBankReminderMode != ReminderMode.RmdMode_None)
             {
                 this.AddError("PayeeBankReminderNumber", (int)PaymentTransferErrorCode.NotAllowedBankReminderMode, string.Empty);
                 result = EntityValidationStatus.Exception;

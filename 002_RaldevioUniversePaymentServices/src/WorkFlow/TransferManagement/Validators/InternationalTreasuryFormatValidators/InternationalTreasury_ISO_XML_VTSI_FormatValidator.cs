@@ -52,7 +52,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			// Any bank notice data (flag, non-zero mode or number) is rejected whatever the method
 			// of payment.
 			if (Transfer.PayeeBankReminderFlag || 
-				(Transfer.PayeeBankReminderMode != 0) ||
+				(Transfer.PayeeBankReminderMode != ReminderMode.RmdMode_None) ||
 				!String.IsNullOrEmpty(Transfer.PayeeBankReminderNumber))
 			{
 				Transfer.AddWarning("Invalid Payee bank notice");
@@ -65,7 +65,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		{
 			//according to specification it must be checked only if payment method is different from make available
 			if (Transfer.PayeeReminderFlag || 
-				(Transfer.PayeeReminderMode != 0) ||
+				(Transfer.PayeeReminderMode != ReminderMode.RmdMode_None) ||
 				!String.IsNullOrEmpty(Transfer.PayeeReminderNumber))
 			{
 				// Notice data is an error only when the method is not MakeAvailable.
