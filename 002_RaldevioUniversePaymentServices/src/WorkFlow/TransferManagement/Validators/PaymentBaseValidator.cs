@@ -10,6 +10,7 @@ using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Setup.Services.CashFlowModel;
 using Raldevio.Universe.Setup.Services.CurrencyManagement;
 
@@ -127,7 +128,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
         protected virtual decimal GetAmountMaxValue()
         {
-            return 9999999999999999999.999m;
+            return LimitConst.MaxAmount;
         }
     }
 

@@ -3,6 +3,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 	using Raldevio.Universe.Payment.Core.Services.Extentions;
 	using Raldevio.Universe.Payment.Services.CommonElements;
 	using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+	using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 	using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 	
 	/// <summary>
@@ -228,7 +229,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			// 10 characters.
 			if (!this.Transfer.Reasons.Line1.IsStringTooLong(35) &&
 				!this.Transfer.Reasons.Line2.IsStringTooLong(35) &&
-				!this.Transfer.Reasons.Line3.IsStringTooLong(10) &&
+				!this.Transfer.Reasons.Line3.IsStringTooLong(LimitConst.DomReason3LengthACH) &&
 				string.IsNullOrEmpty(this.Transfer.Reasons.Line4)
 				)
 			{

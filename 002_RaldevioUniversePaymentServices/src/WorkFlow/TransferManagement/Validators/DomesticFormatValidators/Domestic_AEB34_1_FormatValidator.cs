@@ -4,6 +4,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
     using Raldevio.Universe.Payment.Services.CommonElements;
     using Raldevio.Universe.Payment.Services.CommonElements.Formats;
     using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+    using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
     using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 
     /// <summary>
@@ -19,7 +20,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             base.InitializeFields();
             this.referenceLength = 12;
             // Amounts above 10,000,000,000 fail AmountMaxValueValidation.
-            this.maxAmount = 10000000000;
+            this.maxAmount = LimitConst.MaxAmountAEB34;
             this.methodsOfPayment = this.ruleValidator.ConvertArray<MethodOfPayment_Dom_AEB34_1, DomesticMethodOfPayment>(typeof(MethodOfPayment_Dom_AEB34_1));
             this.allocationOfCharges = this.ruleValidator.ConvertArray<AllocationOfCharges_Dom_AEB34_1, DomesticAllocationOfCharges>(typeof(AllocationOfCharges_Dom_AEB34_1));
             this.purposeTypes = this.ruleValidator.ConvertArray<Purpose_Dom_AEB34_1, PurposeType>(typeof(Purpose_Dom_AEB34_1));

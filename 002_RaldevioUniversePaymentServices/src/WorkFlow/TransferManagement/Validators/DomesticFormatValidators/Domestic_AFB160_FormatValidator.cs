@@ -4,6 +4,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
     using Raldevio.Universe.Payment.Services.CommonElements;
     using Raldevio.Universe.Payment.Services.CommonElements.Formats;
     using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+    using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
     using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 
     /// <summary>
@@ -19,7 +20,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             base.InitializeFields();
             this.referenceLength = 12;
             // Reason line 1 is limited to 31 characters by Reason1Validation.
-            this.reasonLine1Length = 31;
+            this.reasonLine1Length = LimitConst.DomReason1LengthAFB160;
             // Tells DomesticCountryCodeEconomicTypeValidation to use the non-resident flags when
             // deciding whether country and economic type are required.
             this.useNonResidentFlagsForCountryCodeEconomicType = true;

@@ -4,6 +4,7 @@ using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
 using Raldevio.Universe.Payment.Services.CommonElements.Formats;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services.CurrencyManagement;
 
@@ -65,7 +66,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		{
 			decimal retVal = 0;
 			string currency = ((IEntityWithRate)Transfer).CurrencyCode;
-			if (CurrencyManager.Instance.IsEUR(((IEntityWithRate)Transfer).CurrencyCode) || string.CompareOrdinal(currency, "BEF") == 0)
+			if (CurrencyManager.Instance.IsEUR(((IEntityWithRate)Transfer).CurrencyCode) || string.CompareOrdinal(currency, LimitConst.AmountCheckCurrencyCode) == 0)
 			{
 				switch (((IDomesticBaseEntity)Transfer).MethodOfPayment)
 				{
@@ -73,13 +74,13 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 					case DomesticMethodOfPayment.CheckSendAndPayBeneficiary:
 					case DomesticMethodOfPayment.CheckRemitOrderingCustomer:
 					case DomesticMethodOfPayment.CheckRemitOrderingCustomerAndPay:
-						retVal = 100000;
+						retVal = LimitConst.MaxAmountForCheckMethodOfPayment;
 						break;
 					case DomesticMethodOfPayment.PostalAllotmentPresentPayBeneficiary:
 					case DomesticMethodOfPayment.PostalAllotmentPayRecipient:
 					case DomesticMethodOfPayment.PostalAllotmentPayDomicile:
 					case DomesticMethodOfPayment.PostalAllotmentPresentPayBeneficiaryAndPayer:
-						retVal = 750000;
+						retVal = LimitConst.MaxAmountForPostalAllotmentMethodOfPayment;
 						break;
 					default:
 						// Returning here skips the EUR division, so the result stays 0 and the

@@ -1,6 +1,7 @@
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Payment.Services.CommonElements.Formats;
+using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators.DomesticFormatValidators
@@ -28,7 +29,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
             // Reason line 1 is limited to 32 characters in this format, which is wider than the 27
             // used for DTAUS.
-            reasonLine1Length = 32;
+            reasonLine1Length = LimitConst.DomReason1LengthCLIEOP3;
             // Each allowed list is built from the matching CLIEOP3 enum, so adding a member to
             // that enum widens what this format accepts.
             methodsOfPayment = ruleValidator.ConvertArray<MethodOfPayment_Dom_CLIEOP3, 

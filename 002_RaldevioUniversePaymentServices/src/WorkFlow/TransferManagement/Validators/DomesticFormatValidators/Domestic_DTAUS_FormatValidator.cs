@@ -1,6 +1,7 @@
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Payment.Services.CommonElements.Formats;
+using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validators.DomesticFormatValidators
@@ -23,7 +24,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             base.InitializeFields();
 
             // Reason line 1 may hold at most 27 characters here, against 32 for CLIEOP3.
-            reasonLine1Length = 27;
+            reasonLine1Length = LimitConst.DomReason1LengthDTAUS;
             // The allowed values come from the DTAUS enums, so the lists change whenever those
             // enums change.
             methodsOfPayment = ruleValidator.ConvertArray<MethodOfPayment_Dom_DTAUS, 
