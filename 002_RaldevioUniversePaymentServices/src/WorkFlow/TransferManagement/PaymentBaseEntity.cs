@@ -1140,7 +1140,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
             CurrencyConverter.Instance.GetConvertedAmount(Amount, CurrencyCode, DebitAccountCurrencyCode, TransactionDate, 0, 0, ref rate);
             // Math.Pow works in double, so the rescaled rate keeps double precision until the cast
             // back to decimal.
-            rate *= (double)Math.Pow(10, refCurrency.QuotationUnit - countedCurrency.QuotationUnit);
+            rate *= Math.Pow(10, refCurrency.QuotationUnit - countedCurrency.QuotationUnit);
             return (decimal)rate;
         }
         /// <summary>

@@ -446,7 +446,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         private bool TrySetTransferDefaultsByTemplate(IPaymentBaseEntity transfer, string trnCode, string debitAccount)
         {
             transfer.DebitAccount = debitAccount;
-            var templateCode = (string)null;
+            string templateCode = null;
 
             var transactionCatergory = transfer.TransactionCategory;
             bool isTemplateCodeFound = TransferModelLinkManager.Instance.TryGetTemplateCode(

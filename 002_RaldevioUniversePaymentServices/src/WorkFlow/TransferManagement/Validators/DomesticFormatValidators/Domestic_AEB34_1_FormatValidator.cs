@@ -61,7 +61,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
         /// </summary>
         protected bool PurposeForLargAmountValidation()
         {
-            return this.PurposeForLargAmountValidation((this.Transfer as IDomesticBaseEntity).Purpose);
+            return this.PurposeForLargAmountValidation(this.Transfer.Purpose);
         }
 
         #endregion

@@ -68,7 +68,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			string currency = ((IEntityWithRate)Transfer).CurrencyCode;
 			if (CurrencyManager.Instance.IsEUR(((IEntityWithRate)Transfer).CurrencyCode) || string.CompareOrdinal(currency, LimitConst.AmountCheckCurrencyCode) == 0)
 			{
-				switch (((IDomesticBaseEntity)Transfer).MethodOfPayment)
+				switch (Transfer.MethodOfPayment)
 				{
 					case DomesticMethodOfPayment.CheckSendBneficiary:
 					case DomesticMethodOfPayment.CheckSendAndPayBeneficiary:
@@ -100,7 +100,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		{
 			// Plain Check and Standard are excluded here even though the cheque variants get a
 			// limit in GetMaxAmount.
-			if (!IsIn(((IDomesticBaseEntity)Transfer).MethodOfPayment, DomesticMethodOfPayment.Check, DomesticMethodOfPayment.Standard))
+			if (!IsIn(Transfer.MethodOfPayment, DomesticMethodOfPayment.Check, DomesticMethodOfPayment.Standard))
 			{
 				decimal maxAmount = GetMaxAmount();
 				// A zero limit means none applies, so any amount passes.
@@ -117,11 +117,11 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		{
 			// The warning needs all of these together: a valid payment mode, lines 1 to 3 each
 			// over 35 characters, and a non-empty line 4.
-			if (TransferService.EnumRequiredValueValidation(((IDomesticBaseEntity)Transfer).MethodOfPayment, (IEntityValidation)Transfer, "Payment mode")
-				&& ((IPaymentBaseEntity)Transfer).Reasons.Line1.IsStringTooLong(35)
-				&& ((IPaymentBaseEntity)Transfer).Reasons.Line2.IsStringTooLong(35)
-				&& ((IPaymentBaseEntity)Transfer).Reasons.Line3.IsStringTooLong(35)
-				&& !string.IsNullOrEmpty(((IPaymentBaseEntity)Transfer).Reasons.Line4))
+			if (TransferService.EnumRequiredValueValidation(Transfer.MethodOfPayment, (IEntityValidation)Transfer, "Payment mode")
+				&& Transfer.Reasons.Line1.IsStringTooLong(35)
+				&& Transfer.Reasons.Line2.IsStringTooLong(35)
+				&& Transfer.Reasons.Line3.IsStringTooLong(35)
+				&& !string.IsNullOrEmpty(Transfer.Reasons.Line4))
 			{
 				((IEntityValidation)Transfer).AddWarning("The length of the Reason is too high");
 				return false;

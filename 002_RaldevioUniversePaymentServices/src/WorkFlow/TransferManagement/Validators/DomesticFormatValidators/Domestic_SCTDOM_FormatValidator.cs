@@ -63,7 +63,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
 		protected bool InvoicesSEPAValidation()
 		{
-			var Invoices = ((IDomesticBaseEntity)Transfer).Invoices;
+			var Invoices = Transfer.Invoices;
 			// Returns false whenever lines 6 and 7 are both filled. The warning is added only when
 			// line 6 is also longer than 5 characters, so shorter line 6 values fail without a
 			// message.
