@@ -4,6 +4,7 @@ using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
 using Raldevio.Universe.Payment.Services.CommonElements.Formats;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services.CurrencyManagement;
 
@@ -65,21 +66,21 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		{
 			decimal retVal = 0;
 			string currency = ((IEntityWithRate)Transfer).CurrencyCode;
-			if (CurrencyManager.Instance.IsEUR(((IEntityWithRate)Transfer).CurrencyCode) || string.CompareOrdinal(currency, "BEF") == 0)
+			if (CurrencyManager.Instance.IsEUR(((IEntityWithRate)Transfer).CurrencyCode) || string.CompareOrdinal(currency, LimitConst.AmountCheckCurrencyCode) == 0)
 			{
-				switch (((IDomesticBaseEntity)Transfer).MethodOfPayment)
+				switch (Transfer.MethodOfPayment)
 				{
 					case DomesticMethodOfPayment.CheckSendBneficiary:
 					case DomesticMethodOfPayment.CheckSendAndPayBeneficiary:
 					case DomesticMethodOfPayment.CheckRemitOrderingCustomer:
 					case DomesticMethodOfPayment.CheckRemitOrderingCustomerAndPay:
-						retVal = 100000;
+						retVal = LimitConst.MaxAmountForCheckMethodOfPayment;
 						break;
 					case DomesticMethodOfPayment.PostalAllotmentPresentPayBeneficiary:
 					case DomesticMethodOfPayment.PostalAllotmentPayRecipient:
 					case DomesticMethodOfPayment.PostalAllotmentPayDomicile:
 					case DomesticMethodOfPayment.PostalAllotmentPresentPayBeneficiaryAndPayer:
-						retVal = 750000;
+						retVal = LimitConst.MaxAmountForPostalAllotmentMethodOfPayment;
 						break;
 					default:
 						// Returning here skips the EUR division, so the result stays 0 and the
@@ -99,7 +100,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		{
 			// Plain Check and Standard are excluded here even though the cheque variants get a
 			// limit in GetMaxAmount.
-			if (!IsIn(((IDomesticBaseEntity)Transfer).MethodOfPayment, DomesticMethodOfPayment.Check, DomesticMethodOfPayment.Standard))
+			if (!IsIn(Transfer.MethodOfPayment, DomesticMethodOfPayment.Check, DomesticMethodOfPayment.Standard))
 			{
 				decimal maxAmount = GetMaxAmount();
 				// A zero limit means none applies, so any amount passes.
@@ -116,11 +117,11 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		{
 			// The warning needs all of these together: a valid payment mode, lines 1 to 3 each
 			// over 35 characters, and a non-empty line 4.
-			if (TransferService.EnumRequiredValueValidation(((IDomesticBaseEntity)Transfer).MethodOfPayment, (IEntityValidation)Transfer, "Payment mode")
-				&& ((IPaymentBaseEntity)Transfer).Reasons.Line1.IsStringTooLong(35)
-				&& ((IPaymentBaseEntity)Transfer).Reasons.Line2.IsStringTooLong(35)
-				&& ((IPaymentBaseEntity)Transfer).Reasons.Line3.IsStringTooLong(35)
-				&& !string.IsNullOrEmpty(((IPaymentBaseEntity)Transfer).Reasons.Line4))
+			if (TransferService.EnumRequiredValueValidation(Transfer.MethodOfPayment, (IEntityValidation)Transfer, "Payment mode")
+				&& Transfer.Reasons.Line1.IsStringTooLong(35)
+				&& Transfer.Reasons.Line2.IsStringTooLong(35)
+				&& Transfer.Reasons.Line3.IsStringTooLong(35)
+				&& !string.IsNullOrEmpty(Transfer.Reasons.Line4))
 			{
 				((IEntityValidation)Transfer).AddWarning("The length of the Reason is too high");
 				return false;
