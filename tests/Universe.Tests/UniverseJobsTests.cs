@@ -117,7 +117,7 @@ namespace Universe.Tests
         static int Count(string sql, object key) =>
             Convert.ToInt32(Database.Instance.ExecuteScalar(sql, new[] { new System.Collections.Generic.KeyValuePair<string, object>("@k", key) }));
 
-        // Job 1: create, load, save and delete a transfer of each kind, through a manager of that kind.
+        // Create, load, save and delete a transfer of each kind, through a manager of that kind.
         [Theory]
         [InlineData("domestic"), InlineData("international"), InlineData("commercial"), InlineData("domestic-treasury"), InlineData("international-treasury"), InlineData("order")]
         public void TransferOfEachKind_IsCreatedLoadedSavedAndDeleted(string kind)
@@ -158,7 +158,7 @@ namespace Universe.Tests
             Assert.Equal(0, Count("SELECT COUNT(*) FROM PAYMENT WHERE PAYMENT_ID = @k", id));
         }
 
-        // Job 1 (commercial): the invoices of a commercial transfer, receipts counted against payments.
+        // The invoices of a commercial transfer, receipts counted against payments.
         [Fact]
         public void CommercialTransfer_TotalsItsInvoices()
         {
@@ -181,7 +181,7 @@ namespace Universe.Tests
             Assert.Equal(new[] { 70m, 70m }, new[] { loaded.GetInvoicesTotal(), loaded.GetInvoicesTotal() });
         }
 
-        // Job 2: a transfer found by its reference, from the database; an unknown reference finds nothing.
+        // A transfer found by its reference, from the database; an unknown reference finds nothing.
         [Fact]
         public void GetEntityByReference_FindsTheSavedTransfer()
         {
@@ -195,7 +195,7 @@ namespace Universe.Tests
             Assert.Null(found);
         }
 
-        // Job 3: treasury transfers posted from a cash transaction (value date from its ledger entry) and from
+        // Treasury transfers posted from a cash transaction (value date from its ledger entry) and from
         // a netting transaction; a cash transaction of a non-treasury code posts nothing.
         [Fact]
         public void TransferCreationService_PostsCashAndNettingTransactions()
@@ -248,7 +248,7 @@ namespace Universe.Tests
             Assert.False(string.IsNullOrEmpty(posted[0].Sealing_Key));
         }
 
-        // Job 6: an occasional beneficiary read from an import record and stored; a record without its mandatory
+        // An occasional beneficiary read from an import record and stored; a record without its mandatory
         // description, or with an identifier type and no identifier, is rejected on those fields; an update
         // record changes the stored beneficiary of the transaction.
         [Fact]
@@ -281,7 +281,7 @@ namespace Universe.Tests
             Assert.Equal(new object[] { "Renamed payee", "ID123", "FR" }, new object[] { updater.OccasionalBeneficiary.Description, updater.OccasionalBeneficiary.AdditionalIdentifier, updater.OccasionalBeneficiary.Address.CountryCode });
         }
 
-        // Job 4: a transfer's validator runs the general, status and format rules; the AFB160 format
+        // A transfer's validator runs the general, status and format rules; the AFB160 format
         // allows a reference of 12 characters; a SEPA domestic transfer validates with a payee account of the
         // debit account's country, not with a foreign one, and is saved with its SEPA details.
         [Fact]
@@ -342,7 +342,7 @@ namespace Universe.Tests
                 new[] { bics(sepa.TransactionNumber), bics(valid.TransactionNumber), Load(new DomesticTransferManager(), sepa.PaymentID).SEPAaddInfo.CreditAccountBICcode });
         }
 
-        // Job 5: an imported transfer checked against the reference data; an unknown code is named.
+        // An imported transfer checked against the reference data; an unknown code is named.
         [Fact]
         public void Specification_ChecksTheCodesOfAnImportedTransfer()
         {
@@ -355,7 +355,7 @@ namespace Universe.Tests
             Assert.Contains("XQX", warnings.ToString());
         }
 
-        // Job 6: import options of a transaction code (code and type, then the code alone, else a default
+        // Import options of a transaction code (code and type, then the code alone, else a default
         // option); an archived occasional third party by its transaction.
         [Fact]
         public void ImportOptions_AndArchivedThirdParty_AreFound()
@@ -388,7 +388,7 @@ namespace Universe.Tests
             Assert.Null(archive.SearchByTrnNumber("NONE" + Run, TransactionCategories.Domestic, 1));
         }
 
-        // Job 7: the template of a transaction code, from the most to the least specific link; a treasury
+        // The template of a transaction code, from the most to the least specific link; a treasury
         // template applied to a new transfer.
         [Fact]
         public void TemplateLink_IsFoundAndTheTemplateFillsATransfer()
@@ -429,7 +429,7 @@ namespace Universe.Tests
             Assert.Equal(new[] { "Y16", "A16", "A16B", "Rent " + Run }, new[] { transfer.TransactionCode, transfer.DebitAccount, transfer.CmpPayeeAccount, transfer.Reasons.Line1 });
         }
 
-        // Job 8: the payment matrix runs for transaction 515 only: a due matrix line becomes a domestic transfer
+        // The payment matrix runs for transaction 515 only: a due matrix line becomes a domestic transfer
         // valued at its expiry and the next expiry moves on a period, so a second run makes nothing.
         [Fact]
         public void PaymentMatrix_RunsForTransaction515Only()
@@ -465,7 +465,7 @@ namespace Universe.Tests
             Assert.Equal(DateTime.Today.AddMonths(1), matrices.GetInstance("MAT" + Run).NextExpiry);
         }
 
-        // Job 9: the profile of a company and of a third party; a payee without a profile of its own
+        // The profile of a company and of a third party; a payee without a profile of its own
         // falls back, its conditions dropped one by one, to the company's.
         [Fact]
         public void PaymentProfile_IsResolvedForACompanyAndAThirdParty()
@@ -489,7 +489,7 @@ namespace Universe.Tests
             Assert.Equal(11, profiles.GetThpProfileInfo(thp("T99")).FormatType);
         }
 
-        // Job 10: the setup lists as their managers read them, against their tables; a company suffix found by
+        // The setup lists as their managers read them, against their tables; a company suffix found by
         // its codes, a duplicate only for another record than itself, and refused by the suffix's validator.
         [Fact]
         public void SetupLists_MatchTheirTables_AndASuffixIsFoundByItsCodes()
