@@ -7,6 +7,7 @@ using Raldevio.Universe.Payment.Core.Services.Extentions;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
+using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Specifications.Import;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services.AccountsID;
 using Raldevio.Universe.Setup.Services.CountryManagement;
@@ -105,7 +106,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
             base.InitializeFields();
             referenceLength = 16;
             // Highest allowed amount: 19 integer digits and 3 decimals.
-            maxAmount = 9999999999999999999.999m;
+            maxAmount = LimitConst.MaxAmount;
 
         }
 
