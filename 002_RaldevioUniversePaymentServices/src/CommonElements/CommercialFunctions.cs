@@ -144,22 +144,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 				{
 					// A version change only sets a flag; the reload happens on the next access, so
 					// the list is reloaded at most once however many notices arrive.
-					lock (m_reloadLock)
-					{
-						if (isRefreshNeeded)
-						{
-							isRefreshNeeded = false;
-							try
-							{
-								instance.Load();
-							}
-							catch
-							{
-								isRefreshNeeded = true;
-								throw;
-							}
-						}
-					}
+					VersionReload.IfNeeded(m_reloadLock, ref isRefreshNeeded, instance.Load);
 
 					return instance;
 				}

@@ -224,22 +224,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
                 {
                     // The reload is deferred to the next access, so a version notice itself
                     // touches no data.
-                    lock (m_reloadLock)
-                    {
-                        if (CompanySuffixManager.isRefreshNeeded)
-                        {
-                            CompanySuffixManager.isRefreshNeeded = false;
-                            try
-                            {
-                                m_Inst.Load();
-                            }
-                            catch
-                            {
-                                CompanySuffixManager.isRefreshNeeded = true;
-                                throw;
-                            }
-                        }
-                    }
+                    VersionReload.IfNeeded(m_reloadLock, ref CompanySuffixManager.isRefreshNeeded, m_Inst.Load);
 
                     return m_Inst;
                 }

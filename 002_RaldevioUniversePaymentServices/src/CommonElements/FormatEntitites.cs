@@ -199,22 +199,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
                     // The flag is checked on each read, so a version change is picked up lazily by
                     // whichever caller next asks for the instance; reads in between still see the
                     // old data.
-                    lock (m_reloadLock)
-                    {
-                        if (isRefreshNeeded)
-                        {
-                            isRefreshNeeded = false;
-                            try
-                            {
-                                m_Instance.Load();
-                            }
-                            catch
-                            {
-                                isRefreshNeeded = true;
-                                throw;
-                            }
-                        }
-                    }
+                    VersionReload.IfNeeded(m_reloadLock, ref isRefreshNeeded, m_Instance.Load);
 
                     return m_Instance;
                 }

@@ -6,6 +6,7 @@ using Raldevio.Universe.Core.DbInteraction.Filters;
 using Raldevio.Universe.Kernel.Data;
 using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement.DataSets;
+using Raldevio.Universe.Payment.Services.CommonElements;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
 {
@@ -69,24 +70,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.MatrixManagement
                     // A pending version change triggers a full reload on the next read of
                     // Instance, not when the change is signalled. The check and the reset run
                     // under a lock.
-                    lock (m_reloadLock)
-                    {
-                        if (isRefreshNeeded)
-                        {
-                            // The flag is cleared before Load, so a change signalled during the
-                            // reload stays pending; a Load that throws sets it again for the next read.
-                            isRefreshNeeded = false;
-                            try
-                            {
-                                m_instance.Load();
-                            }
-                            catch
-                            {
-                                isRefreshNeeded = true;
-                                throw;
-                            }
-                        }
-                    }
+                    VersionReload.IfNeeded(m_reloadLock, ref isRefreshNeeded, m_instance.Load);
 
                     return m_instance;
                 }

@@ -5,6 +5,7 @@ using Raldevio.Universe.Kernel.Entities;
 using Raldevio.Universe.Payment.Core.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement.DataSets;
 using Raldevio.Universe.Setup.Services.VersionManagement;
+using Raldevio.Universe.Payment.Services.CommonElements;
 
 namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
 {
@@ -337,22 +338,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement
                     // The reload is deferred to the next read instead of running inside the
                     // notification. The check and the reset run under a lock, so two concurrent
                     // reads reload once.
-                    lock (m_reloadLock)
-                    {
-                        if (isRefreshNeeded)
-                        {
-                            isRefreshNeeded = false;
-                            try
-                            {
-                                m_Inst.ReLoad();
-                            }
-                            catch
-                            {
-                                isRefreshNeeded = true;
-                                throw;
-                            }
-                        }
-                    }
+                    VersionReload.IfNeeded(m_reloadLock, ref isRefreshNeeded, m_Inst.ReLoad);
                     return m_Inst;
                 }
             }
