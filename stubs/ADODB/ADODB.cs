@@ -28,6 +28,8 @@ namespace ADODB
 
     public enum ParameterDirectionEnum { adParamInput = 1, adParamOutput = 2 }
 
+    public enum ObjectStateEnum { adStateClosed = 0, adStateOpen = 1 }
+
     public enum DataTypeEnum
     {
         adSmallInt = 2, adInteger = 3, adSingle = 4, adDouble = 5, adBSTR = 8, adBoolean = 11,
