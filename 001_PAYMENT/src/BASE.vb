@@ -71,7 +71,10 @@ Public Class BASE
 #Region "CONSTRUCTOR"
     Public Sub New()
         If g_Semaphore Is Nothing Then
-            g_Semaphore = New Semaphore(1, 1)
+            Dim objSemaphore As New Semaphore(1, 1)
+            If Interlocked.CompareExchange(Of Semaphore)(g_Semaphore, objSemaphore, Nothing) IsNot Nothing Then
+                objSemaphore.Close()
+            End If
         End If
 
     End Sub
