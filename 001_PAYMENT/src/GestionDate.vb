@@ -58,6 +58,7 @@ Public Class GestionDate
             Return True
 
         Catch ex As Exception
+            If Not l_Res Is Nothing AndAlso (l_Res.State And ObjectStateEnum.adStateOpen) <> 0 Then l_Res.Close()
             If Not l_Res Is Nothing Then l_Res = Nothing
             If Not l_Cmd Is Nothing Then l_Cmd = Nothing
 
@@ -542,7 +543,7 @@ Public Class CategorieCondition
                 m_iType = l_Res.Fields("TYPE").Value
                 m_iNbDays = l_Res.Fields("NB_JOURS").Value
 
-                l_iTypeTrans = l_Res.Fields("TYPETRANS").Value
+                If Not IsDBNull(l_Res.Fields("TYPETRANS").Value) Then l_iTypeTrans = l_Res.Fields("TYPETRANS").Value
                 ' TYPETRANS 6 steps dates forward (+1). Every other value steps them backward
                 ' (-1).
                 If l_iTypeTrans <> 6 Then
@@ -600,6 +601,7 @@ Public Class CategorieCondition
             Return True
 
         Catch ex As Exception
+            If Not l_Res Is Nothing AndAlso (l_Res.State And ObjectStateEnum.adStateOpen) <> 0 Then l_Res.Close()
             If Not l_Res Is Nothing Then l_Res = Nothing
             If Not l_Cmd Is Nothing Then l_Cmd = Nothing
             Return False
