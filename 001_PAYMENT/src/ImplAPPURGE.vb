@@ -44,6 +44,8 @@ Public Class ImplAPPURGE
 
             l_strSQL.Remove(0, l_strSQL.Length)
 
+            If CLng(m_NewCmd(l_oCnx, "SELECT COUNT(*) FROM AP WHERE IDAP = ? AND VPNAME = ?", CLng(p_arrValues.Item("IDAP").ToString()), Entity_Name).Execute().Fields(0).Value) = 0 Then Throw New ArgumentException("IDAP")
+
             If String.Compare(p_arrValues.Item("DATATYPE").ToString(), "0") = 0 Then
 
                 l_strSQL.Remove(0, l_strSQL.Length)
@@ -115,7 +117,10 @@ Public Class ImplAPPURGE
         Catch ex As Exception
             l_strSQL = Nothing
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then l_oCnx = Nothing
+            If IsNothing(l_oCnx) = False Then
+                m_ReleaseCnx(l_oCnx, True)
+                l_oCnx = Nothing
+            End If
             RaiseComException("[10007]" & ex.Message)
         End Try
 
@@ -235,7 +240,10 @@ Public Class ImplAPPURGE
             strResultVect = Nothing
             objTool = Nothing
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then l_oCnx = Nothing
+            If IsNothing(l_oCnx) = False Then
+                m_ReleaseCnx(l_oCnx, True)
+                l_oCnx = Nothing
+            End If
             RaiseComException("[10006]" & ex.Message)
         End Try
 
@@ -355,7 +363,10 @@ Public Class ImplAPPURGE
             strResultVect = Nothing
             objTool = Nothing
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then l_oCnx = Nothing
+            If IsNothing(l_oCnx) = False Then
+                m_ReleaseCnx(l_oCnx, True)
+                l_oCnx = Nothing
+            End If
             RaiseComException("[10005]" & ex.Message)
         End Try
 
@@ -371,6 +382,20 @@ Public Class ImplAPPURGE
         l_strSQL.Append("'")
         Return l_strSQL.ToString()
     End Function
+
+    '******************************************************************************************
+    '* Purpose: Roll back a pending transaction if requested and close the connection
+    '******************************************************************************************
+    Private Sub m_ReleaseCnx(ByVal p_oCnx As ADODB.Connection, ByVal p_blnRollback As Boolean)
+        Try
+            If p_blnRollback AndAlso p_oCnx.State <> ObjectStateEnum.adStateClosed Then p_oCnx.RollbackTrans()
+        Catch
+        End Try
+        Try
+            If p_oCnx.State <> ObjectStateEnum.adStateClosed Then p_oCnx.Close()
+        Catch
+        End Try
+    End Sub
 
     '******************************************************************************************
     '* Purpose: Return list auto purge
@@ -527,9 +552,15 @@ Public Class ImplAPPURGE
             ImplLstPurge = l_xmlDom.ToString()
 
         Catch ex As Exception
-            If IsNothing(l_oRs) = False Then l_oRs = Nothing
+            If IsNothing(l_oRs) = False Then
+                If l_oRs.State <> ObjectStateEnum.adStateClosed Then l_oRs.Close()
+                l_oRs = Nothing
+            End If
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then l_oCnx = Nothing
+            If IsNothing(l_oCnx) = False Then
+                m_ReleaseCnx(l_oCnx, False)
+                l_oCnx = Nothing
+            End If
             l_strSQLCount = Nothing
             l_strSQL = Nothing
             objTool = Nothing
@@ -736,7 +767,10 @@ Public Class ImplAPPURGE
         Catch ex As Exception
             objTool = Nothing
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then l_oCnx = Nothing
+            If IsNothing(l_oCnx) = False Then
+                m_ReleaseCnx(l_oCnx, False)
+                l_oCnx = Nothing
+            End If
             RaiseComException("[10001]" & ex.Message)
         End Try
 
@@ -864,7 +898,7 @@ Public Class ImplAPPURGE
             l_oRandom = Nothing
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
             If IsNothing(l_oCnx) = False Then
-                l_oCnx.RollbackTrans()
+                m_ReleaseCnx(l_oCnx, True)
                 l_oCnx = Nothing
             End If
             RaiseComException("[10004]" & ex.Message)
