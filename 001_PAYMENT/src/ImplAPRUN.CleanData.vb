@@ -73,14 +73,14 @@ Partial Public Class ImplAPRUN
                 ' throw, which the catch block reports as 12020.
                 If CInt(Dsn_FiType) <> 2 Then
                     l_SQLString.Append("USE " & p_strUniSchema.Substring(0, p_strUniSchema.IndexOf(".")))
+                    l_cmmdData.CommandText = l_SQLString.ToString()
+
+                    l_SQLString.Remove(0, l_SQLString.Length)
+
+                    ' The USE stays in effect on the connection, so the UP_TCO_SYS_TAB query further
+                    ' down resolves its tables in the database selected here.
+                    l_cmmdData.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
                 End If
-                l_cmmdData.CommandText = l_SQLString.ToString()
-
-                l_SQLString.Remove(0, l_SQLString.Length)
-
-                ' The USE stays in effect on the connection, so the UP_TCO_SYS_TAB query further
-                ' down resolves its tables in the database selected here.
-                l_cmmdData.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
 
                 For l_intLoopCounter As Integer = 0 To l_arrTables.GetLength(1) - 1
 
@@ -185,6 +185,7 @@ Partial Public Class ImplAPRUN
 
             'commit transaction
             l_cnxProgRun.CommitTrans()
+            l_cnxProgRun.Close()
 
         Catch e As Exception
 
@@ -296,12 +297,12 @@ Partial Public Class ImplAPRUN
                 ' From here on, the connection stays in the SYS database until it is released.
                 If CInt(Dsn_FiType) <> 2 Then
                     l_SQLString.Append("USE " & p_strSysSchema.Substring(0, p_strSysSchema.IndexOf(".")))
+                    l_cmmdData.CommandText = l_SQLString.ToString()
+
+                    l_SQLString.Remove(0, l_SQLString.Length)
+
+                    l_cmmdData.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
                 End If
-                l_cmmdData.CommandText = l_SQLString.ToString()
-
-                l_SQLString.Remove(0, l_SQLString.Length)
-
-                l_cmmdData.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
 
                 For l_intLoopCounter As Integer = 0 To l_arrTables.GetLength(1) - 1
 
@@ -320,6 +321,7 @@ Partial Public Class ImplAPRUN
 
             'commit transaction
             l_cnxProgRun.CommitTrans()
+            l_cnxProgRun.Close()
 
         Catch e As Exception
 
@@ -456,6 +458,7 @@ Partial Public Class ImplAPRUN
 
             'commit transaction
             l_cnxProgRun.CommitTrans()
+            l_cnxProgRun.Close()
 
         Catch e As Exception
 
