@@ -174,6 +174,8 @@ Partial Public Class ImplAPRUN
                             objSqlServer.ProcFooterUpgrade(sw, tabpkkey.GetValue(4, row).ToString, p_strSysGrantUser)
                         End If
                     End If
+                    oRs.Close()
+                    oRs = Nothing
 
                 Next
             End If
@@ -364,11 +366,11 @@ Partial Public Class ImplAPRUN
                         strSQL.AppendLine("CLOSE curData" & tab.GetValue(0, row).ToString())
                         strSQL.AppendLine("DEALLOCATE curData" & tab.GetValue(0, row).ToString())
                         strSQL.AppendLine("END")
-                    End If
 
-                    p_oCmd.CommandText = strSQL.ToString
-                    strSQL.Remove(0, strSQL.Length)
-                    p_oCmd.Execute(, , 128)
+                        p_oCmd.CommandText = strSQL.ToString
+                        strSQL.Remove(0, strSQL.Length)
+                        p_oCmd.Execute(, , 128)
+                    End If
                 Next
             End If
 
@@ -443,11 +445,11 @@ Partial Public Class ImplAPRUN
                         strSQL.AppendLine("CLOSE curData" & tab.GetValue(0, row).ToString())
                         strSQL.AppendLine("DEALLOCATE curData" & tab.GetValue(0, row).ToString())
                         strSQL.AppendLine("END")
-                    End If
 
-                    p_oCmd.CommandText = strSQL.ToString
-                    strSQL.Remove(0, strSQL.Length)
-                    p_oCmd.Execute(, , 128)
+                        p_oCmd.CommandText = strSQL.ToString
+                        strSQL.Remove(0, strSQL.Length)
+                        p_oCmd.Execute(, , 128)
+                    End If
                 Next
             End If
 
