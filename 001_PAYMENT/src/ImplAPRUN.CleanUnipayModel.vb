@@ -70,13 +70,16 @@ Partial Public Class ImplAPRUN
 						l_strSQL.Append(l_ColumnValues.GetValue(1, i).ToString)
 						l_strSQL.Append(" END ")
 
+						p_oCmd.CommandText = l_strSQL.ToString
+						l_strSQL.Remove(0, l_strSQL.Length)
+						p_oCmd.Execute(, , CInt(ADODB.ExecuteOptionEnum.adExecuteNoRecords))
+
 					End If
 
-					p_oCmd.CommandText = l_strSQL.ToString
-					l_strSQL.Remove(0, l_strSQL.Length)
-					p_oCmd.Execute(, , CInt(ADODB.ExecuteOptionEnum.adExecuteNoRecords))
-
 				Next
+			Else
+				l_rs.Close()
+				l_rs = Nothing
 			End If
 
 			'//on supprime les triggers pour toutes les autres BDs
@@ -120,11 +123,11 @@ Partial Public Class ImplAPRUN
 						l_strSQL.Append(" DROP COLUMN UP_")
 						l_strSQL.Append(l_ColumnValues.GetValue(1, i).ToString)
 						l_strSQL.Append(" END ")
-					End If
 
-					p_oCmd.CommandText = l_strSQL.ToString
-					l_strSQL.Remove(0, l_strSQL.Length)
-					p_oCmd.Execute(, , CInt(ADODB.ExecuteOptionEnum.adExecuteNoRecords))
+						p_oCmd.CommandText = l_strSQL.ToString
+						l_strSQL.Remove(0, l_strSQL.Length)
+						p_oCmd.Execute(, , CInt(ADODB.ExecuteOptionEnum.adExecuteNoRecords))
+					End If
 
 				Next
 			End If
@@ -141,6 +144,10 @@ Partial Public Class ImplAPRUN
 			End If
 
 		Finally
+			If l_rs IsNot Nothing AndAlso (l_rs.State And CInt(ADODB.ObjectStateEnum.adStateOpen)) <> 0 Then
+				l_rs.Close()
+			End If
+			l_rs = Nothing
 			l_strSQL = Nothing
 		End Try
 
