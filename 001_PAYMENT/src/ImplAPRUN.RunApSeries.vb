@@ -232,6 +232,9 @@ Partial Public Class ImplAPRUN
 
                                 End If
 
+                                oRs.Close()
+                                oRs = Nothing
+
                             ElseIf (CInt(oArr.GetValue(2, iForm)) = 3 Or CInt(oArr.GetValue(2, iForm)) = 6) AndAlso m_RunActionCplmnt(oCmd, CStr(oArr.GetValue(10, iForm)), CStr(oArr.GetValue(1, iForm)), CStr(oArr.GetValue(11, iForm)), CStr(oArr.GetValue(4, iForm)), CStr(oArr.GetValue(0, iForm))) = True Then
 
                                 Call m_StartTask(CInt(oArr.GetValue(1, iForm)), CStr(oArr.GetValue(6, iForm)), oCmd, CStr(oArr.GetValue(4, iForm)), CStr(oArr.GetValue(5, iForm)), CStr(oArr.GetValue(7, iForm)), CStr(oArr.GetValue(8, iForm)), p_strDomaineUrl)
