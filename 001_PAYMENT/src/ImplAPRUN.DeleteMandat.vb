@@ -77,6 +77,8 @@ Partial Public Class ImplAPRUN
                         oSql.Append("WHERE AP_TASK.IDTASK = ")
                         oSql.Append(CStr(oSrcArr.GetValue(0, oIdx)))
                         oCmd.CommandText = oSql.ToString
+                        oRs.Close()
+                        oRs = Nothing
                         oRs = oCmd.Execute
                         oSql.Remove(0, oSql.Length)
 
@@ -181,9 +183,11 @@ Partial Public Class ImplAPRUN
                             oCmd.CommandText = Oprepsql.ToString
                             ' The DELETE returns no rows, so no recordset is built.
                             oCmd.Execute(, , ExecuteOptionEnum.adExecuteNoRecords)
-                            Oprepsql.Remove(0, Oprepsql.Length)
                         End If
+                        Oprepsql.Remove(0, Oprepsql.Length)
                     End If
+                    oRs.Close()
+                    oRs = Nothing
                 Next
             End If
             oCmd = Nothing
