@@ -73,6 +73,7 @@ Partial Public Class ImplAPRUN
                     End If
                     cmd.CommandText = sb.ToString
                     sb.Remove(0, sb.Length)
+                    If cd IsNot Nothing Then cd.Close() : cd = Nothing
                     cd = cmd.Execute
 
                     ' Only a result of exactly 1 lets this task delete anything. Any other value
@@ -92,6 +93,7 @@ Partial Public Class ImplAPRUN
 
                         cmd.CommandText = sb.ToString
 
+                        cd.Close()
                         cd = cmd.Execute
 
                         sb.Remove(0, sb.Length)
@@ -232,6 +234,7 @@ Partial Public Class ImplAPRUN
                             cmd.CommandText = sb.ToString
                             sb.Remove(0, sb.Length)
 
+                            cd.Close()
                             cd = cmd.Execute
 
                             Dim sL As String
@@ -270,6 +273,7 @@ Partial Public Class ImplAPRUN
                 Next
             End If
 
+            If cd IsNot Nothing Then cd.Close() : cd = Nothing
             cmd = Nothing
             cnd.Close()
             cnd = Nothing
