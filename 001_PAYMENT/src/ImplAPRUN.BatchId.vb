@@ -203,6 +203,8 @@ Partial Public Class ImplAPRUN
                         If CLng(l_oRdSet.Fields("CNT").Value) = 0 Then
                             l_oRdSet.Close() : l_oRdSet = Nothing
                             m_CreateOpBatchId(l_oCmd, p_strCpEntityName, p_strCpVuname, l_oStrIdBatch, l_oAPArray.GetValue(0, l_iAPIdx).ToString)
+                        Else
+                            l_oRdSet.Close() : l_oRdSet = Nothing
                         End If
                     Next l_iAPIdx
 
