@@ -165,6 +165,8 @@ Partial Public Class ImplAPRUN
                         'Fin pour ajouter une ligne
 
                     End If
+                    rs.Close()
+                    rs = Nothing
                 Next iLoop
             End If
 
@@ -237,6 +239,8 @@ Partial Public Class ImplAPRUN
                         'Fin pour ajouter une ligne
 
                     End If
+                    rs.Close()
+                    rs = Nothing
                 Next iLoop
             End If
 
