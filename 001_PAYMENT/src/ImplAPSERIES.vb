@@ -34,6 +34,7 @@ Public Class ImplAPSERIES
         Dim p_oCmd As New Command
         Dim p_iLoop As Integer
         Dim arrIdCat() As String
+        Dim p_iTransacId As Integer = 0
 
         'Return Code
         '============================================================================================
@@ -50,7 +51,7 @@ Public Class ImplAPSERIES
             InitConnection(p_oConn)
 
             p_oCmd.ActiveConnection = p_oConn
-            p_oConn.BeginTrans()
+            p_iTransacId = p_oConn.BeginTrans
 
             strSQL.Append("UPDATE AP SET ")
 
@@ -156,6 +157,7 @@ Public Class ImplAPSERIES
         Catch p_oEx As Exception
 
             strSQL = Nothing
+            Call FreeDbContext(Nothing, p_oCmd, p_oConn, p_iTransacId)
             If Not p_oCmd Is Nothing Then p_oCmd = Nothing
             If Not p_oConn Is Nothing Then p_oConn = Nothing
 
@@ -184,6 +186,7 @@ Public Class ImplAPSERIES
     ''' </remarks>
     ''' -----------------------------------------------------------------------------
     Public Function ImplDelSerie(ByRef p_arrValues As REQUESTDATA) As Boolean
+        Dim p_iTransacId As Integer = 0
 
         'Construction du Where Clause 
         Dim strSQL As New StringBuilder("", 1024)
@@ -234,7 +237,7 @@ Public Class ImplAPSERIES
             Me.goAsyncMode(p_strGlobal, p_strNbRefRq, p_strUnselect, p_strNumElmnt, p_strFilter, p_strArrFilter, p_oCmd, "AP", "AP.IDAP", "", False)
 
 
-            p_oConn.BeginTrans()
+            p_iTransacId = p_oConn.BeginTrans
 
             If 0 = String.Compare(p_strGlobal, "ALL") Then
 
@@ -300,6 +303,7 @@ Public Class ImplAPSERIES
 
             strSQL = Nothing
             p_strFilter = Nothing
+            Call FreeDbContext(Nothing, p_oCmd, p_oConn, p_iTransacId)
             If Not p_oCmd Is Nothing Then p_oCmd = Nothing
             If Not p_oConn Is Nothing Then p_oConn = Nothing
 
@@ -328,6 +332,7 @@ Public Class ImplAPSERIES
     ''' </remarks>
     ''' -----------------------------------------------------------------------------
     Public Function ImplChgStatusSerie(ByRef p_arrValues As REQUESTDATA, ByVal p_iStatus As Integer) As Boolean
+        Dim p_iTransacId As Integer = 0
 
         'Construction du Where Clause 
         Dim strSQL As New StringBuilder("", 1024)
@@ -377,7 +382,7 @@ Public Class ImplAPSERIES
 
             Me.goAsyncMode(p_strGlobal, p_strNbRefRq, p_strUnselect, p_strNumElmnt, p_strFilter, p_strArrFilter, p_oCmd, "AP", "AP.IDAP", "", False)
 
-            p_oConn.BeginTrans()
+            p_iTransacId = p_oConn.BeginTrans
 
             If 0 = String.Compare(p_strGlobal, "ALL") Then
 
@@ -443,6 +448,7 @@ Public Class ImplAPSERIES
 
             strSQL = Nothing
             p_strFilter = Nothing
+            Call FreeDbContext(Nothing, p_oCmd, p_oConn, p_iTransacId)
             If Not p_oCmd Is Nothing Then p_oCmd = Nothing
             If Not p_oConn Is Nothing Then p_oConn = Nothing
 
@@ -619,6 +625,7 @@ Public Class ImplAPSERIES
                 strXml.Append("</lstap>")
 
             Else
+                p_oRs.Close()
                 p_oRs = Nothing
             End If
             p_oCmd = Nothing
@@ -1055,6 +1062,8 @@ Public Class ImplAPSERIES
             If p_oRs.EOF = False Then
                 p_strStatusSerie = p_oRs.Fields("STATUS").Value.ToString
             End If
+            p_oRs.Close()
+            p_oRs = Nothing
 
             'Nombre d'éléments
             strCountSQL.Append("SELECT COUNT(*) AS NUMELMNT FROM AP_EXEC_HST WHERE AP_EXEC_HST.IDAP = ")
