@@ -34,6 +34,9 @@ Public Class ImplBeneficiary
 
             l_strBuff.Append("</opt>")
 
+            l_rs.Close()
+            l_rs = Nothing
+
             l_query = Nothing
 
             m_GetCreaBenefOpt = l_strBuff.ToString
@@ -42,6 +45,8 @@ Public Class ImplBeneficiary
 
             l_query = Nothing
             l_strBuff = Nothing
+
+            FreeDbContext(l_rs, Nothing, Nothing, 0)
 
             If Not WriteStackTrace Then
                 WriteStackTrace = True
@@ -88,6 +93,9 @@ Public Class ImplBeneficiary
                 l_rs.MoveNext()
             End While
 
+            l_rs.Close()
+            l_rs = Nothing
+
             l_strBuff.Append("</lstgrp>")
 
             l_query = Nothing
@@ -109,6 +117,30 @@ Public Class ImplBeneficiary
             End If
         End Try
 
+    End Function
+#End Region
+
+#Region " m_GetBenefSelectionRoots "
+    Private Function m_GetBenefSelectionRoots(ByVal p_strEntity As String, ByVal p_strRq As String) As String
+        Dim l_strBase As String = "SELECT distinct BENEF.BENEF_NAME FROM BENEF LEFT OUTER JOIN BENEFFIACCESS ON BENEFFIACCESS.BENEF_NAME = BENEF.BENEF_NAME AND BENEFFIACCESS.VPNAME = '" + Replace(p_strEntity, "'", "''") + "' where  BENEF.VPNAME = '" + Entity_Name + "'"
+        Dim l_strHead As String = " AND BENEF.BENEF_NAME IN (SELECT GRP_BENEF_LIST.BENEF_NAME FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP="
+        Dim l_strTail As String = " AND GRP_BENEF_LIST.VPNAME='" + Entity_Name + "')"
+        Dim l_intPos As Integer
+        Dim l_strGrp As String
+        Dim l_lngGrp As Long
+
+        If String.IsNullOrEmpty(p_strRq) Then
+            Return ""
+        End If
+        l_intPos = p_strRq.IndexOf(l_strHead, StringComparison.Ordinal)
+        If l_intPos < 0 Then
+            Return l_strBase
+        End If
+        l_strGrp = p_strRq.Substring(l_intPos + l_strHead.Length)
+        If Not l_strGrp.EndsWith(l_strTail, StringComparison.Ordinal) OrElse Not Long.TryParse(l_strGrp.Substring(0, l_strGrp.Length - l_strTail.Length), l_lngGrp) Then
+            Throw New ArgumentException("NB_REF_RQ")
+        End If
+        Return l_strBase + l_strHead + l_lngGrp.ToString + l_strTail
     End Function
 #End Region
 
@@ -357,7 +389,7 @@ Public Class ImplBeneficiary
 
             'sous requete de selection en cas de selection ALL
             If Not p_arrValues.Item("NB_REF_RQ") Is Nothing Then
-                l_strSelectionRoots = Me.Base64ToTxt(p_arrValues.Item("NB_REF_RQ").ToString())
+                l_strSelectionRoots = m_GetBenefSelectionRoots(p_strEntity, Me.Base64ToTxt(p_arrValues.Item("NB_REF_RQ").ToString()))
             End If
 
             goAsyncMode(l_strSelectionMode, l_strSelectionRoots, l_strDeleteRequest, l_strAddRequest, l_strWhere, l_arrNbRef, l_oCmd, "BENEFFIACCESS", "BENEFFIACCESS.BENEF_NAME", "'", True)
@@ -444,8 +476,8 @@ Public Class ImplBeneficiary
             'ouverture de transaction
             l_intTransId = l_oConn.BeginTrans()
 
-            l_strActif = p_arrValues.Item("ACTIF").ToString
-            l_strAccess = p_arrValues.Item("ACCESS").ToString
+            l_strActif = Long.Parse(p_arrValues.Item("ACTIF").ToString).ToString
+            l_strAccess = Long.Parse(p_arrValues.Item("ACCESS").ToString).ToString
 
             l_query.Append(" DELETE FROM BENEFFICREA WHERE BENEFFICREA.VPNAME = '")
             l_query.Append(Replace(p_strEntity, "'", "''"))
@@ -682,6 +714,9 @@ Public Class ImplBeneficiary
             'sous requete de selection en cas de selection ALL
             If Not p_arrValues.Item("NB_REF_RQ") Is Nothing Then
                 l_strSelectionRoots = Me.Base64ToTxt(p_arrValues.Item("NB_REF_RQ").ToString())
+                If Not String.IsNullOrEmpty(l_strSelectionRoots) Then
+                    l_strSelectionRoots = " select UTILS.VUNAME from UTILS LEFT OUTER JOIN BENEFUSRCREA ON BENEFUSRCREA.VUNAME = UTILS.VUNAME AND BENEFUSRCREA.VPNAME = '" + Entity_Name + "' where  UTILS.VPNAME = '" + Entity_Name + "'"
+                End If
             End If
 
             goAsyncMode(l_strSelectionMode, l_strSelectionRoots, l_strDeleteRequest, l_strAddRequest, l_strWhere, l_arrNbRef, l_oCmd, "BENEFUSRCREA", "BENEFUSRCREA.VUNAME", "'", True)
