@@ -49,6 +49,7 @@ Partial Public Class ImplCONSTITUTE
         Dim dPrevAmount As String
         Dim iPrevExecPriority As String
         Dim iPrevFinality As String
+        Dim strPrevFeesImputation As String
 
         Dim strAgence As String
         Dim strDonOrdre As String
@@ -59,6 +60,7 @@ Partial Public Class ImplCONSTITUTE
         Dim dAmount As String
         Dim iExecPriority As String
         Dim iFinality As String
+        Dim strFeesImputation As String
         Dim strIdOpe As String
 
         ' This starts True so the first row always gets a remise number before any update
@@ -76,6 +78,7 @@ Partial Public Class ImplCONSTITUTE
             dPrevAmount = ""
             iPrevExecPriority = ""
             iPrevFinality = "0"
+            strPrevFeesImputation = ""
 
             strVtSameAgency = GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vtsameagencyfordebitedaccount", "NO")
             strVtSameApplicant = GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vtsameapplicant", "NO")
@@ -369,7 +372,7 @@ Partial Public Class ImplCONSTITUTE
 
                 If String.Compare(strVtSameFinality, "YES") = 0 Then
 
-                    If rs.Fields("FINALITY").Value Is Nothing Then
+                    If rs.Fields("FINALITY").Value Is Nothing OrElse IsDBNull(rs.Fields("FINALITY").Value) Then
 
                         iFinality = ""
 
@@ -409,11 +412,30 @@ Partial Public Class ImplCONSTITUTE
 
                 End If
 
+                If String.Compare(strVtSameFeesimputation, "YES") = 0 Then
+
+                    If rs.Fields("IMP_FRAIS").Value Is Nothing Then
+
+                        strFeesImputation = ""
+
+                    Else
+
+                        strFeesImputation = rs.Fields("IMP_FRAIS").Value.ToString.Trim()
+
+                    End If
+
+                Else
+
+                    strFeesImputation = ""
+                    strPrevFeesImputation = ""
+
+                End If
+
                 ' Rows arrive sorted on the same enabled criteria, so a change in any compared key
                 ' starts a new remise. For example, with agency and debited account enabled, rows
                 ' (A1,X), (A1,X), (A1,Y), (A2,Y) give three remises and add 3 to
                 ' p_iCompteurRemise.
-                If strAgence <> strPrevAgence Or strDonOrdre <> strPrevDonOrdre Or strPayeur <> strPrevPayeur Or strCompte <> strPrevCompte Or strValueDate <> strPrevValueDate Or strExecutionDate <> strPrevExecutionDate Or dAmount <> dPrevAmount Or iFinality <> iPrevFinality Or iExecPriority <> iPrevExecPriority Then
+                If strAgence <> strPrevAgence Or strDonOrdre <> strPrevDonOrdre Or strPayeur <> strPrevPayeur Or strCompte <> strPrevCompte Or strValueDate <> strPrevValueDate Or strExecutionDate <> strPrevExecutionDate Or dAmount <> dPrevAmount Or iFinality <> iPrevFinality Or iExecPriority <> iPrevExecPriority Or strFeesImputation <> strPrevFeesImputation Then
 
                     bIsLevelGroupmentChange = True
 
@@ -442,6 +464,7 @@ Partial Public Class ImplCONSTITUTE
                     dPrevAmount = dAmount
                     iPrevFinality = iFinality
                     iPrevExecPriority = iExecPriority
+                    strPrevFeesImputation = strFeesImputation
                     ' This counts the remises created here, on top of whatever count the caller
                     ' passed in.
                     p_iCompteurRemise = p_iCompteurRemise + 1
@@ -551,6 +574,7 @@ Partial Public Class ImplCONSTITUTE
         Dim strPrevFinality As String
         Dim strPrevExecpriorit As String
         Dim strPrevExecRtgs As String
+        Dim strPrevFeesImputation As String
 
         Dim strAgence As String
         Dim strDonOrdre As String
@@ -562,6 +586,7 @@ Partial Public Class ImplCONSTITUTE
         Dim strFinality As String
         Dim strExecpriorit As String
         Dim strExecRtgs As String
+        Dim strFeesImputation As String
         Dim strIdOpe As String
 
         Dim bIsLevelGroupmentChange As Boolean = True
@@ -579,6 +604,7 @@ Partial Public Class ImplCONSTITUTE
             strPrevFinality = "0"
             strPrevExecpriorit = ""
             strPrevExecRtgs = ""
+            strPrevFeesImputation = ""
 
             strVdSameAgency = GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vdsameagencyfordebitedaccount", "NO")
             strVdSameApplicant = GetValueProfilEx(Service_Name, Dsn_App, p_strProfilName, "Vdsameapplicant", "NO")
@@ -932,6 +958,25 @@ Partial Public Class ImplCONSTITUTE
 
                 End If
 
+                If String.Compare(strVdSameFeesimputation, "YES") = 0 Then
+
+                    If rs.Fields("IMP_FRAIS").Value Is Nothing Then
+
+                        strFeesImputation = ""
+
+                    Else
+
+                        strFeesImputation = rs.Fields("IMP_FRAIS").Value.ToString.Trim()
+
+                    End If
+
+                Else
+
+                    strFeesImputation = ""
+                    strPrevFeesImputation = ""
+
+                End If
+
                 ' This is the same break rule as the batch variant, extended with EXECRTGS.
                 If strAgence <> strPrevAgence OrElse
                    strDonOrdre <> strPrevDonOrdre OrElse
@@ -942,7 +987,8 @@ Partial Public Class ImplCONSTITUTE
                    strCurrency <> strPrevCurrency OrElse
                    strFinality <> strPrevFinality OrElse
                    strExecpriorit <> strPrevExecpriorit OrElse
-                   strExecRtgs <> strPrevExecRtgs Then
+                   strExecRtgs <> strPrevExecRtgs OrElse
+                   strFeesImputation <> strPrevFeesImputation Then
 
                     bIsLevelGroupmentChange = True
 
@@ -967,6 +1013,7 @@ Partial Public Class ImplCONSTITUTE
                     strPrevFinality = strFinality
                     strPrevExecpriorit = strExecpriorit
                     strPrevExecRtgs = strExecRtgs
+                    strPrevFeesImputation = strFeesImputation
                     p_iCompteurRemise = p_iCompteurRemise + 1
 
                 End If
