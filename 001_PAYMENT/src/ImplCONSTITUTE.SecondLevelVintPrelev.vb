@@ -42,6 +42,7 @@ Partial Public Class ImplCONSTITUTE
         Dim strValDonneurDevise As String
         Dim strValDonneurVirementCommercial As String
         Dim strValDonneurPriorite As String
+        Dim strValFeesImputation As String = ""
 
         Dim strColDonneurAgence As String
         Dim strColDonneurDordre As String
@@ -269,6 +270,12 @@ Partial Public Class ImplCONSTITUTE
                     strValDonneurVirementCommercial = ""
                 End If
 
+                If String.Compare(strFeesImputation, "YES") = 0 Then
+                    strColFeesImputation = rsTRS.Fields("IMP_FRAIS").Value.ToString().Trim
+                Else
+                    strColFeesImputation = ""
+                End If
+
                 ' A change in any enabled key closes the current batch. A disabled key holds "" in
                 ' both the row copy and the batch copy, so it can never cause a break. Example:
                 ' with only the execution date enabled, rows dated D1, D1, D2 give two batches.
@@ -276,7 +283,7 @@ Partial Public Class ImplCONSTITUTE
                 strColPayeur <> strValDonneurPayeur OrElse strColPaye <> strValDonneurPaye OrElse
                 strColDateValeur <> strValDonneurDateValeur OrElse strColDateExecution <> strValDonneurDateExecution OrElse
                 strColDevise <> strValDonneurDevise OrElse strColVirementCommercial <> strValDonneurVirementCommercial OrElse
-                strColPriorite <> strValDonneurPriorite) Then
+                strColPriorite <> strValDonneurPriorite OrElse strColFeesImputation <> strValFeesImputation) Then
                     blnFirstCreateRemise = True
                 End If
                 ' Every field this row needs has already been copied into locals, so the cursor
@@ -299,6 +306,7 @@ Partial Public Class ImplCONSTITUTE
                     strValDonneurDevise = strColDevise
                     strValDonneurVirementCommercial = strColVirementCommercial
                     strValDonneurPriorite = strColPriorite
+                    strValFeesImputation = strColFeesImputation
                     p_iCompteurRemise = p_iCompteurRemise + 1
                 End If
 
@@ -613,7 +621,7 @@ Partial Public Class ImplCONSTITUTE
                 End If
 
                 If String.Compare(strProfilOstypePRLV, "YES") = 0 Then
-                    If rsTRS.Fields("VIR_MODE").Value Is Nothing Then
+                    If rsTRS.Fields("VIR_MODE").Value Is Nothing OrElse IsDBNull(rsTRS.Fields("VIR_MODE").Value) Then
                         strColOstypePRLV = "0"
                     Else
                         ' CInt turns the value into an integer before it becomes text, so the
@@ -698,7 +706,7 @@ Partial Public Class ImplCONSTITUTE
                 End If
 
                 If String.Compare(strProfilNaturePrestation, "YES") = 0 Then
-                    If rsTRS.Fields("FINALITY").Value Is Nothing Then
+                    If rsTRS.Fields("FINALITY").Value Is Nothing OrElse IsDBNull(rsTRS.Fields("FINALITY").Value) Then
                         strColNaturePrestation = "0"
                     Else
                         ' As with VIR_MODE, the value becomes an integer before the text
