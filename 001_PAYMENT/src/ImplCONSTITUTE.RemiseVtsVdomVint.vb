@@ -333,12 +333,12 @@ Partial Public Class ImplCONSTITUTE
                         lstrSelectSansChange.Append(" and VIR.BANKEMET=N'")
                         lstrSelectSansChange.Append(lstrBanque)
                         ' This condition and its negation in the next query split the transfers in
-                        ' two. Agency code 'FR' with beneficiary bank country FR and an EUR amount
+                        ' two. Agency country FR with beneficiary bank country FR and an EUR amount
                         ' goes to this first group. Every other combination, for example the same
                         ' transfer in GBP, goes to the second. BENEF is joined on
                         ' BENEF_NAME=VIR.PAYE, so a transfer whose PAYE has no BENEF row matches
                         ' neither query.
-                        lstrSelectSansChange.Append("' and CPTE.COMPTE = VIR.ACCT_FROM and BENEF.BENEF_NAME=VIR.PAYE and CPTE.CODEAGENCE=AGENCE.CODEAGENCE and (AGENCE.CODEAGENCE='FR' and BENEF.BENEF_BANK_COUNTRY='FR' and VIR.CURRENCY_AMOUNT='EUR') AND VIR.IDTRSVIR = TABENV.IDTRSVIR")
+                        lstrSelectSansChange.Append("' and CPTE.COMPTE = VIR.ACCT_FROM and BENEF.BENEF_NAME=VIR.PAYE and CPTE.CODEAGENCE=AGENCE.CODEAGENCE and (AGENCE.CODEPAYS='FR' and BENEF.BENEF_BANK_COUNTRY='FR' and VIR.CURRENCY_AMOUNT='EUR') AND VIR.IDTRSVIR = TABENV.IDTRSVIR")
                         If String.Compare(strRemiseVdomUnitaireSiUrgent, "YES") = 0 Then
                             'Filtrage sur les virements non urgents
                             lstrSelectSansChange.Append(" and VIR.EXECPRIORIT=0")
@@ -362,7 +362,7 @@ Partial Public Class ImplCONSTITUTE
                         lstrSelectSansChange.Append(lstrProfil)
                         lstrSelectSansChange.Append(" and VIR.BANKEMET=N'")
                         lstrSelectSansChange.Append(lstrBanque)
-                        lstrSelectSansChange.Append("' and CPTE.COMPTE=VIR.ACCT_FROM and BENEF.BENEF_NAME=VIR.PAYE and CPTE.CODEAGENCE=AGENCE.CODEAGENCE and not (AGENCE.CODEAGENCE='FR' and BENEF.BENEF_BANK_COUNTRY='FR' and VIR.CURRENCY_AMOUNT='EUR') AND VIR.IDTRSVIR = TABENV.IDTRSVIR ")
+                        lstrSelectSansChange.Append("' and CPTE.COMPTE=VIR.ACCT_FROM and BENEF.BENEF_NAME=VIR.PAYE and CPTE.CODEAGENCE=AGENCE.CODEAGENCE and not (AGENCE.CODEPAYS='FR' and BENEF.BENEF_BANK_COUNTRY='FR' and VIR.CURRENCY_AMOUNT='EUR') AND VIR.IDTRSVIR = TABENV.IDTRSVIR ")
 
                         If String.Compare(strRemiseVdomUnitaireSiUrgent, "YES") = 0 Then
                             'Filtrage sur les virements non urgents
@@ -546,12 +546,12 @@ Partial Public Class ImplCONSTITUTE
                         lstrSelectSansChange.Append(" and VIR.BANKEMET=N'")
                         lstrSelectSansChange.Append(lstrBanque)
                         ' This condition and its negation in the next query split the transfers in
-                        ' two. Agency code 'FR' with a DE beneficiary bank in EUR, or an FR
+                        ' two. Agency country FR with a DE beneficiary bank in EUR, or an FR
                         ' beneficiary bank in USD, goes to this first group. An FR beneficiary
-                        ' bank in EUR goes to the second, as does every transfer whose agency code
-                        ' is not 'FR'. As with the domestic split, a transfer with no matching
+                        ' bank in EUR goes to the second, as does every transfer whose agency country
+                        ' is not FR. As with the domestic split, a transfer with no matching
                         ' BENEF name or agency row matches neither query.
-                        lstrSelectSansChange.Append("' and CPTE.COMPTE=VIR.ACCT_FROM and BENEF.BENEF_NAME=VIR.PAYE and CPTE.CODEAGENCE=AGENCE.CODEAGENCE and (AGENCE.CODEAGENCE='FR' and (BENEF.BENEF_BANK_COUNTRY<>'FR' or  VIR.CURRENCY_AMOUNT<>'EUR')) AND VIR.IDTRSVIR = TABENV.IDTRSVIR")
+                        lstrSelectSansChange.Append("' and CPTE.COMPTE=VIR.ACCT_FROM and BENEF.BENEF_NAME=VIR.PAYE and CPTE.CODEAGENCE=AGENCE.CODEAGENCE and (AGENCE.CODEPAYS='FR' and (BENEF.BENEF_BANK_COUNTRY<>'FR' or  VIR.CURRENCY_AMOUNT<>'EUR')) AND VIR.IDTRSVIR = TABENV.IDTRSVIR")
 
                         If String.Compare(strRemiseViUnitaireSiUrgent, "YES") = 0 Then
                             'Filtrage sur les virements non urgents
@@ -576,7 +576,7 @@ Partial Public Class ImplCONSTITUTE
                         lstrSelectSansChange.Append(lstrProfil)
                         lstrSelectSansChange.Append(" and VIR.BANKEMET=N'")
                         lstrSelectSansChange.Append(lstrBanque)
-                        lstrSelectSansChange.Append("' and CPTE.COMPTE=VIR.ACCT_FROM and BENEF.BENEF_NAME=VIR.PAYE and CPTE.CODEAGENCE=AGENCE.CODEAGENCE and not (AGENCE.CODEAGENCE='FR' and (BENEF.BENEF_BANK_COUNTRY<>'FR' or  VIR.CURRENCY_AMOUNT<>'EUR')) AND VIR.IDTRSVIR = TABENV.IDTRSVIR")
+                        lstrSelectSansChange.Append("' and CPTE.COMPTE=VIR.ACCT_FROM and BENEF.BENEF_NAME=VIR.PAYE and CPTE.CODEAGENCE=AGENCE.CODEAGENCE and not (AGENCE.CODEPAYS='FR' and (BENEF.BENEF_BANK_COUNTRY<>'FR' or  VIR.CURRENCY_AMOUNT<>'EUR')) AND VIR.IDTRSVIR = TABENV.IDTRSVIR")
                         If String.Compare(strRemiseViUnitaireSiUrgent, "YES") = 0 Then
                             'Filtrage sur les virements non urgents
                             lstrSelectSansChange.Append(" and VIR.EXECPRIORIT=0")
