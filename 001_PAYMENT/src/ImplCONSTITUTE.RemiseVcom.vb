@@ -60,8 +60,8 @@ Partial Public Class ImplCONSTITUTE
         Dim lCurIndicEx As String
         Dim lIdTrs As String
 
-        ' This starts as True so the first order read gets a remittance. It is not set back to
-        ' True when a new profile starts; only a change in an enabled key sets it again.
+        ' This starts as True so the first order read gets a remittance. It is set back to
+        ' True when a new profile starts, and a change in an enabled key sets it again.
         Dim bCreateNewRemise As Boolean = True
         Dim lIdRemise As String = ""
 
@@ -121,6 +121,7 @@ Partial Public Class ImplCONSTITUTE
                     lPrevDateEx = ""
                     lPrevDevis = ""
                     lPrevIndicEx = ""
+                    bCreateNewRemise = True
                     objSqlDetail.Append("select VIR.IDTRSVIR,CPTE.CODEAGENCE,VIR.DONORDRE,VIR.PAYEUR,VIR.ACCT_FROM,VIR.OP_DATE,VIR.VAL_DATE,VIR.CURRENCY_AMOUNT,VIR.INDIC_PAIEMENT from VIR,CPTE,(")
                     objSqlDetail.Append(lTabEnv)
                     ' Quotes are doubled so that the entity and bank names stay inside their SQL
