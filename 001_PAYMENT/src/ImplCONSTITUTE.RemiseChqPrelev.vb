@@ -27,8 +27,8 @@ Partial Public Class ImplCONSTITUTE
                     l_strValueDate, l_strExecDate, l_strAmount, l_strFinality As String
         Dim l_strCurAgence, l_strCurDonneurOrdre, l_strCurPayeur, l_strCurDebitedAcct, _
                     l_strCurValueDate, l_strCurExecDate, l_strCurAmount, l_strCurFinality As String
-        ' Starts True so the first row read opens a remittance. After that, only a key change sets
-        ' it back to True.
+        ' Set True for each profile so its first row read opens a remittance. After that, only a key
+        ' change sets it back to True.
         Dim l_bFirst As Boolean = True
         Dim strIdRemise As String = ""
 
@@ -81,6 +81,7 @@ Partial Public Class ImplCONSTITUTE
                     ' The finality baseline is "0", not an empty string, so it matches the value
                     ' used when finality grouping is off.
                     l_strFinality = "0"
+                    l_bFirst = True
 
                     l_oCmdSel.Append("select VIR.IDTRSVIR,CPTE.CODEAGENCE,VIR.DONORDRE,VIR.PAYEUR,VIR.ACCT_FROM,VIR.OP_DATE,VIR.VAL_DATE,VIR.CURRENCY_AMOUNT,VIR.FINALITY")
                     l_oCmdSel.Append(" from VIR,CPTE,(")
@@ -258,7 +259,7 @@ Partial Public Class ImplCONSTITUTE
                         End If
 
                         If String.Compare(l_strSameFinality, "YES") = 0 Then
-                            If l_GrpRst.Fields("FINALITY").Value Is Nothing Then
+                            If l_GrpRst.Fields("FINALITY").Value Is Nothing OrElse IsDBNull(l_GrpRst.Fields("FINALITY").Value) Then
                                 l_strCurFinality = ""
                             Else
                                 l_strCurFinality = CInt(l_GrpRst.Fields("FINALITY").Value).ToString
