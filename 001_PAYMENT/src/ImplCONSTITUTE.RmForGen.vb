@@ -50,6 +50,7 @@ Partial Public Class ImplCONSTITUTE
             Else
                 l_lngAdvanceDay = 0
             End If
+            Call FreeDbContext(l_oRS, Nothing, Nothing, 0)
 
             ' OP_DATE - N counts back N days. For example, with DAYBEFOREEXECGEN = 3 and OP_DATE
             ' on day 10 of a month, a transfer counts from day 7 onward. Each branch uses a
@@ -339,6 +340,7 @@ Partial Public Class ImplCONSTITUTE
 
         Catch ex As Exception
             If Not l_oRptFile Is Nothing Then
+                l_oRptFile.Close()
                 l_oRptFile = Nothing
             End If
             ' Frees the command and connection and ends the transaction at the recorded level
@@ -436,6 +438,7 @@ Partial Public Class ImplCONSTITUTE
             l_oFicDB = Nothing
         Catch ex As Exception
             If l_oRptFile IsNot Nothing Then
+                l_oRptFile.Close()
                 l_oRptFile = Nothing
             End If
             ' Frees the command and connection and ends the transaction at the recorded level
