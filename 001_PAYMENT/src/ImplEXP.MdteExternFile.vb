@@ -21,7 +21,7 @@ Partial Public Class ImplEXP
     ''' <summary>
     ''' Decides whether transactions of one type may be grouped under a payment profile. All three
     ''' profile flags (same account, same date, same currency) must read exactly "YES", compared
-    ''' case-sensitively. The result is cached per profile id in m_HashProfil.
+    ''' case-sensitively. The result is cached per profile id and transaction type in m_HashProfil.
     ''' </summary>
     Private Function m_IsPossibleExp(p_strTypeTrans As String, p_strIdProfil As String, ByRef p_oCmd As Command) As Boolean
 
@@ -37,16 +37,17 @@ Partial Public Class ImplEXP
 
         Dim l_lngIdProfil As Long = 0
 
+        Dim l_strCacheKey As String = p_strIdProfil & "|" & p_strTypeTrans
+
         m_IsPossibleExp = False
 
         Try
 
-            ' The cache key is the profile id alone. The answer stored for the first transaction
-            ' type asked is reused for every later type on the same profile. A cached "NO" returns
-            ' False without a new query.
-            If m_HashProfil.ContainsKey(p_strIdProfil) = True Then
+            ' The cache key is the profile id together with the transaction type, so each type
+            ' keeps its own answer. A cached "NO" returns False without a new query.
+            If m_HashProfil.ContainsKey(l_strCacheKey) = True Then
 
-                If String.Compare(m_HashProfil.Item(p_strIdProfil).ToString(), "YES") = 0 Then
+                If String.Compare(m_HashProfil.Item(l_strCacheKey).ToString(), "YES") = 0 Then
 
                     m_IsPossibleExp = True
 
@@ -139,7 +140,7 @@ Partial Public Class ImplEXP
 
                         ' Add is reached only when the key is absent, because a cache hit takes
                         ' the other branch. This means Add never meets a duplicate key.
-                        m_HashProfil.Add(p_strIdProfil, "YES")
+                        m_HashProfil.Add(l_strCacheKey, "YES")
 
                         m_IsPossibleExp = True
 
@@ -147,7 +148,7 @@ Partial Public Class ImplEXP
 
                     Else
 
-                        m_HashProfil.Add(p_strIdProfil, "NO")
+                        m_HashProfil.Add(l_strCacheKey, "NO")
 
                     End If
 
@@ -176,6 +177,14 @@ Partial Public Class ImplEXP
             End If
 
         Finally
+
+            If rs IsNot Nothing AndAlso (rs.State And CInt(ObjectStateEnum.adStateOpen)) <> 0 Then
+
+                rs.Close()
+
+            End If
+
+            rs = Nothing
 
             SQLQuery = Nothing
             l_strVtsamedebitedaccount = Nothing
