@@ -146,7 +146,7 @@ Partial Public Class ImplEXP
             ' whose STATUS equals the transfer's current status.
             If p_oValues("DATES") IsNot Nothing AndAlso Not String.IsNullOrEmpty(p_oValues("DATES").ToString) Then
                 l_nMode = CInt(p_oValues("DATES"))
-                l_strSqlStateTrt.Append("AND EXISTS ( ")
+                l_strSqlStateTrt.Append(" AND EXISTS ( ")
                 l_strSqlStateTrt.Append("SELECT STATUS_VIR.IDTRSVIR ")
                 l_strSqlStateTrt.Append("FROM " & Me.m_strStatusTab & " STATUS_VIR WHERE STATUS_VIR.STATUS = VIR.STATUS ")
                 If Dsn_FiType = 2 Then
