@@ -604,7 +604,7 @@ Partial Public Class ImplEXP
                         End If
 
                         'view_remdet.STATUS
-                        If Not p_oValues.Item("expstatus") Is Nothing Then
+                        If Not p_oValues.Item("expstatus") Is Nothing AndAlso Not String.IsNullOrEmpty(p_oValues.Item("expstatus").ToString()) Then
                             strExConstraints.Append(" AND VIR.STATUS in(")
                             strExConstraints.Append(FormatNumberList(p_oValues.Item("expstatus")))
                             strExConstraints.Append(")")
@@ -675,7 +675,7 @@ Partial Public Class ImplEXP
                             ' The status-date filter names its table through m_strStatusTab, so it
                             ' follows whatever that field holds at this point, for example
                             ' ORDERPAYSTATUS after a type 7 header.
-                            strExConstraints.Append(" AND EXISTS ( SELECT STATUS_VIR.IDTRSVIR FROM " & m_strStatusTab & " STATUS_VIR WHERE STATUS_VIR.STATUS = VIR.STATUS ")
+                            strExConstraints.Append(" AND EXISTS ( SELECT STATUS_VIR.IDTRSVIR FROM " & m_strStatusTab & " STATUS_VIR WHERE STATUS_VIR.IDTRSVIR = VIR.IDTRSVIR AND STATUS_VIR.STATUS = VIR.STATUS ")
                             If Dsn_FiType = 2 Then
                                 If iVal < 0 Then
                                     strExConstraints.Append(" AND trunc(STATUS_VIR.STATUS_DATE) ")
