@@ -65,11 +65,13 @@ Partial Public Class ImplEXP
                         p_objField.Add("841", "{fn concat ({fn concat ({fn concat (ICS.COUNTRY,ICS.KEYCTRL)},ICS.CODE)},ICS.IDCREAN)} AS CREAN_ICS")
                         p_objField.Add("851", "MDTEUTILSDDLAST.SEQ")
                         ' Dsn_FiType picks the SQL dialect: 1 gets T-SQL forms (convert, the dbo.
-                        ' schema prefix) and every other value gets TO_CHAR. Style 101 and
-                        ' 'MM/DD/YYYY' both give month-first text, so the exported string has the
-                        ' same shape on either database.
+                        ' schema prefix), 3 gets DATE_FORMAT and every other value gets TO_CHAR.
+                        ' Style 101, '%m/%d/%Y' and 'MM/DD/YYYY' all give month-first text, so the
+                        ' exported string has the same shape on every database.
                         If Dsn_FiType = 1 Then
                             p_objField.Add("852", "convert(varchar,MDTEUTILSDDLAST.DATECREA,101) AS DATECREA")
+                        ElseIf Dsn_FiType = 3 Then
+                            p_objField.Add("852", "DATE_FORMAT(MDTEUTILSDDLAST.DATECREA, '%m/%d/%Y') AS DATECREA")
                         Else
                             p_objField.Add("852", "TO_CHAR(MDTEUTILSDDLAST.DATECREA, 'MM/DD/YYYY') AS DATECREA")
                         End If
@@ -100,15 +102,18 @@ Partial Public Class ImplEXP
                         ' The IBAN is built as bank country + check key from CALCULCLEIBAN + RIB,
                         ' e.g. "FR" + "76" + RIB. The function is called with the dbo. prefix only
                         ' under T-SQL, so there it has to live in that schema, and elsewhere it is
-                        ' called unqualified.
-                        p_objField.Add("816", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,dbo.CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,BENEF.BENEF_RIB))},BENEF.BENEF_RIB)} AS PAYOR_IBANACCT")
+                        ' called unqualified. For the listed countries the BIC's bank code goes
+                        ' before the RIB, as for key 221.
+                        p_objField.Add("816", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,dbo.CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN len(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END))},CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN len(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END)} AS PAYOR_IBANACCT")
                     Else
-                        p_objField.Add("816", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,BENEF.BENEF_RIB))},BENEF.BENEF_RIB)} AS PAYOR_IBANACCT")
+                        p_objField.Add("816", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN length(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END))},CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN length(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END)} AS PAYOR_IBANACCT")
                     End If
 
                     p_objField.Add("817", "MDTMASTER.RECURRENCE")
                     If Dsn_FiType = 1 Then
                         p_objField.Add("818", "convert(varchar,MDTMASTER.DATE_SIGN,101) AS DATE_SIGN")
+                    ElseIf Dsn_FiType = 3 Then
+                        p_objField.Add("818", "DATE_FORMAT(MDTMASTER.DATE_SIGN, '%m/%d/%Y') AS DATE_SIGN")
                     Else
                         p_objField.Add("818", "TO_CHAR(MDTMASTER.DATE_SIGN, 'MM/DD/YYYY') AS DATE_SIGN")
                     End If
@@ -116,6 +121,8 @@ Partial Public Class ImplEXP
                     p_objField.Add("828", "MDTMASTER.DATE_MIGR_FLAG")
                     If Dsn_FiType = 1 Then
                         p_objField.Add("829", "convert(varchar,MDTMASTER.DATE_MIGR,101) AS DATE_MIGR")
+                    ElseIf Dsn_FiType = 3 Then
+                        p_objField.Add("829", "DATE_FORMAT(MDTMASTER.DATE_MIGR, '%m/%d/%Y') AS DATE_MIGR")
                     Else
                         p_objField.Add("829", "TO_CHAR(MDTMASTER.DATE_MIGR, 'MM/DD/YYYY') AS DATE_MIGR")
                     End If
@@ -145,6 +152,8 @@ Partial Public Class ImplEXP
                     p_objField.Add("1006", "MDTEUTILSDD.REFTRN")
                     If Dsn_FiType = 1 Then
                         p_objField.Add("1007", "convert(varchar,MDTEUTILSDD.DATEUTIL,101) AS DATEUTIL")
+                    ElseIf Dsn_FiType = 3 Then
+                        p_objField.Add("1007", "DATE_FORMAT(MDTEUTILSDD.DATEUTIL, '%m/%d/%Y') AS DATEUTIL")
                     Else
                         p_objField.Add("1007", "TO_CHAR(MDTEUTILSDD.DATEUTIL, 'MM/DD/YYYY') AS DATEUTIL")
                     End If
@@ -351,6 +360,8 @@ Partial Public Class ImplEXP
                 p_objField.Add("717", "MANDAT.RECURRENCE")
                 If Dsn_FiType = 1 Then
                     p_objField.Add("718", "convert(varchar,MANDAT.DATE_SIGN,101) AS DATE_SIGN")
+                ElseIf Dsn_FiType = 3 Then
+                    p_objField.Add("718", "DATE_FORMAT(MANDAT.DATE_SIGN, '%m/%d/%Y') AS DATE_SIGN")
                 Else
                     p_objField.Add("718", "TO_CHAR(MANDAT.DATE_SIGN, 'MM/DD/YYYY') AS DATE_SIGN")
                 End If
@@ -358,6 +369,8 @@ Partial Public Class ImplEXP
                 p_objField.Add("726", "MANDAT.DATE_MIGR_FLAG")
                 If Dsn_FiType = 1 Then
                     p_objField.Add("727", "convert(varchar,MANDAT.DATE_MIGR,101) AS DATE_MIGR")
+                ElseIf Dsn_FiType = 3 Then
+                    p_objField.Add("727", "DATE_FORMAT(MANDAT.DATE_MIGR, '%m/%d/%Y') AS DATE_MIGR")
                 Else
                     p_objField.Add("727", "TO_CHAR(MANDAT.DATE_MIGR, 'MM/DD/YYYY') AS DATE_MIGR")
                 End If
@@ -390,6 +403,8 @@ Partial Public Class ImplEXP
                 ' REQ 5199
                 If Dsn_FiType = 1 Then
                     p_objField.Add("718", "convert(varchar,MANDAT.DATE_SIGN,101) AS DATE_SIGN")
+                ElseIf Dsn_FiType = 3 Then
+                    p_objField.Add("718", "DATE_FORMAT(MANDAT.DATE_SIGN, '%m/%d/%Y') AS DATE_SIGN")
                 Else
                     p_objField.Add("718", "TO_CHAR(MANDAT.DATE_SIGN, 'MM/DD/YYYY') AS DATE_SIGN")
                 End If
@@ -398,6 +413,8 @@ Partial Public Class ImplEXP
                     ' space they match the TO_CHAR 'MM/DD/YYYY HH24:MI:SS' form in the other
                     ' branch.
                     p_objField.Add("719", "convert(varchar,MANDAT.DATE_TIME_CREA,101) + ' ' + convert(varchar,MANDAT.DATE_TIME_CREA,108) AS DATE_TIME_CREA")
+                ElseIf Dsn_FiType = 3 Then
+                    p_objField.Add("719", "DATE_FORMAT(MANDAT.DATE_TIME_CREA, '%m/%d/%Y %H:%i:%s') AS DATE_TIME_CREA")
                 Else
                     p_objField.Add("719", "TO_CHAR(MANDAT.DATE_TIME_CREA, 'MM/DD/YYYY HH24:MI:SS') AS DATE_TIME_CREA")
                 End If
@@ -405,6 +422,8 @@ Partial Public Class ImplEXP
                     ' DATELASTMDF comes from MANDATHST.DATE_TIME_CREA, the creation time of the
                     ' history row, not from MANDAT.
                     p_objField.Add("720", "convert(varchar,MANDATHST.DATE_TIME_CREA,101) + ' ' + convert(varchar,MANDATHST.DATE_TIME_CREA,108) AS DATELASTMDF")
+                ElseIf Dsn_FiType = 3 Then
+                    p_objField.Add("720", "DATE_FORMAT(MANDATHST.DATE_TIME_CREA, '%m/%d/%Y %H:%i:%s') AS DATELASTMDF")
                 Else
                     p_objField.Add("720", "TO_CHAR(MANDATHST.DATE_TIME_CREA, 'MM/DD/YYYY HH24:MI:SS') AS DATELASTMDF")
                 End If
@@ -416,6 +435,8 @@ Partial Public Class ImplEXP
                 p_objField.Add("726", "MANDAT.DATE_MIGR_FLAG")
                 If Dsn_FiType = 1 Then
                     p_objField.Add("727", "convert(varchar,MANDAT.DATE_MIGR,101) AS DATE_MIGR")
+                ElseIf Dsn_FiType = 3 Then
+                    p_objField.Add("727", "DATE_FORMAT(MANDAT.DATE_MIGR, '%m/%d/%Y') AS DATE_MIGR")
                 Else
                     p_objField.Add("727", "TO_CHAR(MANDAT.DATE_MIGR, 'MM/DD/YYYY') AS DATE_MIGR")
                 End If
