@@ -48,6 +48,7 @@ Partial Public Class ImplEXP
             HSHFieldname.Add("mdtcompxbe", "")
             HSHFieldname.Add("ics", "")
             HSHFieldname.Add("icscompxbe", "")
+            HSHFieldname.Add("use", "")
             For Each xmlCurrentNode In xmlListe
                 For intCount = 0 To xmlCurrentNode.ChildNodes.Count - 1
                     ' An element whose first child is a CDATA section is a field definition. Any
