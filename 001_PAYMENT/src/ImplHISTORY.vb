@@ -1616,7 +1616,7 @@ Public Class ImplHISTORY
                 Else
                     l_strSQLCmd.Append(l_Field)
                     l_strSQLCmd.Append("=")
-                    l_strSQLCmd.Append(l_ID)
+                    l_strSQLCmd.Append(FormatSqlNumber(l_ID))
                     l_strSQLCmd.Append(")")
                 End If
                 l_objCommand.CommandText = l_strSQLCmd.ToString()
@@ -1661,7 +1661,7 @@ Public Class ImplHISTORY
                 Else
                     l_strSQLCmd.Append(l_Field)
                     l_strSQLCmd.Append("=")
-                    l_strSQLCmd.Append(l_ID)
+                    l_strSQLCmd.Append(FormatSqlNumber(l_ID))
                 End If
                 l_objCommand.CommandText = l_strSQLCmd.ToString()
                 l_strSQLCmd.Remove(0, l_strSQLCmd.Length)
@@ -1681,7 +1681,7 @@ Public Class ImplHISTORY
             Else
                 l_strSQLCmd.Append(l_Field)
                 l_strSQLCmd.Append("=")
-                l_strSQLCmd.Append(l_ID)
+                l_strSQLCmd.Append(FormatSqlNumber(l_ID))
                 l_strSQLCmd.Append(")")
             End If
             l_objCommand.CommandText = l_strSQLCmd.ToString()
@@ -1729,7 +1729,7 @@ Public Class ImplHISTORY
             Else
                 l_strSQLCmd.Append(l_Field)
                 l_strSQLCmd.Append("=")
-                l_strSQLCmd.Append(l_ID)
+                l_strSQLCmd.Append(FormatSqlNumber(l_ID))
             End If
             l_objCommand.CommandText = l_strSQLCmd.ToString()
             l_strSQLCmd.Remove(0, l_strSQLCmd.Length)
@@ -1963,7 +1963,7 @@ Public Class ImplHISTORY
             If (Dsn_FiType = 1) Then
                 l_strSQLCmd.Append("SELECT TOP 1 * FROM TAB_SEMAPHORE WITH (TABLOCKX)")
             ElseIf (Dsn_FiType = 3) Then
-                l_strSQLCmd.Append("LOCK TABLES TAB_SEMAPHORE WRITE")
+                l_strSQLCmd.Append("LOCK TABLES TAB_SEMAPHORE WRITE,HST_TRF WRITE,EVENT WRITE")
             ElseIf (Dsn_FiType = 2) Then
                 l_strSQLCmd.Append("LOCK TABLE TAB_SEMAPHORE IN EXCLUSIVE MODE")
             End If
