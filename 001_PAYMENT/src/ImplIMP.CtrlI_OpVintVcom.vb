@@ -305,8 +305,8 @@ Partial Public Class ImplIMP
 
             ' The address becomes two SQL string literals separated by a comma. The first holds at
             ' most 70 characters and the second holds the rest, or null. With 100 characters the
-            ' result is N'<first 70>','<last 30>'. With exactly 70 characters the second literal
-            ' is ''.
+            ' result is N'<first 70>',N'<last 30>'. With exactly 70 characters the second literal
+            ' is N''.
             If p_strXmlPath.Contains("payment_advice/hold_information/address") Then
                 If Not String.IsNullOrEmpty(p_strValue) Then
                     If p_strValue.Length < 70 Then
@@ -314,7 +314,7 @@ Partial Public Class ImplIMP
                         ' original characters and not the escaped ones.
                         p_strValue = "N'" & p_strValue.Substring(0, p_strValue.Length).Replace("'", "''") & "',null"
                     Else
-                        p_strValue = "N'" & p_strValue.Substring(0, 70).Replace("'", "''") & "','" & p_strValue.Substring(70).Replace("'", "''") & "'"
+                        p_strValue = "N'" & p_strValue.Substring(0, 70).Replace("'", "''") & "',N'" & p_strValue.Substring(70).Replace("'", "''") & "'"
                     End If
                 End If
 
@@ -454,7 +454,7 @@ Partial Public Class ImplIMP
                     If p_strValue.Length < 70 Then
                         p_strValue = "N'" & p_strValue.Substring(0, p_strValue.Length).Replace("'", "''") & "',null"
                     Else
-                        p_strValue = "N'" & p_strValue.Substring(0, 70).Replace("'", "''") & "','" & p_strValue.Substring(70).Replace("'", "''") & "'"
+                        p_strValue = "N'" & p_strValue.Substring(0, 70).Replace("'", "''") & "',N'" & p_strValue.Substring(70).Replace("'", "''") & "'"
                     End If
                 End If
 
