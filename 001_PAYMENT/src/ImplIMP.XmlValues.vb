@@ -188,6 +188,7 @@ Partial Public Class ImplIMP
                         p_strValue = "32"
                     Case "RENT"
                         p_strValue = "33"
+                    Case "" 'Default value
                     Case Else
                         p_strValue = "10000"
                 End Select
