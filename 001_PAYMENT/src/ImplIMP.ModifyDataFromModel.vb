@@ -125,13 +125,16 @@ Partial Public Class ImplIMP
             If l_oRs.EOF Then
                 'Modèle non trouvé, pas de mise à jour.
                 If Gen_Rpt = True Then p_hwdFieldModFile.WriteLine("<item><label i=""IDS_IMPMOD_NOFOUND"">{0}</label><old/><new/></item>", p_strModelTemplate.ToString)
+                If Gen_Rpt = True Then p_hwdFieldModFile.WriteLine("</fmdf>")
+                l_oRs.Close()
+                l_oRs = Nothing
                 Exit Try
             End If
 
             ' The category is forced only when the order has none. An existing category is kept
             ' even when forcing is requested. p_objOldValRs must expose LIBELLE for the report
             ' line.
-            If (p_blnForceCat = True) AndAlso (String.IsNullOrEmpty(p_objOldValRs.Fields("IDCAT").Value.ToString) = True) Then
+            If (p_blnForceCat = True) AndAlso (String.IsNullOrEmpty(p_objOldValRs.Fields("IDCAT").Value.ToString) = True) AndAlso (String.IsNullOrEmpty(l_oRs.Fields("IDCAT").Value.ToString) = False) Then
                 If (Gen_Rpt = True) Then p_hwdFieldModFile.WriteLine("<item><label i=""IDS_PAY_CATEGORIE""/><old><![CDATA[{0}]]></old><new><![CDATA[{1}]]></new></item>", p_objOldValRs.Fields("LIBELLE").Value.ToString, l_oRs.Fields("LIBELLE").Value.ToString)
                 l_objValStr.Append("IDCAT = ")
                 l_objValStr.Append(l_oRs.Fields("IDCAT").Value.ToString)
