@@ -290,6 +290,7 @@ Partial Public Class ImplIMP
         Dim l_strSQLQuery As New System.Text.StringBuilder("", 2048)
         Dim l_strModelUsed As String = Nothing
         Dim l_blnModelFind As Boolean = False
+        Dim l_blnAnyModelFind As Boolean = False
         Dim l_objFieldMapping As New Hashtable
         Dim l_enumFieldMapping As IDictionaryEnumerator = Nothing
         Dim l_lngTransLevel As Integer = 0
@@ -354,6 +355,7 @@ Partial Public Class ImplIMP
                     m_GetImportModel(l_oCmd, l_oRs, p_strVirType, l_strModelUsed, l_blnModelFind)
                     ' Application du modèle associé au resultat de la detection
                     If l_blnModelFind Then
+                        l_blnAnyModelFind = True
                         If Gen_Rpt Then
                             l_objWriteStream.WriteLine("<modelused id=""{0}""><![CDATA[{1}]]></modelused>", l_oRs.Fields("IDTRSVIR").Value.ToString(), l_strModelUsed)
                         End If
@@ -387,7 +389,7 @@ Partial Public Class ImplIMP
             l_oCn = Nothing
 
             ' le return est à TRUE quand un modèle est utilisé et trouvé
-            ImplEnrichment = l_blnModelFind
+            ImplEnrichment = l_blnAnyModelFind
 
         Catch ex As Exception
             If l_objWriteStream IsNot Nothing Then
