@@ -245,11 +245,12 @@ Partial Public Class ImplIMP
             Return False
         End If
         'Contrôle de la date
-        If Not Integer.TryParse(p_strVal.Substring(6, 4), l_intPart) Or _
-           Not Integer.TryParse(p_strVal.Substring(0, 2), l_intPart) Or _
+        If p_strVal Is Nothing OrElse p_strVal.Length < 10 OrElse _
+           Not Integer.TryParse(p_strVal.Substring(6, 4), l_intPart) OrElse _
+           Not Integer.TryParse(p_strVal.Substring(0, 2), l_intPart) OrElse _
            Not Integer.TryParse(p_strVal.Substring(3, 2), l_intPart) Then
-            ' Only the digits are checked here. A value shorter than ten characters makes
-            ' Substring throw, and out-of-range parts are left to the database, where a failing
+            ' Only the digits are checked here. A value shorter than ten characters is
+            ' rejected, and out-of-range parts are left to the database, where a failing
             ' query is rejected by the catch below.
             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_ERREUR_DE_R", "", p_hwdRjFile, p_strType)
             Return l_ctrlDateJ_L
@@ -306,10 +307,12 @@ Partial Public Class ImplIMP
         ElseIf CInt(l_rs("VIR_MODE").Value) = 2 Then
             p_hashVal("VIR_MODE") = "2"
         Else
+            l_rs.Close()
             l_rs = Nothing
             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_OPDATE_INF_DATE_J", "", p_hwdRjFile, p_strType)
             Return l_ctrlDateJ_L
         End If
+        l_rs.Close()
         l_rs = Nothing
         l_ctrlDateJ_L = False
         Return l_ctrlDateJ_L
