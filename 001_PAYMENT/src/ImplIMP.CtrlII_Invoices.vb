@@ -176,7 +176,7 @@ Partial Public Class ImplIMP
                             End If
 
                             Select Case l_strTypeXml
-                                Case "DISP", "FXDR", "PUOR", "RADM", "RPIN", "SCORE"
+                                Case "DISP", "FXDR", "PUOR", "RADM", "RPIN", "SCOR"
 
                                 Case Else
                                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_XMLTYPEPAYEE_INVALID", l_strTypeXml, p_hwdRjFile, p_strVirType)
@@ -448,6 +448,7 @@ Partial Public Class ImplIMP
             ' The stack trace is appended only while WriteStackTrace is still False, and setting
             ' it keeps later errors to the message alone.
             FreeDbContext(l_oRs, Nothing, Nothing, 0)
+            l_oRs = Nothing
             If Not WriteStackTrace Then
                 WriteStackTrace = True
                 RaiseComException("[3016]" & ex.Message & "<!--" & ex.StackTrace & "-->")
@@ -457,6 +458,12 @@ Partial Public Class ImplIMP
             Exit Sub
         Finally
 
+            If Not l_oRs Is Nothing Then
+                If (l_oRs.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+                    l_oRs.Close()
+                End If
+                l_oRs = Nothing
+            End If
             l_stQuery = Nothing
             l_strTypeFactTran = vbNullString
             l_strDateSais = vbNullString
