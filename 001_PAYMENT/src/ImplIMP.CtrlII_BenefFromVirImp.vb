@@ -416,7 +416,7 @@ Partial Public Class ImplIMP
                     p_blnError = True
                     Exit Sub
                 End If
-                Select Case l_strFieldValue
+                Select Case l_hshValToInsertUpdate.Item("BANK_ID_OTHER_TYPE").ToString
                     Case "26", "28", "31", "33"
                         If l_strFieldValue.Length > 4 Then
                             'Contenu du champ AU trop long (4 car. max)
