@@ -2300,7 +2300,11 @@ Partial Public Class ImplIMP : Inherits BASE
             If GetValueProfilEx(Service_Name, Dsn_App, m_strProformName, "vdurldoc", 0) = 1 Then
                 ' vdurldoc must be exactly 1. This step runs after the insert because it needs
                 ' m_lngIdTrsVir.
+                p_blnSuccess = True
                 m_CtrlII_urlvir(p_oCmd, p_hashVal, "vdom", m_lngIdTrsVir, p_hwdRjFile, p_blnSuccess, p_i)
+                If Not p_blnSuccess Then
+                    Exit Sub
+                End If
             End If
 
             ' Structured invoices also need the new row id. The table maps the vx* names to this
@@ -2345,6 +2349,12 @@ Partial Public Class ImplIMP : Inherits BASE
         Finally
             ' Finally also runs on every Exit Sub, so these resets happen for rejected lines as
             ' well.
+            If m_oRs IsNot Nothing Then
+                If m_oRs.State = ObjectStateEnum.adStateOpen Then
+                    m_oRs.Close()
+                End If
+                m_oRs = Nothing
+            End If
             m_enumerator = Nothing
             m_SbFields = Nothing
             m_SbValues = Nothing
