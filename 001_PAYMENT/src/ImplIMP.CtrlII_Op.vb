@@ -73,7 +73,7 @@ Partial Public Class ImplIMP : Inherits BASE
                     Exit Sub
                 End Try
 
-                If (l_rs.Fields("NAME_CP").Value Is DBNull.Value) Then
+                If (l_rs.EOF OrElse l_rs.Fields("NAME_CP").Value Is DBNull.Value) Then
                     l_rs.Close()
                     l_rs = Nothing
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_PAYEUR_NOT_DONORDRE", "", p_hwdRjFile, "op")
@@ -139,6 +139,8 @@ Partial Public Class ImplIMP : Inherits BASE
 
             If l_rs.EOF Then
                 'La catégorie n'existe pas
+                l_rs.Close()
+                l_rs = Nothing
                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CATEGORIE_DE_TRA", "", p_hwdRjFile, "op")
                 p_blnSuccess = False
                 Exit Sub
@@ -168,6 +170,8 @@ Partial Public Class ImplIMP : Inherits BASE
                 ' is rejected as inactive.
                 If Not (l_rs.Fields("VALIDTIERS").Value Is System.DBNull.Value) AndAlso CType(l_rs.Fields("VALIDTIERS").Value, Integer) = 0 Then
                     ' Bénéficiaire pas actif
+                    l_rs.Close()
+                    l_rs = Nothing
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_PAYE_NON_ACTIF", "", p_hwdRjFile, "op")
                     p_blnSuccess = False
                     Exit Sub
@@ -202,6 +206,8 @@ Partial Public Class ImplIMP : Inherits BASE
 
                 If (l_rs.EOF) Then
                     'I.5 - IDS_DONNEUR_DOR : Le donneur d'ordre n'existe pas
+                    l_rs.Close()
+                    l_rs = Nothing
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_DONNEUR_DOR", "", p_hwdRjFile, "op")
                     p_blnSuccess = False
                     Exit Sub
@@ -312,6 +318,8 @@ Partial Public Class ImplIMP : Inherits BASE
 
             If (l_rs.EOF) Then
                 'I.9 - IDS_PAYEUR_INEX : Le payeur n'existe pas
+                l_rs.Close()
+                l_rs = Nothing
                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_PAYEUR_INEX", "", p_hwdRjFile, "op")
                 p_blnSuccess = False
                 Exit Sub
@@ -341,6 +349,8 @@ Partial Public Class ImplIMP : Inherits BASE
             If (l_rs.EOF) Then
                 'On utilise le même message que le cas d'un compte à créditer inexistant
                 'I.10 - IDS_COMPTE_A_DEBIT : Le compte à débiter n'existe pas
+                l_rs.Close()
+                l_rs = Nothing
                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_COMPTE_A_DEBIT", "", p_hwdRjFile, "op")
                 p_blnSuccess = False
                 Exit Sub
@@ -350,6 +360,8 @@ Partial Public Class ImplIMP : Inherits BASE
                 If (CType(l_rs.Fields("TYPE_TRANSACTION").Value, Integer) <> 2 AndAlso CType(l_rs.Fields("TYPE_TRANSACTION").Value, Integer) <> 3) Then
                     ' le compte trouvé n'est pas utilisable pour cette opération
                     'I.11 - IDS_CPTDB_TYPE : Le compte à débiter n'a pas un type qui autorise les débits
+                    l_rs.Close()
+                    l_rs = Nothing
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CPTDB_TYPE", "", p_hwdRjFile, "op")
                     p_blnSuccess = False
                     Exit Sub
@@ -357,6 +369,8 @@ Partial Public Class ImplIMP : Inherits BASE
 
                 If (CType(l_rs.Fields("CATEGORIE_COMPTE").Value, Integer) <> 2) Then
                     'I.12 - IDS_TYPECPT_INC : Le compte à débiter a un type qui n'est pas une catégorie 2
+                    l_rs.Close()
+                    l_rs = Nothing
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_TYPECPT_INC", "", p_hwdRjFile, "op")
                     p_blnSuccess = False
                     Exit Sub
@@ -365,6 +379,8 @@ Partial Public Class ImplIMP : Inherits BASE
                 If (CType(l_rs.Fields("AS_TRANSITION_CPTE").Value, Integer) = 0) Then
                     'Le compte n'est pas un compte d'impayés
                     'IDS_NOT_ACCT_TRANSI : Erreur: le compte n'est pas un compte de transition
+                    l_rs.Close()
+                    l_rs = Nothing
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_NOT_ACCT_TRANSI", "", p_hwdRjFile, "op")
                     p_blnSuccess = False
                     Exit Sub
