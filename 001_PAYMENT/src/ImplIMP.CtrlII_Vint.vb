@@ -26,6 +26,7 @@ Partial Public Class ImplIMP
         Dim m_CodeResult As Integer
         Dim m_blnDtoutliers As Boolean = False
         Dim m_lValMax As Integer
+        Dim m_dblValue As Double
         Dim m_i As Integer
         Dim m_intBeneficiaryMaxLength As Integer = 0
         Dim m_blnIsBEseriesFilled(12) As Boolean
@@ -648,7 +649,11 @@ Partial Public Class ImplIMP
                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_DE_", "", p_hwdRjFile, "vint")
                 Exit Sub
             Else
-                m_strValue = CDbl(m_strValue).ToString
+                If Not Double.TryParse(m_strValue, NumberStyles.Any, CultureInfo.CurrentCulture, m_dblValue) Then
+                    m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_DE_T", "", p_hwdRjFile, "vint")
+                    Exit Sub
+                End If
+                m_strValue = m_dblValue.ToString
                 If m_strValue.Length > m_lValMax Then
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_LONGUEUR_MO", m_lValMax.ToString, p_hwdRjFile, "vint")
                     Exit Sub
@@ -801,7 +806,7 @@ Partial Public Class ImplIMP
                         End If
                     Case "5"
                         If GetValueProfilEx(Service_Name, Dsn_App, m_strHostCode, "Vifeesagreement", "NO") = "NO" Then
-                            m_GenXmlRptRejet(p_i, p_hashVal, "IDS_IMPUTATION_DES", "", p_hwdRjFile, "vdom")
+                            m_GenXmlRptRejet(p_i, p_hashVal, "IDS_IMPUTATION_DES", "", p_hwdRjFile, "vint")
                             p_blnSuccess = False
                             Exit Sub
                         End If
@@ -1068,7 +1073,11 @@ Partial Public Class ImplIMP
             Select Case p_hashVal.Item("ACHAT_PREALABLE").ToString
                 Case "1"
                     m_lValMax = GetValueProfilEx(Service_Name, Dsn_App, m_strHostCode, "Vitauxdechange", 0)
-                    m_strValue = CDbl(p_hashVal.Item("TAUX_CHANGE")).ToString
+                    If Not Double.TryParse(p_hashVal.Item("TAUX_CHANGE").ToString, NumberStyles.Any, CultureInfo.CurrentCulture, m_dblValue) Then
+                        m_GenXmlRptRejet(p_i, p_hashVal, "IDS_TAUX_DE_CHANG", "", p_hwdRjFile, "vint")
+                        Exit Sub
+                    End If
+                    m_strValue = m_dblValue.ToString
                     If m_strValue.Length > m_lValMax Then
                         m_GenXmlRptRejet(p_i, p_hashVal, "IDS_LONGUEUR_TA", m_lValMax.ToString, p_hwdRjFile, "vint")
                         Exit Sub
@@ -1844,7 +1853,7 @@ Partial Public Class ImplIMP
                             End If
                         Next
                         If GetValueProfilEx(Service_Name, Dsn_App, m_strHostCode, "ViBEseries", 0) - 1 < 11 Then
-                            For m_i = GetValueProfilEx(Service_Name, Dsn_App, m_strHostCode, "ViBEseries", 0) - 1 To 11
+                            For m_i = GetValueProfilEx(Service_Name, Dsn_App, m_strHostCode, "ViBEseries", 0) To 11
                                 p_hashVal.Item("MOTIF_ECO" & (m_i + 1).ToString) = ""
                                 p_hashVal.Item("AMOUNT" & (m_i + 1).ToString) = ""
                                 p_hashVal.Item("DATE" & (m_i + 1).ToString) = ""
@@ -2401,6 +2410,7 @@ Partial Public Class ImplIMP
 
         Catch ex As Exception
             FreeDbContext(m_rsTmp, Nothing, Nothing, 0)
+            m_rsTmp = Nothing
             If Not WriteStackTrace Then
                 WriteStackTrace = True
                 RaiseComException("[3010]" & ex.Message & "<!--" & ex.StackTrace & "-->")
@@ -2409,6 +2419,8 @@ Partial Public Class ImplIMP
             End If
             Exit Sub
         Finally
+            If m_rsTmp IsNot Nothing AndAlso m_rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then m_rsTmp.Close()
+            m_rsTmp = Nothing
             m_hashEnum = Nothing
             m_sbColumns = Nothing
             m_sbValues = Nothing
