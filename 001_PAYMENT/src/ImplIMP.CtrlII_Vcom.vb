@@ -1362,7 +1362,7 @@ Partial Public Class ImplIMP
                             p_blnSuccess = False
                             Exit Sub
                         Else
-                            If AmountToDbl(strMtFactFactTmp) - AmountToDbl(strMtPayeFactTmp) <> AmountToDbl(strMsg) Then
+                            If CDec(AmountToDbl(strMtFactFactTmp)) - CDec(AmountToDbl(strMtPayeFactTmp)) <> CDec(AmountToDbl(strMsg)) Then
                                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_ECAR", "", p_hwdRjFile, "vcom")
                                 p_blnSuccess = False
                                 Exit Sub
@@ -1539,6 +1539,8 @@ Partial Public Class ImplIMP
                 RaiseComException("[3017]" + ex.Message)
             End If
         Finally
+            If oRs IsNot Nothing AndAlso oRs.State = ADODB.ObjectStateEnum.adStateOpen Then oRs.Close()
+            oRs = Nothing
             enuHash = Nothing
             sbInsCol = Nothing
             sbInsVal = Nothing
