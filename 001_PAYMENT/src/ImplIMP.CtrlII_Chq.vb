@@ -881,6 +881,10 @@ Partial Public Class ImplIMP
                 RaiseComException("[3014]" & ex.Message)
             End If
         Finally
+            If Not l_rstTmp Is Nothing AndAlso (l_rstTmp.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+                l_rstTmp.Close()
+            End If
+            l_rstTmp = Nothing
             l_hashTraverse = Nothing
             l_strSQLFields = Nothing
             l_strSQLValues = Nothing
