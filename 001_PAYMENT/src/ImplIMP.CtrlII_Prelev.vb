@@ -1573,6 +1573,7 @@ Partial Public Class ImplIMP
                     'If strictCtrl is true, configuration param, throw exception.
                     If m_blnStrictCtrl AndAlso Not String.IsNullOrEmpty(p_hashVal("ECO_MOTIF").ToString) Then
                         m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MOTIF_ECONOMI", "", p_hwdRjFile, "vint")
+                        p_blnSuccess = False
                         Exit Sub
                     Else
                         ' Without strict control, any supplied reason is discarded.
@@ -1715,6 +1716,8 @@ Partial Public Class ImplIMP
             'Page fichier rejet exception
             Exit Sub
         Finally
+            If l_rs IsNot Nothing AndAlso l_rs.State = ObjectStateEnum.adStateOpen Then l_rs.Close()
+            l_rs = Nothing
             l_hashIndex = Nothing
             l_strLev = Nothing
             l_strVal = Nothing
