@@ -80,6 +80,7 @@ Partial Public Class ImplIMP
             p_hwdXmlRejectFile.WriteLine("<payment i=""" & p_i.ToString & """>" & l_xmldoc.SelectSingleNode("//payment").InnerXml.ToString & "</payment>")
             l_xmldoc = Nothing
             If (p_iImpOpt = 1) Then ' same rm batch
+                l_objRsXml.Close()
                 p_hwdXmlRejectFile.WriteLine("<all>")
                 l_strBfr.Append("SELECT XML FROM PAYIMPXML WHERE ")
                 l_strBfr.Append(l_strVirFieldKey)
@@ -107,6 +108,7 @@ Partial Public Class ImplIMP
                 p_hwdXmlRejectFile.WriteLine("</all>")
             End If
             If (p_iImpOpt = 2) Then ' same batch
+                l_objRsXml.Close()
                 p_hwdXmlRejectFile.WriteLine("<all>")
                 l_strBfr.Append("SELECT XML FROM PAYIMPXML WHERE ")
                 l_strBfr.Append(l_strVirFieldKey)
@@ -164,6 +166,7 @@ Partial Public Class ImplIMP
             ' Unlike m_FillXmlRjFileRM, option 1 here lists the whole batch, and there is no
             ' option 2.
             If (p_iImpOpt = 1) Then ' same batch
+                l_objRsXml.Close()
                 p_hwdXmlRejectFile.WriteLine("<all>")
                 l_strBfr.Append("SELECT XML FROM PAYIMPXML WHERE ")
                 l_strBfr.Append(l_strVirFieldKey)
