@@ -1039,12 +1039,14 @@ Partial Public Class ImplIMP
                 If rsTmp.EOF Then
                     ' Libellé de Groupe donné valide inexistant
                     Me.m_BenefRptRej(p_oHashBenefValue, p_hwdRptRejectFile, p_intI, "IDS_GROUPE_DE_B", "", p_iNbOfRej)
+                    FreeDbContext(rsTmp, Nothing, Nothing, BaseCnx.impBdd)
                     Exit Try
                 Else
                     ' The group label is replaced by its IDGRP taken from the database, so from
                     ' here on the record holds the group identifier, not the text.
                     p_oHashBenefValue("BENEFICIARY_GROUP") = rsTmp.Fields("IDGRP").Value
                 End If
+                rsTmp.Close()
                 rsTmp = Nothing
             End If
 
@@ -1068,6 +1070,7 @@ Partial Public Class ImplIMP
                             If rsTmp.EOF Then
                                 ' Niveau de droit utilisateur insuffisant
                                 Me.m_BenefRptRej(p_oHashBenefValue, p_hwdRptRejectFile, p_intI, "IDS_NIV_DROIT_INSU", "", p_iNbOfRej)
+                                FreeDbContext(rsTmp, Nothing, Nothing, BaseCnx.impBdd)
                                 ' With insufficient rights the method returns False straight away,
                                 ' skipping the remaining checks.
                                 Exit Function
@@ -1118,14 +1121,17 @@ Partial Public Class ImplIMP
                         If rsTmp.EOF Then
                             ' Le centre de paiement disponible valide est inexistant
                             Me.m_BenefRptRej(p_oHashBenefValue, p_hwdRptRejectFile, p_intI, "IDS_ENTITE_INEX", "", p_iNbOfRej)
+                            FreeDbContext(rsTmp, Nothing, Nothing, BaseCnx.impBdd)
                             Exit Try
                         ElseIf rsTmp.Fields("NAME_CP").Value Is DBNull.Value Then
                             ' Le centre de paiement disponible valide n'est pas rattaché à un centre de paiement
                             Me.m_BenefRptRej(p_oHashBenefValue, p_hwdRptRejectFile, p_intI, "IDS_ENTITE_RATTACH", "", p_iNbOfRej)
+                            FreeDbContext(rsTmp, Nothing, Nothing, BaseCnx.impBdd)
                             Exit Try
                         ElseIf String.Compare(Me.Entity_Name, rsTmp.Fields("NAME_CP").Value.ToString.Trim) <> 0 Then
                             ' Le centre de paiement disponible valide n'est pas rattaché à ce centre de paiement
                             Me.m_BenefRptRej(p_oHashBenefValue, p_hwdRptRejectFile, p_intI, "IDS_ENTITE_RATTACH", "", p_iNbOfRej)
+                            FreeDbContext(rsTmp, Nothing, Nothing, BaseCnx.impBdd)
                             Exit Try
                         End If
                         ' The recordset is released before the next code in the list reuses rsTmp.
@@ -1193,6 +1199,7 @@ Partial Public Class ImplIMP
                 If m_iCanUpdateBenefFromMdtheque = 3 Then
                     'This beneficiary already exists, only an update is possible using KYC module
                     Me.m_BenefRptRej(p_oHashBenefValue, p_hwdRptRejectFile, p_intI, "IDS_UPDATE_FROM_MDTHEQUE", "", p_iNbOfRej)
+                    FreeDbContext(rsTmp, Nothing, Nothing, BaseCnx.impBdd)
                     Exit Try
                 End If
 
@@ -1209,9 +1216,11 @@ Partial Public Class ImplIMP
                 If m_iCanCreateBenefFromMdtheque = 3 Then
                     'This beneficiary does not exists, only an update is possible using KYC module
                     Me.m_BenefRptRej(p_oHashBenefValue, p_hwdRptRejectFile, p_intI, "IDS_CREATE_FROM_MDTHEQUE", "", p_iNbOfRej)
+                    FreeDbContext(rsTmp, Nothing, Nothing, BaseCnx.impBdd)
                     Exit Try
                 ElseIf m_iCanUpdateBenefFromRCD = 1 Then
                     Me.m_BenefRptRej(p_oHashBenefValue, p_hwdRptRejectFile, p_intI, "IDS_CREATE_FROM_RCD", "", p_iNbOfRej)
+                    FreeDbContext(rsTmp, Nothing, Nothing, BaseCnx.impBdd)
                     Exit Try
                 End If
             End If
