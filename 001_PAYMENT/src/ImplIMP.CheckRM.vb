@@ -121,6 +121,7 @@ Partial Public Class ImplIMP
                     & """ description=""" & objRs.Fields("APP_DESC").Value.ToString & """>")
                 End If
             End If
+            objRs.Close()
             objRs = Nothing
 
             objCommand.CommandText = "SELECT MODREJRM FROM OPT_IMPORT1 WHERE VPNAME = '" & strVpName & "'"
@@ -133,6 +134,7 @@ Partial Public Class ImplIMP
             Else
                 sModRejRm = 0
             End If
+            objRs.Close()
             objRs = Nothing
 
             ' Chargement de la valeur du Controle du BIC (depuis la Table CTRLKEY)
@@ -234,7 +236,8 @@ Partial Public Class ImplIMP
                     & " GROUP BY REMISE.IDREMISE,REMISE.LIB_REMISE) RM " _
                     & "WHERE VIR_TMP.VPNAME = '" & strVpName & "' " _
                     & "AND VIR_TMP.IDBATCH = " & p_lngIdBatch.ToString() & " " _
-                    & "AND VIR_TMP.IDREMISE = RM.IDREMISE "
+                    & "AND VIR_TMP.IDREMISE = RM.IDREMISE " _
+                    & "ORDER BY RM.IDREMISE"
 
                 objRs = objCommand.Execute
                 ' In mode 2, one transaction covers the whole file. i keeps the value returned by
@@ -265,10 +268,10 @@ Partial Public Class ImplIMP
                             End If
                             If Gen_Rpt Then
                                 p_hwdRptRejectFile.WriteLine("<rejrm i=""" & lngIdRemise.ToString _
-                                & """ r=""" & objRs.Fields("LIB_REMISE").Value.ToString _
+                                & """ r=""" & System.Security.SecurityElement.Escape(objRs.Fields("LIB_REMISE").Value.ToString) _
                                 & """ n=""" & objRs.Fields("NUMTRN").Value.ToString & """>")
                                 p_hwdRptSuccessFile.WriteLine("<sucrm i=""" & lngIdRemise.ToString _
-                                & """ r=""" & objRs.Fields("LIB_REMISE").Value.ToString _
+                                & """ r=""" & System.Security.SecurityElement.Escape(objRs.Fields("LIB_REMISE").Value.ToString) _
                                 & """ n=""" & objRs.Fields("NUMTRN").Value.ToString & """>")
                             End If
                             boolFlagRemise = True
