@@ -451,9 +451,11 @@ Partial Public Class ImplIMP
 
         ImplCheckErr = 0
 
+        Dim objXml As SERVEROBRLib.FastXmlFileClass = Nothing
+
         Try
             'Ouvre le fichier avec le navigateur XML
-            Dim objXml As New SERVEROBRLib.FastXmlFileClass
+            objXml = New SERVEROBRLib.FastXmlFileClass
 
             objXml.SetDoc(p_strXmlRejectFile)
 
@@ -465,6 +467,12 @@ Partial Public Class ImplIMP
             ImplCheckErr = nbTransactionsRejetees
 
         Catch ex As Exception
+            If objXml IsNot Nothing Then
+                Try
+                    objXml.CloseDoc()
+                Catch
+                End Try
+            End If
             If Not WriteStackTrace Then
                 WriteStackTrace = True
                 RaiseComException("[3041]" & ex.Message & "<!--" & ex.StackTrace & "-->")
