@@ -447,7 +447,7 @@ Partial Public Class ImplIMP
                                 sbQuery.Remove(0, sbQuery.Length)
                                 rsTemp = p_oCmd.Execute(, , CommandTypeEnum.adCmdUnspecified)
                                 If Not rsTemp.EOF Then
-                                    rsTemp = Nothing
+                                    FreeDbContext(rsTemp, Nothing, Nothing, 0)
                                     sbQuery.Append("UPDATE BENEF SET VALIDTIERS = 1,STATUS_ACTION = 1001 WHERE BENEF_NAME = N'")
                                     sbQuery.Append(p_oHashBenefValue.Item("BENEF_NAME").ToString.Replace("'", "''")) '12207
                                     sbQuery.Append("' AND VPNAME = '")
