@@ -263,9 +263,11 @@ Partial Public Class ImplIMP
         Finally
             FreeDbContext(l_oRecordSet, l_cmdBenef, l_oConnBenef, l_ITransactInitialized)
             If Not l_hwdRptRejectFile Is Nothing Then
+                l_hwdRptRejectFile.Close()
                 l_hwdRptRejectFile = Nothing
             End If
             If Not l_hwdRptSuccessFile Is Nothing Then
+                l_hwdRptSuccessFile.Close()
                 l_hwdRptSuccessFile = Nothing
             End If
             l_oHashBenefValue = Nothing
@@ -485,8 +487,9 @@ Partial Public Class ImplIMP
                 RaiseComException(ERROR1)
             End If
 
-            ' The source document is closed only on the normal path.
+            ' The source document is closed here on the normal path, and in Finally otherwise.
             l_objXmltDoc.CloseDoc()
+            l_objXmltDoc = Nothing
             'Mise à jour du fichier xml de retour à vide
             l_hwdRptSuccessFile.WriteLine("</root>")
             l_hwdRptRejectFile.WriteLine("</root>")
@@ -510,15 +513,20 @@ Partial Public Class ImplIMP
         Finally
             FreeDbContext(l_oRecordSet, l_cmdPrlv, l_oConnPrlv, l_iTransactInitialized)
             If Not l_hwdRptRejectFile Is Nothing Then
+                l_hwdRptRejectFile.Close()
                 l_hwdRptRejectFile = Nothing
             End If
             If Not l_hwdRptSuccessFile Is Nothing Then
+                l_hwdRptSuccessFile.Close()
                 l_hwdRptSuccessFile = Nothing
             End If
             l_oHashBenefValue = Nothing
             l_oHashBenefType = Nothing
             l_objXmlRec = Nothing
             l_strXmlRec = Nothing
+            If Not l_objXmltDoc Is Nothing Then
+                l_objXmltDoc.CloseDoc()
+            End If
             l_objXmltDoc = Nothing
             l_sIdMess = Nothing
             l_sNumCpte = Nothing
@@ -623,7 +631,7 @@ Partial Public Class ImplIMP
                 l_strLastUpdated.Append("N'" & p_strNumCpte.Replace("'", "''") & "',")
                 l_strLastUpdated.Append("N'" & l_idBenef.Replace("'", "''") & "',")
                 l_strLastUpdated.Append("N'" & GetTagValue(p_strNameSpace & "OrgnlPtyAndAcctId/" & p_strNameSpace & "Pty/" & p_strNameSpace & "Nm", l_objNodeIteratorFormat.Current, p_oManager).Replace("'", "''") & "',")
-                l_strLastUpdated.Append("N'" & GetTagValue(p_strNameSpace & "OrgnlPtyAndAcctId/" & p_strNameSpace & "Agt/" & p_strNameSpace & "FinInstnId/BICFI", l_objNodeIteratorFormat.Current, p_oManager).Replace("'", "''") & "',")
+                l_strLastUpdated.Append("N'" & GetTagValue(p_strNameSpace & "OrgnlPtyAndAcctId/" & p_strNameSpace & "Agt/" & p_strNameSpace & "FinInstnId/" & p_strNameSpace & "BICFI", l_objNodeIteratorFormat.Current, p_oManager).Replace("'", "''") & "',")
                 l_strLastUpdated.Append("N'" & l_strIban.Replace("'", "''") & "',")
                 ' BENEF_LABEL and BENEF_BIC_CODE must already be in the hashtable from
                 ' m_FormatRcdValue. If either is missing, ToString fails and the error surfaces as
