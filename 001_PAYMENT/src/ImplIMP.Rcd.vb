@@ -200,6 +200,7 @@ Partial Public Class ImplIMP
 
 					If recResult.EOF = False Then
 
+						strBenefName.Append(recResult.Fields(CType("BENEF_NAME", Object)).Value.ToString())
 						recResult.Close()
 						recResult = Nothing
 
@@ -385,7 +386,7 @@ Partial Public Class ImplIMP
 					i = 5
 					iPos = strReadLine.IndexOf(":Document ")
 					If iPos > 0 Then
-						strNameSpace = strReadLine.Substring(strReadLine.IndexOf("<") + 1, iPos)
+						strNameSpace = strReadLine.Substring(strReadLine.LastIndexOf("<", iPos) + 1, iPos - strReadLine.LastIndexOf("<", iPos))
 					End If
 				Else
 					i = i + 1
