@@ -169,13 +169,14 @@ Partial Public Class ImplIMP
             ' the other gives a mismatch between them.
             l_oRs = p_oCmd.Execute(l_strSQL.ToString())
 
+            Dim l_iModeRej As Integer = 0
             If Not l_oRs.EOF Then
                 ' Only the first row is read. A NULL column cannot be converted by CType to
                 ' Integer, so it ends up in the Catch as a [14002] error.
-                Return CType(l_oRs.Fields("MODREJBENEF").Value, Integer)
-            Else
-                Return 0
+                l_iModeRej = CType(l_oRs.Fields("MODREJBENEF").Value, Integer)
             End If
+            FreeDbContext(l_oRs, Nothing, Nothing, 0)
+            Return l_iModeRej
         Catch l_objException As Exception
             l_strSQL = Nothing
             ' The recordset is released here, before the error is raised.
