@@ -114,13 +114,12 @@ Partial Public Class ImplORDERPAY
                     Me.FormatValue(l_strValue, l_strType)
 
                     '-- Le champ est du type "champ=valeur"
+                    If l_sbQueryFields.Length > 0 Then
+                        l_sbQueryFields.Append(",")
+                    End If
                     l_sbQueryFields.Append(l_strField)
                     l_sbQueryFields.Append("=")
                     l_sbQueryFields.Append(l_strValue)
-
-                    If l_lngIdx < l_lngNbItem Then
-                        l_sbQueryFields.Append(",")
-                    End If
 
                 End If
 
@@ -356,6 +355,9 @@ Partial Public Class ImplORDERPAY
             End If
 
             If Not l_oConnection Is Nothing Then
+                If l_oConnection.State = ADODB.ObjectStateEnum.adStateOpen Then
+                    l_oConnection.Close()
+                End If
                 l_oConnection = Nothing
             End If
 
