@@ -335,6 +335,7 @@ Partial Public Class ImplORDERPAY
         Catch eOrderPay As Exception
             strSQLSelect = Nothing
             If (oReportFile IsNot Nothing) Then
+                oReportFile.Dispose()
                 oReportFile = Nothing
             End If
             FreeDbContext(oRs, Nothing, Nothing, 0)
@@ -558,6 +559,7 @@ Partial Public Class ImplORDERPAY
         Catch eOrderPay As Exception
             sSQL = Nothing
             If oReportFile IsNot Nothing Then
+                oReportFile.Dispose()
                 oReportFile = Nothing
             End If
             FreeDbContext(rstIdCat, cmd, cnx, lngTrans)
