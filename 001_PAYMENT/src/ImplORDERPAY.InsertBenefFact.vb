@@ -48,9 +48,9 @@ Partial Public Class ImplORDERPAY
             ' set have to equal the transfer's values.
             l_strSQL.Append(" AND CASE WHEN ORDERPAYDEF.APPLICANT IS NULL THEN 1 WHEN ORDERPAYDEF.APPLICANT = ORDERPAYDATA.DONORDRE THEN 1 ELSE 0 END <> 0 ")
             l_strSQL.Append(" AND CASE WHEN ORDERPAYDEF.CURRENCY IS NULL THEN 1 WHEN ORDERPAYDEF.CURRENCY = ORDERPAYDATA.CURRENCY_AMOUNT THEN 1 ELSE 0 END <> 0 ")
-            ' getBenefData is qualified with dbo only on the ORA path. The other path calls it
+            ' getBenefData is qualified with dbo only on the non-ORA path. The ORA path calls it
             ' unqualified.
-            If Dsn_FiType = enumFIType.ORA Then
+            If Dsn_FiType <> enumFIType.ORA Then
                 l_strSQL.Append(" AND CASE WHEN ORDERPAYDEF.BKPAYEE IS NULL THEN 1 WHEN ORDERPAYDEF.BKPAYEE = dbo.getBenefData(ORDERPAYDATA.PAYE, ORDERPAYDATA.PAYEUR, 28, 0, 0) THEN 1 ELSE 0 END <> 0 ")
             Else
                 l_strSQL.Append(" AND CASE WHEN ORDERPAYDEF.BKPAYEE IS NULL THEN 1 WHEN ORDERPAYDEF.BKPAYEE = getBenefData(ORDERPAYDATA.PAYE, ORDERPAYDATA.PAYEUR, 28, 0, 0) THEN 1 ELSE 0 END <> 0 ")
