@@ -269,6 +269,7 @@ Partial Public Class ImplORDERPAY
                         m_sb.Append(") AND ORDERPAYDATA.IDBATCH is null")
                         m_sb.Append(" AND ORDERPAYDATA.IDCAT = ")
                         m_sb.Append(m_tabObj.GetValue(0, m_iLoop).ToString)
+                        m_sb.Append(" AND ORDERPAYDATA.VPNAME in (SELECT VPNAME FROM ENTITE WHERE IS_CP = 1)")
                         m_aCommand.CommandText = m_sb.ToString
 
                         m_sb.Remove(0, m_sb.Length)
