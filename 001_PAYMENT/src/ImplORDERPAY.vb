@@ -147,7 +147,7 @@ Partial Public Class ImplORDERPAY
                     ' qui sont seuls mais qui appartiennent a un
                     ' groupe avec une action automatique
                     p_strSQLCount.Append(" ")
-                    p_strSQLCount.Append("UNION ")
+                    p_strSQLCount.Append("UNION ALL ")
                     p_strSQLCount.Append(vbTab)
                     p_strSQLCount.Append("select count(distinct(GRP_BENEF_LIST.BENEF_NAME)) as NUMELMNT from GRP_BENEF,GRP_BENEF_LIST,BENEF ")
                     p_strSQLCount.Append(" where GRP_BENEF.VPNAME='")
