@@ -534,17 +534,14 @@ Partial Public Class ImplORDERPAY
 
                     'Manage the end of the string
                     'The columns'ID
-                    l_strTagContent.Append(l_strTmp)
-                    ' The separator test counts every db node, including those skipped by the pk
-                    ' test.
-                    If l_intIndex < l_intCount Then
+                    ' A comma goes before every column after the first one kept by the pk test.
+                    If l_strTagContent.Length > 0 Then
                         l_strTagContent.Append(",")
-                    End If
-                    'The value of the columns
-                    l_strVal.Append(l_strContent)
-                    If l_intIndex < l_intCount Then
                         l_strVal.Append(",")
                     End If
+                    l_strTagContent.Append(l_strTmp)
+                    'The value of the columns
+                    l_strVal.Append(l_strContent)
                 End If
                 l_intIndex += 1
             Next
