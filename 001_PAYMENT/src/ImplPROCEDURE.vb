@@ -275,6 +275,9 @@ Inherits BASE
                 'ID FICHIER
                 l_strTmp.Append(" PAYCORRID.IDFIC = ")
                 l_strTmp.Append(Long.Parse(p_strTxtSearch))
+            Else
+                'NO FILTER
+                l_strTmp.Append(" 1 = 1")
             End If
             Call InitCommand(l_cmm, True)
             l_cn.CursorLocation = ADODB.CursorLocationEnum.adUseClient
