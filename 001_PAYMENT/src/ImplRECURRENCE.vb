@@ -327,6 +327,8 @@ End Function
            l_sbSqlQuery.Append(" AND VIR_TYPE = ")
            l_sbSqlQuery.Append(SqlInteger(p_strVirType))
            l_sbSqlQuery.Append(" AND STOPVIR=1")
+           l_sbSqlQuery.Append(" AND VPNAME=?")
+           l_oCmd.Parameters.Append(l_oCmd.CreateParameter("VPNAME", DataTypeEnum.adVarWChar, ParameterDirectionEnum.adParamInput, Len(Entity_Name) + 1, If(Entity_Name, "")))
 
            l_oCmd.CommandText = l_sbSqlQuery.ToString() 
         
@@ -794,7 +796,7 @@ l_sbSqlQuery.Append(" AND STATUS = 0) AND REC_START_DATE <= CAST({fn curdate()} 
                     l_strQuery.Append(" SET STATUS = 10 WHERE IDTRSVIR = ")
                     l_strQuery.Append(p_strIdTrsVir)
                     l_strQuery.Append(" AND VPNAME = '")
-                    l_strQuery.Append(Entity_Name)
+                    l_strQuery.Append(l_strVpName)
                     l_strQuery.Append("'")
 
                     p_oCmd.CommandText = l_strQuery.ToString()
