@@ -162,6 +162,9 @@ Public Class ImplRPSchema
                 l_Command = Nothing
             End If
             If Not l_Connection Is Nothing Then
+                If l_Connection.State = ObjectStateEnum.adStateOpen Then
+                    l_Connection.Close()
+                End If
                 l_Connection = Nothing
             End If
             RaiseComException(" [ 21001 ] " & e.Message)
@@ -285,6 +288,9 @@ ExitLine:
                 l_Recordset = Nothing
             End If
             If Not l_Connection Is Nothing Then
+                If l_Connection.State = ObjectStateEnum.adStateOpen Then
+                    l_Connection.Close()
+                End If
                 l_Connection = Nothing
             End If
             RaiseComException(" [ 21002 ] " & e.Message)
@@ -390,7 +396,7 @@ ExitLine:
             l_Recordset_Details = l_CommandSchema.Execute
             'output report details
             While l_Recordset_Details.EOF = False
-                p_sXMLReturn = p_sXMLReturn & "<detail bank='" & CStr(l_Recordset_Details.Fields("bank").Value) & "' pay='" & CStr(l_Recordset_Details.Fields("pay").Value) & "' cpte='" & CStr(l_Recordset_Details.Fields("cpte").Value) & "'>"
+                p_sXMLReturn = p_sXMLReturn & "<detail bank='" & System.Security.SecurityElement.Escape(CStr(l_Recordset_Details.Fields("bank").Value)) & "' pay='" & System.Security.SecurityElement.Escape(CStr(l_Recordset_Details.Fields("pay").Value)) & "' cpte='" & System.Security.SecurityElement.Escape(CStr(l_Recordset_Details.Fields("cpte").Value)) & "'>"
                 p_sXMLReturn = p_sXMLReturn & "<vir_rep>" & CInt(l_Recordset_Details.Fields("vir_rep").Value) & "</vir_rep>"
                 p_sXMLReturn = p_sXMLReturn & "<mnt_rep>" & CDbl(l_Recordset_Details.Fields("mnt_rep").Value) & "</mnt_rep>"
                 p_sXMLReturn = p_sXMLReturn & "<mntdev_rep>" & CStr(l_Recordset_Details.Fields("devise").Value) & "</mntdev_rep>"
@@ -599,9 +605,11 @@ ExitLine:
         Dim l_sSQL As String
         Dim l_iCount As Integer
         Dim l_bSemIsWait As Boolean
+        Dim l_bInTrans As Boolean
 
         l_Command = New Command
         l_Recordset = Nothing
+        l_bInTrans = False
 
         Try
 
@@ -615,6 +623,7 @@ ExitLine:
                 ' The column copy and the batch status change commit together, so VIR_TMP and
                 ' PAYBATCH are never seen half-updated by other sessions.
                 p_Connection.BeginTrans()
+                l_bInTrans = True
 
                 If Dsn_FiType = 3 Then
                     ' MySQL cannot refer to a TEMPORARY table more than once in one statement, so
@@ -696,11 +705,18 @@ ExitLine:
                 End If
 
                 p_Connection.CommitTrans()
+                l_bInTrans = False
 
                 If l_bSemIsWait Then
                     g_Semaphore.Release()
                 End If
             Catch e As Exception
+                If l_bInTrans Then
+                    Try
+                        p_Connection.RollbackTrans()
+                    Catch
+                    End Try
+                End If
                 If l_bSemIsWait Then
                     g_Semaphore.Release()
                 End If
