@@ -184,7 +184,8 @@ Public Class ImplRULES
             l_Rs = l_Cmd.Execute()
 
             While l_Rs.EOF = False
-                If strRes.Length = 0 Then
+                If IsDBNull(l_Rs.Fields("VIRTYPE").Value) Then
+                ElseIf strRes.Length = 0 Then
                     strRes.Append(l_Rs.Fields("VIRTYPE").Value)
                 Else
                     strRes.Append(",")
