@@ -858,8 +858,11 @@ Public Class MyRPRegle
             l_objSet = l_objCmd.Execute
             While l_objSet.EOF = False
 
-                ' The list has fixed slots 0 to 100, so it holds at most 101 pool rows. l_iCnt
-                ' ends as the number of rows loaded.
+                ' The list starts with slots 0 to 100 and grows past them. l_iCnt ends as the
+                ' number of rows loaded.
+                If l_iCnt > UBound(l_objPoolList) Then
+                    ReDim Preserve l_objPoolList(l_iCnt)
+                End If
                 l_objPoolList(l_iCnt) = New PoolItemCalcul
                 l_objPoolList(l_iCnt).l_strPayeur = CStr(l_objSet.Fields("PAYEUR").Value).Trim
                 l_objPoolList(l_iCnt).l_strBanque = CStr(l_objSet.Fields("BANQUE").Value).Trim
@@ -891,13 +894,17 @@ Public Class MyRPRegle
                        "        left outer join COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME " &
                        "         left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME " &
                        "         left outer join ENTITE E on E.VPNAME=" & VT_TEMP() & "2.BANKEMET " &
-                       " where " & VT_TEMP() & "2.STATUS = 12 and " & VT_TEMP() & "2.ACCT_FROM = (SELECT COMPTE FROM CPTE C WHERE C.COMPTE=" & VT_TEMP() & "2.ACCT_FROM and C.AS_TRANSITION_CPTE=1) order by AMOUNT desc"
+                       " where " & VT_TEMP() & "2.STATUS = 12 and " & VT_TEMP() & "2.VIR_TYPE=? and " & VT_TEMP() & "2.IDBATCH=? and " & VT_TEMP() & "2.ACCT_FROM = (SELECT COMPTE FROM CPTE C WHERE C.COMPTE=" & VT_TEMP() & "2.ACCT_FROM and C.AS_TRANSITION_CPTE=1) order by AMOUNT desc"
             ' The pending rows on a transition account are read largest converted amount first.
             ' The biggest transfers claim pool room before the smaller ones. For VIR_TYPE 6 the
             ' PAYEUR column returned is taken from PAYE, so it matches the same column the rule
             ' filters use.
             l_objCmd.CommandText = l_strSQL
+            l_objCmd.Parameters.Append(l_objCmd.CreateParameter("VIR_TYPE", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, m_VirType))
+            l_objCmd.Parameters.Append(l_objCmd.CreateParameter("IDBATCH", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, p_iIDBATCH))
             l_objSet2 = l_objCmd.Execute
+            l_objCmd.Parameters.Delete("IDBATCH")
+            l_objCmd.Parameters.Delete("VIR_TYPE")
 
             While l_objSet2.EOF = False
                 l_iIDTRSVIR = l_objSet2.Fields("IDTRSVIR").Value
@@ -1179,6 +1186,9 @@ Public Class MyRPRegle
             l_objSet = l_objCmd.Execute
             While l_objSet.EOF = False
 
+                If l_iCnt > UBound(l_objQuotaList) Then
+                    ReDim Preserve l_objQuotaList(l_iCnt)
+                End If
                 l_objQuotaList(l_iCnt) = New QuotaItemCalcul
                 l_objQuotaList(l_iCnt).l_strPayeur = CStr(l_objSet.Fields("PAYEUR").Value).Trim
                 l_objQuotaList(l_iCnt).l_strBanque = CStr(l_objSet.Fields("BANQUE").Value).Trim
@@ -1213,8 +1223,8 @@ Public Class MyRPRegle
 
             ' These Trim calls make the comparisons below ignore padding from fixed-width columns.
             While l_objSet2.EOF = False
-                l_strDstCpt = CStr(l_objSet2.Fields("ACCT_FROM").Value).Trim
-                l_strBanqueEm = CStr(l_objSet2.Fields("BANKEMET").Value).Trim
+                l_strDstCpt = Convert.ToString(l_objSet2.Fields("ACCT_FROM").Value).Trim
+                l_strBanqueEm = Convert.ToString(l_objSet2.Fields("BANKEMET").Value).Trim
                 l_strPayeurEm = CStr(l_objSet2.Fields("PAYEUR").Value).Trim
                 l_dData = CDbl(l_objSet2.Fields("AMOUNT").Value)
 
