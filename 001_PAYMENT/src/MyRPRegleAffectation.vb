@@ -123,8 +123,10 @@ Public Class MyRPRegleAffectation
                    l_objCmd = Nothing
                End If
                If Not l_objRS Is Nothing Then
+                   If l_objRS.State = ADODB.ObjectStateEnum.adStateOpen Then l_objRS.Close()
                    l_objRS = Nothing
                End If
+               RaiseComException(Exception.Message)
            End Try
            Return True
        End Function
