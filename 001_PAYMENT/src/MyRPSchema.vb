@@ -104,9 +104,13 @@ Public Class MyRPSchema
             End If
             '
             If (l_objRs Is Nothing = False) Then
+                If l_objRs.State = ADODB.ObjectStateEnum.adStateOpen Then
+                    l_objRs.Close()
+                End If
                 l_objRs = Nothing
             End If
-            ' Any exception returns False without setting m_strError.
+            ' Any exception returns False and sets m_strError to the exception message.
+            m_strError = ex.Message
             Return False
         End Try
         '
