@@ -394,6 +394,7 @@ Public Class ImplCURRENCY
                         l_oDBCom.CommandText = strSql.ToString
                         l_oDBCom.Execute()
                         strSql.Remove(0, strSql.Length)
+                        strList.Remove(0, strList.Length)
                     End If
                 Next
             End If
