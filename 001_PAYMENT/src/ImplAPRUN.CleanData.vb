@@ -140,14 +140,14 @@ Partial Public Class ImplAPRUN
 
                 If CInt(Dsn_FiType) <> 2 Then
                     l_SQLString.Append("USE " & p_strSysSchema.Substring(0, p_strSysSchema.IndexOf(".")))
+                    l_cmmdData.CommandText = l_SQLString.ToString()
+
+                    l_SQLString.Remove(0, l_SQLString.Length)
+
+                    ' Only the SYS database is selected here. The UP_TCO_SYS_TAB query above ran in
+                    ' whatever database was current before this point.
+                    l_cmmdData.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
                 End If
-                l_cmmdData.CommandText = l_SQLString.ToString()
-
-                l_SQLString.Remove(0, l_SQLString.Length)
-
-                ' Only the SYS database is selected here. The UP_TCO_SYS_TAB query above ran in
-                ' whatever database was current before this point.
-                l_cmmdData.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
 
                 ' Unlike the UNI loop, these triggers are dropped whatever the value of
                 ' Dsn_FiType.
@@ -431,12 +431,12 @@ Partial Public Class ImplAPRUN
                 ' throws here and is reported as 12022.
                 If CInt(Dsn_FiType) <> 2 Then
                     l_SQLString.Append("USE " & p_strSysSchema.Substring(0, p_strSysSchema.IndexOf(".")))
+                    l_cmmdData.CommandText = l_SQLString.ToString()
+
+                    l_SQLString.Remove(0, l_SQLString.Length)
+
+                    l_cmmdData.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
                 End If
-                l_cmmdData.CommandText = l_SQLString.ToString()
-
-                l_SQLString.Remove(0, l_SQLString.Length)
-
-                l_cmmdData.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
 
                 ' These drops run in the SYS database selected above, so a SYS alias that matches
                 ' a UNI alias targets a different procedure.
