@@ -263,11 +263,11 @@ Partial Public Class ImplAPRUN
                             ' No recordset is requested for the DELETE; only rows of the current
                             ' account (VPNAME) are affected.
                             cmd.Execute(, , ExecuteOptionEnum.adExecuteNoRecords)
-                            ' The buffer is cleared after the run so the next task starts a fresh
-                            ' statement.
-                            sb1.Remove(0, sb1.Length)
 
                         End If
+                        ' The buffer is cleared, run or not, so the next task starts a fresh
+                        ' statement.
+                        sb1.Remove(0, sb1.Length)
                     End If
 
                 Next
