@@ -120,6 +120,7 @@ Public Class ImplAPSERIES
             If (p_iAll = 1) Then
                 If (p_arrValues.Item("IDCATLST") Is Nothing) Then
                 Else
+                    If CLng(m_NewCmd(p_oConn, "SELECT COUNT(*) FROM AP WHERE IDAP = ? AND VPNAME = ?", CLng(p_arrValues.Item("IDAP").ToString), Entity_Name).Execute().Fields(0).Value) = 0 Then Throw New ArgumentException("IDAP")
                     strSQL.Remove(0, strSQL.Length)
                     strSQL.Append("DELETE FROM AP_CAT WHERE IDAP = ")
                     strSQL.Append(CLng(p_arrValues.Item("IDAP").ToString).ToString)
