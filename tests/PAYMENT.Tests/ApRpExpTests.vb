@@ -113,6 +113,17 @@ Public Class ApRpExpTests
     End Sub
 
     <Fact>
+    Public Sub PurgesAndSeriesOfAnotherEntityAreNotChanged()
+        Dim ap As Object = NewHost(m_strEntity).AP()
+        Dim idPurge As String = ap.APPURGE().CreatePurge(Values("APLABEL", "p", "DATATYPE", "2", "IDCATLST", "21", "STARTDATE", "05/05/2030", "STARTHOUR", "08:15", "PERIOD", "0", "trncreanum", "30", "trncreasel", "0")).ToString()
+        Dim idSerie As String = ap.APSERIES().CreateSerie(Values("APLABEL", "s", "DATATYPE", "1", "APLEVEL", "0", "IDCATLST", "11")).ToString()
+        Dim other As Object = NewHost("O" & m_strEntity.Substring(1)).AP()
+        Assert.ThrowsAny(Of Exception)(Sub() other.APPURGE().ModPurge(Values("IDAP", idPurge, "DATATYPE", "2", "IDCATLST", "22", "STARTDATE", "06/06/2030", "STARTHOUR", "09:00", "PERIOD", "0", "trncreanum", "60", "trncreasel", "1")))
+        Assert.ThrowsAny(Of Exception)(Sub() other.APSERIES().ModSerie(Values("IDAP", idSerie, "APLABEL", "s", "DATATYPE", "1", "APLEVEL", "0", "IDCATLST", "12"), 1S))
+        Assert.Equal("21 11", Sql("SELECT CONCAT_WS(' ', (SELECT GROUP_CONCAT(IDCAT) FROM AP_CAT WHERE IDAP = " & idPurge & "), (SELECT GROUP_CONCAT(IDCAT) FROM AP_CAT WHERE IDAP = " & idSerie & "))"))
+    End Sub
+
+    <Fact>
     Public Sub RunAssociatesPendingTransfersWithTheirSeriesAndQueuesTheTasks()
         Dim ap As Object = NewHost(m_strEntity).AP()
         Dim idAp As String = ap.APSERIES().CreateSerie(Values("APLABEL", "run", "DATATYPE", "2", "APLEVEL", "0", "APSTATUS", "1", "IDCATLST", m_iId.ToString())).ToString()
