@@ -1258,9 +1258,13 @@ Public Class MyRPRegle
                        "        left outer join COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME " &
                        "         left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME " &
                        "         left outer join ENTITE E on E.VPNAME=" & VT_TEMP() & "2.BANKEMET " &
-                       " where " & VT_TEMP() & "2.STATUS = 12 and " & VT_TEMP() & "2.ACCT_FROM = (SELECT COMPTE FROM CPTE C WHERE C.COMPTE=" & VT_TEMP() & "2.ACCT_FROM and C.AS_TRANSITION_CPTE=1) order by AMOUNT desc"
+                       " where " & VT_TEMP() & "2.STATUS = 12 and " & VT_TEMP() & "2.VIR_TYPE=? and " & VT_TEMP() & "2.IDBATCH=? and " & VT_TEMP() & "2.ACCT_FROM = (SELECT COMPTE FROM CPTE C WHERE C.COMPTE=" & VT_TEMP() & "2.ACCT_FROM and C.AS_TRANSITION_CPTE=1) order by AMOUNT desc"
             l_objCmd.CommandText = l_strSQL
+            l_objCmd.Parameters.Append(l_objCmd.CreateParameter("VIR_TYPE", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, m_VirType))
+            l_objCmd.Parameters.Append(l_objCmd.CreateParameter("IDBATCH", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, p_iIDBATCH))
             l_objSet2 = l_objCmd.Execute
+            l_objCmd.Parameters.Delete("IDBATCH")
+            l_objCmd.Parameters.Delete("VIR_TYPE")
 
             While l_objSet2.EOF = False
                 l_iIDTRSVIR = l_objSet2.Fields("IDTRSVIR").Value
