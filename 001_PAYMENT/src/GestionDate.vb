@@ -215,6 +215,7 @@ Public Class Calendrier
             Return l_blnFind
 
         Catch ex As Exception
+            If Not l_Res Is Nothing AndAlso (l_Res.State And ObjectStateEnum.adStateOpen) <> 0 Then l_Res.Close()
             If Not l_Res Is Nothing Then l_Res = Nothing
             If Not l_Cmd Is Nothing Then l_Cmd = Nothing
             Return False
@@ -487,6 +488,7 @@ Public Class CutOffTimeRef
             If Not l_Cmd Is Nothing Then l_Cmd = Nothing
 
         Catch ex As Exception
+            If Not l_Res Is Nothing AndAlso (l_Res.State And ObjectStateEnum.adStateOpen) <> 0 Then l_Res.Close()
             If Not l_Res Is Nothing Then l_Res = Nothing
             If Not l_Cmd Is Nothing Then l_Cmd = Nothing
         End Try
