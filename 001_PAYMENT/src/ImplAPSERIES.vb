@@ -978,6 +978,7 @@ Public Class ImplAPSERIES
                 strXml.Append("</lsthstap>")
 
             Else
+                p_oRs.Close()
                 p_oRs = Nothing
             End If
             p_oCmd = Nothing
