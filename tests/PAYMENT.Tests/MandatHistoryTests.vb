@@ -208,6 +208,17 @@ Public Class MandatHistoryTests
     End Sub
 
     <Fact>
+    Public Sub EbicsStatusReturnsReconcileTheTransferOrders()
+        Sql("INSERT INTO HST_TRF (VPNAME,ORDERID,MODETRF,ACCES,TYPE) VALUES ('" & m_strEntity & "','O1',0,0,3)")
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), m_strEntity & "ebics.xml")
+        IO.File.WriteAllText(file, "<pain.raldevio.001_list><pain.raldevio.001><GrpHdr><Msgreturn><Tp>PSR</Tp><Id>M1</Id><CreDtTm>2026-12-14</CreDtTm></Msgreturn></GrpHdr>" &
+            "<OrgnlGrpInfAndSts><OrgnlMsgId>O1</OrgnlMsgId><GrpSts>3008</GrpSts><StsRsnInf><StsRsn><Cd>NONE</Cd></StsRsn></StsRsnInf></OrgnlGrpInfAndSts></pain.raldevio.001></pain.raldevio.001_list>")
+        Assert.True(NewHost(m_strEntity).HST().ProcessStatusEbics(file))
+        Assert.Equal("0", Sql("SELECT TYPE FROM HST_TRF WHERE VPNAME = '" & m_strEntity & "'"))
+        Assert.Equal("M1", Sql("SELECT IDINT FROM EVENT WHERE LIBELLE1 LIKE '%Partner:" & m_strEntity & ";%'"))
+    End Sub
+
+    <Fact>
     Public Sub FailedItemsAreListedReplayedCancelledAndChanged()
         Dim idRm As String = Nothing, idBatch As String = Nothing
         Dim idTrs As String = NewRemittance(idRm, idBatch)
@@ -216,6 +227,7 @@ Public Class MandatHistoryTests
         Assert.Equal(idRm, Tag(proc.LstProcExcep("4", "Remit"), "idrem"))
         Assert.Contains("<nbrm>1</nbrm><nbtrs>1</nbtrs><s>2</s>", proc.LstProcExcepBatch("1", idBatch))
         Assert.Equal(idTrs, Tag(proc.LstProcExcepFile("1", idTrs), "idfic"))
+        Assert.Equal(idTrs, Tag(proc.LstProcExcepFile("0", ""), "idfic"))
 
         proc.ReplayBatch(idBatch)
         Assert.Equal({"6", "7"}, {Status("VIR", "IDTRSVIR", idTrs), Status("REMISE", "IDREMISE", idRm)})
