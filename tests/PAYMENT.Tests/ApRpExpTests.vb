@@ -348,6 +348,22 @@ Public Class ApRpExpTests
     End Sub
 
     <Fact>
+    Public Sub RuleWhoseAccountCannotBeReadIsReportedNotRun()
+        Dim idSch As Integer = m_iId, acct As String = "T" & m_strEntity
+        Dim idBatch As String = Sql("INSERT INTO PAYBATCH (STATUS,IMPLEVEL) VALUES (6,0)")
+        Sql("INSERT INTO VIR_TMP (IDBATCH,VPNAME,STATUS,REPARTI,VIR_TYPE,AMOUNT,CURRENCY_AMOUNT,PAYEUR,ACCT_FROM) VALUES (" & idBatch & ",'E',12,0,1,100,'EUR','P1','" & acct & "')",
+            "INSERT INTO CPTE (COMPTE,AS_TRANSITION_CPTE,VPNAME) VALUES ('" & acct & "',1,'E')",
+            "INSERT INTO DEVISE_REF_WEB (VPNAME,DEVISE) VALUES ('E','EUR')",
+            "INSERT INTO RP_SCHEMA (IDSCH,VIR_TYPE,LIBELLE) VALUES (" & idSch & ",1,'by payer')",
+            "INSERT INTO RP_SCHEMA_REGLE (IDREG,IDSCH,REG_TYPE,RANK) VALUES (" & idSch & "," & idSch & ",4,1)",
+            "INSERT INTO RP_SCHEMA_REGLE_AFF (IDAFF,IDREG,PAYEUR) VALUES (1," & idSch & ",'P1')")
+        Dim xml As String = ""
+        Assert.True(NewHost(m_strEntity).RP().RPSchema().RunSimulations(idSch.ToString(), idBatch, xml))
+        Assert.Contains("<error> [ 21001 ] ", xml)
+        Assert.Null(Tag(xml, "vir_rep"))
+    End Sub
+
+    <Fact>
     Public Sub ExportModelsAreKeptAndTheIntermediateFileWrittenWithOne()
         Dim exp As Object = NewHost(m_strEntity).EXPORTATION()
         Assert.Equal(0, exp.CreateModel("mdt", "1", "-2", "701:724", "YESBYUSER"))
