@@ -901,7 +901,7 @@ Partial Public Class ImplCONSTITUTE
 
                 If String.Compare(strVdSameFinality, "YES") = 0 Then
 
-                    If rs.Fields("FINALITY").Value Is Nothing Then
+                    If rs.Fields("FINALITY").Value Is Nothing OrElse IsDBNull(rs.Fields("FINALITY").Value) Then
 
                         strFinality = ""
 
