@@ -251,4 +251,57 @@ Public Class OrderPayChangeTests
         Assert.Equal("7", Sql("SELECT MAX(STATUS) FROM STATUS_REMISE WHERE IDREMISE=" & idRm))
     End Sub
 
+    ''' <summary>A profile of the entity named p_strForm; returns its id.</summary>
+    Private Function NewProfil(ByVal p_strForm As String) As String
+        Return Sql("INSERT INTO PROFIL_PAY (IDPROFIL,PROFORMNAME,VPNAME,TYPETRANS) SELECT COALESCE(MAX(IDPROFIL),0)+1,'" & p_strForm & "','" & m_strEntity & "',1 FROM PROFIL_PAY",
+                   "SELECT MAX(IDPROFIL) FROM PROFIL_PAY WHERE PROFORMNAME='" & p_strForm & "'")
+    End Function
+
+    ''' <summary>
+    ''' Two pending orders of type p_iType (EUR in p_strProfil1, USD in p_strProfil2, fees imputation 1
+    ''' and 2) through CreateRemise(p_strType); asserts the number of remittances made.
+    ''' </summary>
+    Private Sub AssertRemises(ByVal p_iType As Integer, ByVal p_strType As String, ByVal p_strProfil1 As String, ByVal p_strProfil2 As String, ByVal p_iRemises As Integer)
+        For Each l_strOrder As String In {"'EUR','N" & m_strEntity & "'," & p_strProfil1 & ",1", "'USD','N" & m_strEntity & "'," & p_strProfil2 & ",2"}
+            Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,AMOUNT,OP_DATE,ACCT_FROM,BANKEMET,CURRENCY_AMOUNT,PAYE,IDPROFIL,IMP_FRAIS) VALUES ('" & m_strEntity & "'," & p_iType & ",4,10,'2027-03-03','A" & m_strEntity & "','BANK1'," & l_strOrder & ")")
+        Next
+        Dim nb As Integer = 0
+        Assert.True(NewHost(m_strEntity).CRM().CreateRemise(p_strType, 0L, "", nb))
+        Assert.Equal(p_iRemises, nb)
+    End Sub
+
+    <Fact>
+    Public Sub RemittancesBreakOnFeesImputationAndTakeANullFinalityOrType()
+        ' The profile groups on fees imputation (not cheques and debits) and on finality (debits on type
+        ' too); the two orders of a type differ in fees imputation and have a null FINALITY and VIR_MODE.
+        Sql("INSERT INTO CPTE (COMPTE,VPNAME,LIBELLE,COMPTE_ACTIF) VALUES ('A" & m_strEntity & "','" & m_strEntity & "','Main',1)")
+        For Each l_strKey As String In {"Vtsamefeesimputation", "Vtsamefinality", "Vdsamefeesimputation", "Vdsamefinality", "Visamefeesimputation", "chqsamefinality", "prsametype", "prsamefinality"}
+            SqlOn("payapp", "INSERT INTO PROFILE_VALUE VALUES ('','F" & m_strEntity & "','" & l_strKey & "','YES')")
+        Next
+        Dim idProfil As String = NewProfil("F" & m_strEntity)
+        AssertRemises(1, "vts", idProfil, idProfil, 2)
+        AssertRemises(2, "vdom", idProfil, idProfil, 2)
+        AssertRemises(3, "vint", idProfil, idProfil, 2)
+        AssertRemises(5, "chq", idProfil, idProfil, 1)
+        AssertRemises(6, "prelev", idProfil, idProfil, 1)
+    End Sub
+
+    <Fact>
+    Public Sub EachProfileAndEachSideOfTheMetropolitanSplitGetsItsOwnRemittance()
+        ' Cheques and commercial transfers: one order in each of two profiles grouped on nothing.
+        ' Domestic and international transfers: an FR agency pays an FR bank in EUR and in USD.
+        Dim e As String = m_strEntity
+        Sql("INSERT INTO CPTE (COMPTE,VPNAME,LIBELLE,COMPTE_ACTIF,CODEAGENCE) VALUES ('A" & e & "','" & e & "','Main',1,'G" & e & "')",
+            "INSERT INTO AGENCE (CODEAGENCE,CODEPAYS) VALUES ('G" & e & "','FR')",
+            "INSERT INTO BENEF (VPNAME,BENEF_NAME,BENEF_BANK_COUNTRY) VALUES ('" & e & "','N" & e & "','FR')")
+        For Each l_strKey As String In {"Vdmetropolitanremittance", "Vimetropolitanremittance"}
+            SqlOn("payapp", "INSERT INTO PROFILE_VALUE VALUES ('','M" & e & "','" & l_strKey & "','YES')")
+        Next
+        AssertRemises(4, "vcom", NewProfil("P" & e), NewProfil("Q" & e), 2)
+        AssertRemises(5, "chq", NewProfil("R" & e), NewProfil("S" & e), 2)
+        Dim idProfil As String = NewProfil("M" & e)
+        AssertRemises(2, "vdom", idProfil, idProfil, 2)
+        AssertRemises(3, "vint", idProfil, idProfil, 2)
+    End Sub
+
 End Class
