@@ -151,6 +151,10 @@ Public Class ImplDASHBOARD
             If p_strNbRefRq Is Nothing Then p_strNbRefRq = ""
 
             p_strNbRefRq = Base64ToTxtEnc(p_strNbRefRq)
+            If Not String.IsNullOrEmpty(p_strNbRefRq) Then
+                'La requete de selection est reconstruite cote serveur pour l'entite et le profil courants
+                p_strNbRefRq = "SELECT IDDASHBOARD AS NUMELMNT FROM DASHBOARDACCESS WHERE VPNAME = '" & Entity_Name & "' AND IDPRF = " & Long.Parse(p_strIdPrf).ToString()
+            End If
 
 
             goAsyncMode(p_strNbRefAll, p_strNbRefRq, p_strNbRefRmv, p_strNbRef, strList, l_Arr, l_oDBCom, "DASHBOARDACCESS", "DASHBOARDACCESS.IDDASHBOARD")
