@@ -411,6 +411,8 @@ Partial Public Class ImplORDERPAY
 
             If Not p_objValues.Item("NB_REF_RQ") Is Nothing Then
                 l_strNbRefRq = Base64ToTxt(p_objValues.Item("NB_REF_RQ").ToString)
+                'La requete de selection est reconstruite cote serveur pour la categorie
+                If Not String.IsNullOrEmpty(l_strNbRefRq) Then l_strNbRefRq = "select ORDERPAYDEF.IDDEF from ORDERPAYDEF where ORDERPAYDEF.IDCAT = " & l_lngIdCat.ToString
             End If
 
             '
