@@ -411,7 +411,7 @@ Partial Public Class ImplIMP
                         ' original characters, and the resulting literal can be longer.
                         p_strValue = "N'" & p_strValue.Substring(0, p_strValue.Length).Replace("'", "''") & "',null"
                     Else
-                        p_strValue = "N'" & p_strValue.Substring(0, 70).Replace("'", "''") & "','" & p_strValue.Substring(70).Replace("'", "''") & "'"
+                        p_strValue = "N'" & p_strValue.Substring(0, 70).Replace("'", "''") & "',N'" & p_strValue.Substring(70).Replace("'", "''") & "'"
                     End If
 
                 End If
