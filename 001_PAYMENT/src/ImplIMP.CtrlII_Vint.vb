@@ -2381,7 +2381,11 @@ Partial Public Class ImplIMP
             m_UpdateStatus(p_oCmd, CStr(m_lngIDTRSVIR), CStr(p_hashVal.Item("STATUS").ToString), CStr(p_hashVal.Item("ACCT_FROM").ToString), CStr(p_hashVal.Item("AMOUNT").ToString), CStr(p_hashVal.Item("CURRENCY_AMOUNT").ToString), CStr(p_hashVal.Item("OP_DATE").ToString), CStr(p_hashVal.Item("BENEF_NAME").ToString), CStr(p_hashVal.Item("PAYE").ToString), CStr(p_hashVal.Item("OP_DATE_INIT").ToString), "")
 
             If GetValueProfilEx(Service_Name, Dsn_App, m_strHostCode, "viurldoc", 0) = 1 Then
+                p_blnSuccess = True
                 m_CtrlII_urlvir(p_oCmd, p_hashVal, "vint", m_lngIDTRSVIR, p_hwdRjFile, p_blnSuccess, p_i)
+                If p_blnSuccess = False Then
+                    Exit Sub
+                End If
             End If
 
             ' control if the invoices are structured
