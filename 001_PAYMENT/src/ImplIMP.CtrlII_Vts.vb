@@ -1986,7 +1986,9 @@ Partial Public Class ImplIMP
             'Get URL DOcument
             If GetValueProfilEx(SERVICE_NAME, DSN_APP, m_strProfil, "vturldoc", 0) = 1 Then
                 ' Runs only after the row exists, because it receives the new id.
+                p_blnSuccess = True
                 Call m_CtrlII_urlvir(p_oCmd, p_hashVal, "vts", l_idvirement, p_hwdRjFile, p_blnSuccess, p_i)
+                If p_blnSuccess = False Then Exit Sub
             End If
 
             'Handle structured invoices
