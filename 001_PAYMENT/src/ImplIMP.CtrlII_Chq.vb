@@ -678,7 +678,11 @@ Partial Public Class ImplIMP
 
             '-- Tables  : URLDOC
             If (GetValueProfilEx(Service_Name, Dsn_App, l_strProfileName, "chqurldoc", 0) = 1) Then
+                p_blnSuccess = True
                 m_CtrlII_urlvir(p_oCmd, p_hashVal, "chq", l_lngIdTrans, p_hwdRjFile, p_blnSuccess, p_i)
+                If Not p_blnSuccess Then
+                    Exit Sub
+                End If
             End If
 
             'INVOICE STRUCTURED
