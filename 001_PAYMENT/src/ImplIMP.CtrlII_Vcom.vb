@@ -1132,7 +1132,11 @@ Partial Public Class ImplIMP
 
             'Manage url
             If GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcurldoc", 0) = 1 Then
+                p_blnSuccess = True
                 m_CtrlII_urlvir(p_oCmd, p_hashVal, "vcom", ilngGenIdTrsVir, p_hwdRjFile, p_blnSuccess, p_i)
+                If Not p_blnSuccess Then
+                    Exit Sub
+                End If
             End If
 
             'Check invoices
