@@ -1374,7 +1374,7 @@ Partial Public Class ImplIMP
                         Next
 
                         If GetValueProfilEx(SERVICE_NAME, DSN_APP, m_strProfil, "VtBEseries", 0) - 1 < 11 Then
-                            For i = GetValueProfilEx(SERVICE_NAME, DSN_APP, m_strProfil, "VtBEseries", 0) - 1 To 11
+                            For i = GetValueProfilEx(SERVICE_NAME, DSN_APP, m_strProfil, "VtBEseries", 0) To 11
                                 p_hashVal.Item("MOTIF_ECO" & (i + 1).ToString) = ""
                                 p_hashVal.Item("AMOUNT" & (i + 1).ToString) = ""
                                 p_hashVal.Item("DATE" & (i + 1).ToString) = ""
