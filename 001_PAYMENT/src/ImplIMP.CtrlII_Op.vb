@@ -474,8 +474,12 @@ Partial Public Class ImplIMP : Inherits BASE
             End If
             ' CDbl uses the current culture, and the length limit applies to the rewritten Double
             ' text. In a culture using "." as the decimal sign, "0012.50" becomes "12.5", 4
-            ' characters. Text that CDbl cannot read raises the [3011] exception, not a reject
-            ' entry.
+            ' characters. Text that CDbl cannot read is rejected as an incorrect amount.
+            If (Not IsNumeric(l_strVal)) Then
+                m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_DE_T", "", p_hwdRjFile, "op")
+                p_blnSuccess = False
+                Exit Sub
+            End If
             l_strVal = CDbl(l_strVal).ToString
             'I.4.2 - IDS_MOTANT_LONGUEUR_MAX : Tronquer la longueur de la chaine de caractère
             If (l_strVal.Length > l_intChaineTaille1) Then
