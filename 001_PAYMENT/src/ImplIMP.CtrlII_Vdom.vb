@@ -755,8 +755,13 @@ Partial Public Class ImplIMP : Inherits BASE
                 p_blnSuccess = False
                 Exit Sub
             Else
-                ' CDbl parses with the current culture and throws on non-numeric text. That ends
-                ' in the outer handler, not in a rejection.
+                ' CDbl parses with the current culture; text it cannot read is rejected as an
+                ' incorrect amount.
+                If Not IsNumeric(m_strVippn) Then
+                    m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_DE_T", "", p_hwdRjFile, "vdom")
+                    p_blnSuccess = False
+                    Exit Sub
+                End If
                 m_lngAmount = CDbl(m_strVippn)
                 ' The length limit applies to the re-printed number, not to the input. With '.' as
                 ' decimal mark, '0001500.50' becomes '1500.5', which is 6 characters. Very large
@@ -1957,9 +1962,14 @@ Partial Public Class ImplIMP : Inherits BASE
                         Case Else
                     End Select
                 Else
-                    ' The VAT amount is re-printed like AMOUNT before its length check, and CDbl
-                    ' throws on non-numeric text. VdRUvatamount defaults to 0, so without it any
+                    ' The VAT amount is re-printed like AMOUNT before its length check, and text
+                    ' CDbl cannot read is rejected. VdRUvatamount defaults to 0, so without it any
                     ' non-empty VAT amount is rejected.
+                    If Not IsNumeric(m_strVippn) Then
+                        m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONT_TVA_IMP_ERR3", "", p_hwdRjFile, "vdom")
+                        p_blnSuccess = False
+                        Exit Sub
+                    End If
                     m_lngAmount = CDbl(m_strVippn)
                     m_strVippn = m_lngAmount.ToString
                     If m_strVippn.Length > m_intRet Then
