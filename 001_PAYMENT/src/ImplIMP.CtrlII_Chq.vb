@@ -469,6 +469,11 @@ Partial Public Class ImplIMP
                 p_blnSuccess = False
                 Exit Sub
             End If
+            If Not IsNumeric(l_strTemp) Then
+                m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_DE_T", "", p_hwdRjFile, "chq")
+                p_blnSuccess = False
+                Exit Sub
+            End If
             l_strTemp = CDbl(l_strTemp).ToString
             If l_strTemp.Length > l_intMaskLen Then
                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_LONGUEUR_MO", l_intMaskLen.ToString, p_hwdRjFile, "chq")
