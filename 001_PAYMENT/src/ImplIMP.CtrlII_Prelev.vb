@@ -938,8 +938,13 @@ Partial Public Class ImplIMP
             ' The length limit applies to the number as reformatted by CDbl in the current
             ' culture, not to the raw text. For example, with "." as decimal separator,
             ' "000150.50" becomes "150.5", length 5, against the default limit of 12. A
-            ' non-numeric amount makes CDbl throw into the outer handler. IsValidAmount checks the
-            ' reformatted text, while the original AMOUNT text is what gets inserted.
+            ' non-numeric amount is rejected. IsValidAmount checks the reformatted text, while
+            ' the original AMOUNT text is what gets inserted.
+            If Not IsNumeric(l_strTemp) Then
+                m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_DE_T", "", p_hwdRjFile, "prelev")
+                p_blnSuccess = False
+                Exit Sub
+            End If
             l_strTemp = CDbl(l_strTemp).ToString
             If l_strTemp.Length > l_intError Then
                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_LONGUEUR_MO", l_intError.ToString, p_hwdRjFile, "prelev")
