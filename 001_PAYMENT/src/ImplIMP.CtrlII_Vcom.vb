@@ -701,6 +701,11 @@ Partial Public Class ImplIMP
                 p_blnSuccess = False
                 Exit Sub
             End If
+            If Not IsNumeric(strMsg) Then
+                m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_DE_T", "", p_hwdRjFile, "vcom")
+                p_blnSuccess = False
+                Exit Sub
+            End If
             strMsg = CDbl(strMsg).ToString
             If strMsg.Length > lngSize Then
                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_LONGUEUR_MO", lngSize.ToString, p_hwdRjFile, "vcom")
