@@ -473,8 +473,12 @@ Partial Public Class ImplIMP
             End If
             ' The length is measured on the Double's text, not on the raw input. Both the
             ' conversion and ToString use the current culture. Example with "." as the decimal
-            ' sign: "0001500.50" becomes "1500.5", 6 characters. A non-numeric amount fails the
-            ' conversion and ends in the outer Catch.
+            ' sign: "0001500.50" becomes "1500.5", 6 characters. A non-numeric amount is rejected.
+            If Not IsNumeric(m_strVal) Then
+                Call m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_DE_T", "", p_hwdRjFile, "vts")
+                p_blnSuccess = False
+                Exit Sub
+            End If
             m_strVal = CType(m_strVal, Double).ToString
             If m_strVal.Length > m_LengthMax Then
                 Call m_GenXmlRptRejet(p_i, p_hashVal, "IDS_LONGUEUR_MO", m_LengthMax.ToString, p_hwdRjFile, "vts")
@@ -805,11 +809,14 @@ Partial Public Class ImplIMP
             Select Case p_hashVal.Item("ACHAT_PREALABLE").ToString
                 Case "1"
                     m_LengthMax = GetValueProfilEx(SERVICE_NAME, DSN_APP, m_strProfil, "Vttauxdechange", 0)
-                    ' CDbl of an empty or non-numeric rate fails and ends in the outer Catch, so a
-                    ' rate is effectively mandatory here. Commas are turned into "." before
-                    ' IsValidRate, so a culture with a decimal comma still hands over a dot.
-                    ' Example: "1,2345" gives "1.2345". The length check counts the converted
-                    ' text, commas included.
+                    ' An empty or non-numeric rate is rejected, so a rate is mandatory here. Commas
+                    ' are turned into "." before IsValidRate, so a culture with a decimal comma still
+                    ' hands over a dot. Example: "1,2345" gives "1.2345". The length check counts the
+                    ' converted text, commas included.
+                    If Not IsNumeric(p_hashVal.Item("TAUX_CHANGE")) Then
+                        Call m_GenXmlRptRejet(p_i, p_hashVal, "IDS_TAUX_DE_CHANG", "", p_hwdRjFile, "vts")
+                        Exit Sub
+                    End If
                     m_strVal = CDbl(p_hashVal.Item("TAUX_CHANGE")).ToString
                     'taux<> vide alors 
                     'taux numérique,signe décimal ".", signe séparateur de millier ",", 12chiffre avant virgule, 2 chiffre aprés la "virgule" arrondie
@@ -2016,9 +2023,9 @@ Partial Public Class ImplIMP
             p_blnSuccess = True
         Catch ex As Exception
             ' Unexpected errors are reported through RaiseComException with code [3001] instead of
-            ' a reject entry. These include a key missing from p_hashVal or p_hashType, a
-            ' non-numeric AMOUNT or TAUX_CHANGE, and a failed INSERT. WriteStackTrace lets only
-            ' the first such error carry its stack trace, wrapped in an XML comment.
+            ' a reject entry. These include a key missing from p_hashVal or p_hashType and a
+            ' failed INSERT. WriteStackTrace lets only the first such error carry its stack
+            ' trace, wrapped in an XML comment.
             Call FreeDbContext(m_rs, Nothing, Nothing, 0)
             If WriteStackTrace = False Then
                 WriteStackTrace = True
