@@ -2035,6 +2035,7 @@ Partial Public Class ImplIMP
             End If
             Exit Sub
         Finally
+            Call FreeDbContext(m_rs, Nothing, Nothing, 0)
             hmTmp2 = Nothing
             l_strInsColumns = Nothing
             l_strInsVal = Nothing
