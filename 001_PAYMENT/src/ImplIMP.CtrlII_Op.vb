@@ -429,12 +429,16 @@ Partial Public Class ImplIMP : Inherits BASE
                     End Try
 
                     If (l_rs.EOF) Then
+                        l_rs.Close()
+                        l_rs = Nothing
                         m_GenXmlRptRejet(p_i, p_hashVal, "IDS_PAY_TIERS_INEXISTANT", "", p_hwdRjFile, "op")
                         p_blnSuccess = False
                         Exit Sub
                     Else
                         If (CType(l_rs.Fields("VALIDTIERS").Value, Integer) = 0) Then
                             'Bénéficiaire inactif
+                            l_rs.Close()
+                            l_rs = Nothing
                             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_BENEF_NON_ACTIF", "", p_hwdRjFile, "op")
                             p_blnSuccess = False
                             Exit Sub
