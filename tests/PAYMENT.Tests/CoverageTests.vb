@@ -17,6 +17,15 @@ Public Class CoverageTests
         Assert.Equal("TPLREF|own|2", Sql("SELECT CONCAT_WS('|',REFERENCE,MOTIF,IMP_FRAIS) FROM VIR_TMP WHERE IDBATCH = " & m_lngId))
         Sql("UPDATE VIR_TMP SET DONORDRE = 'D2' WHERE IDBATCH = " & m_lngId)
         Assert.False(imp.Enrichment("vdom", m_lngId, "0", "", "0", "1", ""))
+        ' A model applied to the first order counts though the last one finds none.
+        Sql("UPDATE VIR_TMP SET DONORDRE = 'D1' WHERE IDBATCH = " & m_lngId,
+            "INSERT INTO VIR_TMP (VPNAME,VIR_TYPE,IDBATCH,IDCAT,BANKEMET,DONORDRE,ACCT_FROM,PAYE) VALUES ('" & e & "',2," & m_lngId & "," & m_lngId & ",'B1','D2','A1','P1')")
+        Assert.True(imp.Enrichment("vdom", m_lngId, "0", "", "0", "1", ""))
+        ' The model for uncategorised orders has no category: its other fields still fill them.
+        Sql("INSERT INTO VIR_TEMPLATE (VPNAME,VIR_TYPE,AS_IMPORT,TEMPLATE_NAME,REFERENCE) VALUES ('" & e & "',2,1,'M2','NOCAT')",
+            "INSERT INTO VIR_TMP (VPNAME,VIR_TYPE,IDBATCH,BANKEMET) VALUES ('" & e & "',2," & m_lngId & ",'B1')")
+        imp.Enrichment("vdom", m_lngId, "1", "M2", "0", "0", "")
+        Assert.Equal("NOCAT", Sql("SELECT REFERENCE FROM VIR_TMP WHERE IDCAT IS NULL AND IDBATCH = " & m_lngId))
     End Sub
 
     <Fact>
