@@ -75,4 +75,36 @@ Public Class ImpTests
         Assert.Contains("<idbatch>" & idBatch & "</idbatch><app_ori><![CDATA[ERP]]></app_ori><desc><![CDATA[suppliers]]></desc>", host.BATCH().HstList("1", "10", "2", ""))
     End Sub
 
+    <Fact>
+    Public Sub ImportedDebitOperationsAreCheckedIntoOrderPaymentsAndAnUnknownOrderingPartyIsRejected()
+        Dim e As String = m_strEntity, idCat As String = e.Substring(1)
+        ' The import leaves the payer empty, so the ordering party's central payer (NAME_CP), its
+        ' SIGN_ENT row and the owner of the debit category are empty names too.
+        Sql("INSERT INTO ENTITE (VPNAME,TYPE_PARTENAIRE,NAME_CP) VALUES ('" & e & "',0,'')",
+            "INSERT INTO SIGN_ENT (VPNAME,NONRESIDENT) SELECT VPNAME,0 FROM (SELECT '" & e & "' AS VPNAME UNION SELECT '') S WHERE NOT EXISTS (SELECT 1 FROM SIGN_ENT WHERE SIGN_ENT.VPNAME = S.VPNAME)",
+            "INSERT INTO CAT_TRANS_PAY (IDCAT,VPNAME,TYPETRANS,RESCP,LIBELLE) VALUES (" & idCat & ",'',7,0,'D" & e & "')",
+            "INSERT INTO ORDERPAYACCESS (IDCAT,VPNAME) VALUES (" & idCat & ",'" & e & "')",
+            "INSERT INTO OPT_IMPORT2 (VPNAME,IDCAT,MAJAUTBENEF) VALUES ('" & e & "'," & idCat & ",1)",
+            "INSERT INTO AP (APLEVEL,STATUS,APTYPE,DATATYPE,VPNAME) VALUES (0,1,0,7,'" & e & "')",
+            "INSERT INTO AP_CAT (IDAP,IDCAT) VALUES (LAST_INSERT_ID()," & idCat & ")",
+            "INSERT INTO AGENCE (CODEAGENCE,CODEPAYS,IDBIC,LIBBANK) VALUES ('B" & e & "','FR','BNPAFRPP','B" & e & "')",
+            "INSERT INTO TYPE_CPTE (NOM_COMPTE,TYPE_TRANSACTION,CATEGORIE_COMPTE) VALUES ('C" & e & "',2,2)",
+            "INSERT INTO CPTE (VPNAME,COMPTE,CODEAGENCE,DEVISE,COMPTE_ACTIF,NOM_COMPTE,AS_TRANSITION_CPTE) VALUES ('" & e & "','A" & e & "','B" & e & "','EUR',1,'C" & e & "',1)",
+            "INSERT INTO DEVISE (DEVISE,TYPE_DEVISE) SELECT 'EUR',0 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM DEVISE WHERE DEVISE = 'EUR')")
+        Dim imp As Object = NewHost(e, "u" & e).IMPORTATION()
+        imp.TypeImp = "M"
+        imp.GenRpt = True
+        Dim l_strOp As String = "<payment><general><type>OP</type><transaction_category>D" & e & "</transaction_category><reference>OP-1</reference></general>" &
+            "<parties><orderingcustomer_name>{0}</orderingcustomer_name><orderingcustomer_account>A" & e & "</orderingcustomer_account></parties>" &
+            "<transfer><amount>80.5</amount><currency>EUR</currency><execution_date>2030-01-21</execution_date></transfer>" &
+            "<payee><identification><identification_code>SUP1</identification_code></identification></payee></payment>"
+        Dim l_iNb As Integer
+        Dim idBatch As Integer = imp.RecordFromXmlFile("op", "TRN", File("op.xml", "<payment_list origin_application=""ERP"" description=""debits"">" &
+            String.Format(l_strOp, e) & String.Format(l_strOp, "NOBODY") & "</payment_list>"), l_iNb)
+        Assert.Equal(2, l_iNb)
+        Assert.False(imp.Check("op", idBatch, IO.Path.Combine(m_strDir, "orej.xml"), IO.Path.Combine(m_strDir, "osuc.xml"), "TRN", IO.Path.Combine(m_strDir, "oxrej.xml")))
+        Assert.Equal("80.50000", Sql("SELECT GROUP_CONCAT(AMOUNT) FROM ORDERPAYDATA WHERE IDBATCH = " & idBatch))
+        Assert.Contains("<item m=""IDS_PAYEUR_NOT_DONORDRE"" r=""2""", IO.File.ReadAllText(IO.Path.Combine(m_strDir, "orej.xml")))
+    End Sub
+
 End Class
