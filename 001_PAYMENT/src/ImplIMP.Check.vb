@@ -68,6 +68,7 @@ Partial Public Class ImplIMP
                 p_hwdXmlRejectFile.WriteLine("<root origin_application=""" & DirectCast(adoRstRef.Fields("APP_ORI").Value, [Object]).ToString & """ description=""" & DirectCast(adoRstRef.Fields("APP_DESC").Value, [Object]).ToString & """>")
             End If
 
+            adoRstRef.Close()
             adoRstRef = Nothing
 
             ' Quotes are doubled so the entity name stays inside the SQL literal.
@@ -80,6 +81,7 @@ Partial Public Class ImplIMP
                 ' With no import option row the entity runs in per-transaction mode.
                 iTICTRLII = 0
             End If
+            adoRstRef.Close()
             adoRstRef = Nothing
 
             '----------------------------------------'
