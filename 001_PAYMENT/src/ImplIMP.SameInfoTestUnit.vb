@@ -823,11 +823,10 @@ Partial Public Class ImplIMP
 
                         '--- construction de la requete
 
-                        sbSQL.Append("SELECT count(*) AS NUM FROM VIR_TMP WHERE VIR_TMP.EXECPRIORIT = 1 and VIR_TMP.VIR_TYPE = 1 and VIR_TMP.IDREMISE = ")
+                        sbSQL.Append("SELECT count(*) AS NUM FROM VIR_TMP WHERE VIR_TMP.EXECPRIORIT = 1 and VIR_TMP.VIR_TYPE = 2 and VIR_TMP.IDREMISE = ")
                         sbSQL.Append(p_lngIdRemise.ToString())
                         p_oCmd.CommandText = sbSQL.ToString()
-                        ' Any row of the batch with EXECPRIORIT = 1 and VIR_TYPE = 1 rejects it.
-                        ' The query is the same one m_TestUnitVts runs.
+                        ' Any row of the batch with EXECPRIORIT = 1 and VIR_TYPE = 2 rejects it.
                         objrs = p_oCmd.Execute()
 
                         If Not objrs.EOF Then
