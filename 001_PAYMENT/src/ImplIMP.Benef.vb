@@ -274,6 +274,9 @@ Partial Public Class ImplIMP
             l_oHashBenefType = Nothing
             l_objXmlRec = Nothing
             l_strXmlRec = Nothing
+            If Not l_objXmltDoc Is Nothing Then
+                l_objXmltDoc.CloseDoc()
+            End If
             l_objXmltDoc = Nothing
             l_objNodeMandate = Nothing
 
