@@ -45,6 +45,24 @@ Public Class ImpTests
     End Sub
 
     <Fact>
+    Public Sub AnIndentedNamespacedSwitchReportKeepsTheOldBicAndIsRefusedByNameWhenReadAgain()
+        Dim l_iMod, l_iRej As Integer
+        Dim l_strRej As String = IO.Path.Combine(m_strDir, "rej.xml"), l_strSuc As String = IO.Path.Combine(m_strDir, "suc.xml")
+        Dim imp As Object = NewHost(m_strEntity, "u" & m_strEntity).IMPORTATION()
+        imp.Benef(l_strRej, l_strSuc, 0, 0, 0, 0, File("benef.xml", "<beneficiary_list>" & Benef("SUP1", "FR", "FR1420041010050500013M02606") & "</beneficiary_list>"))
+        Dim l_strRcd As String = File("rcd.xml", vbLf & "  <a:Document xmlns:a=""urn:iso:std:iso:20022:tech:xsd:acmt.02z.001.01:Report"">" & vbLf &
+            "  <a:Assgnmt><a:MsgId>N" & m_strEntity & "</a:MsgId><a:Assgne><a:Pty><a:Id><a:OrgId><a:Othr><a:Id>ACC1</a:Id></a:Othr></a:OrgId></a:Id></a:Pty></a:Assgne></a:Assgnmt>" & vbLf &
+            "  <a:Mod><a:Id>MOD1</a:Id><a:OrgnlPtyAndAcctId><a:Acct><a:IBAN>FR1420041010050500013M02606</a:IBAN></a:Acct><a:Agt><a:FinInstnId><a:BICFI>BNPAFRPP</a:BICFI></a:FinInstnId></a:Agt></a:OrgnlPtyAndAcctId>" & vbLf &
+            "  <a:UpdtdPtyAndAcctId><a:Pty><a:Nm>SUP1</a:Nm></a:Pty><a:Acct><a:IBAN>FR7630001007941234567890185</a:IBAN></a:Acct><a:Agt><a:FinInstnId><a:BICFI>BDFEFRPP</a:BICFI></a:FinInstnId></a:Agt></a:UpdtdPtyAndAcctId></a:Mod>" & vbLf & "  </a:Document>")
+        imp.BenefFromRCD(l_strRej, l_strSuc, l_iMod, l_iRej, l_strRcd)
+        Assert.Equal({1, 0}, {l_iMod, l_iRej})
+        Assert.Equal("BNPAFRPP", Sql("SELECT ORIBIC FROM BENEF_ASISR WHERE VPNAME = '" & m_strEntity & "'"))
+        imp.BenefFromRCD(l_strRej, l_strSuc, l_iMod, l_iRej, l_strRcd)
+        Assert.Equal({0, 1}, {l_iMod, l_iRej})
+        Assert.Contains("<item m=""IDS_RCD_DEJ_MAJ_TIERS"" r=""1"">" & Environment.NewLine & "<err><![CDATA[SUP1]]></err>", IO.File.ReadAllText(l_strRej))
+    End Sub
+
+    <Fact>
     Public Sub ImportedPaymentsMakeABatchThatTheCheckPutsInTheBatchList()
         Dim e As String = m_strEntity, idCat As String = e.Substring(1)
         Sql("INSERT INTO ENTITE (VPNAME,TYPE_PARTENAIRE) VALUES ('" & e & "',0),('B" & e & "',1)",
