@@ -62,8 +62,8 @@ Public Class ImpTests
         Assert.Contains("<item m=""IDS_RCD_DEJ_MAJ_TIERS"" r=""1"">" & Environment.NewLine & "<err><![CDATA[SUP1]]></err>", IO.File.ReadAllText(l_strRej))
     End Sub
 
-    <Fact>
-    Public Sub ImportedPaymentsMakeABatchThatTheCheckPutsInTheBatchList()
+    ' An entity with a supplier category, its bank, account and profile, and an active series of the given level.
+    Private Function SupplierHost(ByVal p_strApLevel As String) As Object
         Dim e As String = m_strEntity, idCat As String = e.Substring(1)
         Sql("INSERT INTO ENTITE (VPNAME,TYPE_PARTENAIRE) VALUES ('" & e & "',0),('B" & e & "',1)",
             "INSERT INTO UTILS (VUNAME,VPNAME) VALUES ('u" & e & "','" & e & "')",
@@ -75,8 +75,40 @@ Public Class ImpTests
             "INSERT INTO CPTE (VPNAME,COMPTE,CODEAGENCE,DEVISE,COMPTE_ACTIF,NOM_COMPTE,FORMAT_COMPTE) VALUES ('" & e & "','FR7630006000011234567890189','B" & e & "','EUR',1,'C" & e & "',2)",
             "INSERT INTO DEVISE (DEVISE,TYPE_DEVISE) SELECT 'EUR',0 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM DEVISE WHERE DEVISE = 'EUR')")
         SqlOn("payapp", "INSERT INTO PROFILE_VALUE VALUES ('','P" & e & "','Vdamount','15')")
-        Dim host As Object = NewHost(m_strEntity, "u" & m_strEntity)
-        host.AP().APSERIES().CreateSerie(Values("APLABEL", "suppliers", "DATATYPE", "2", "APLEVEL", "0", "APSTATUS", "1", "IDCATLST", idCat))
+        Dim host As Object = NewHost(e, "u" & e)
+        host.AP().APSERIES().CreateSerie(Values("APLABEL", "suppliers", "DATATYPE", "2", "APLEVEL", p_strApLevel, "APSTATUS", "1", "IDCATLST", idCat))
+        Return host
+    End Function
+
+    <Fact>
+    Public Sub ARemittanceCheckReportsEachRemittanceOnceUnderItsLabel()
+        Dim e As String = m_strEntity
+        Dim host As Object = SupplierHost("1")
+        Dim imp As Object = host.IMPORTATION()
+        imp.TypeImp = "M"
+        imp.GenRpt = True
+        imp.Benef(IO.Path.Combine(m_strDir, "rej.xml"), IO.Path.Combine(m_strDir, "suc.xml"), 0, 0, 0, 0, File("benef.xml", "<beneficiary_list>" & Benef("SUP1", "FR", "FR1420041010050500013M02606") & "</beneficiary_list>"))
+        Dim l_strPayments As String = ""
+        For Each l_strRemittance As String In {"R&amp;1", "R2", "R&amp;1"}
+            l_strPayments &= "<payment><general><type>DO</type><transaction_category>SUPPLIERS</transaction_category><reference>INV-1</reference><remittance_reference>" & l_strRemittance & "</remittance_reference></general>" &
+                "<parties><orderingcustomer_name>" & e & "</orderingcustomer_name><orderingcustomer_account>FR7630006000011234567890189</orderingcustomer_account><issuingbank_name>B" & e & "</issuingbank_name></parties>" &
+                "<transfer><amount>150.25</amount><currency>EUR</currency><execution_date>2030-01-21</execution_date></transfer>" &
+                "<payee><identification><identification_code>SUP1</identification_code></identification><payee_account><identifier_type>IBAN</identifier_type><local_account_identifier>FR1420041010050500013M02606</local_account_identifier></payee_account></payee></payment>"
+        Next
+        Dim l_iNb As Integer
+        Dim idBatch As Integer = imp.RecordFromXmlFile("vdom", "RM", File("pay.xml", "<payment_list origin_application=""ERP"" description=""suppliers"">" & l_strPayments & "</payment_list>"), l_iNb)
+        imp.Check("vdom", idBatch, IO.Path.Combine(m_strDir, "crej.xml"), IO.Path.Combine(m_strDir, "csuc.xml"), "RM", IO.Path.Combine(m_strDir, "cxrej.xml"))
+        Dim l_oReport As New Xml.XmlDocument()
+        l_oReport.Load(IO.Path.Combine(m_strDir, "csuc.xml"))
+        Assert.Equal(2, l_oReport.SelectNodes("/root/sucrm").Count)
+        Assert.Equal("R&1", l_oReport.SelectSingleNode("/root/sucrm/@r").Value)
+        Assert.Equal(3, l_oReport.SelectNodes("/root/sucrm/suc").Count)
+    End Sub
+
+    <Fact>
+    Public Sub ImportedPaymentsMakeABatchThatTheCheckPutsInTheBatchList()
+        Dim e As String = m_strEntity
+        Dim host As Object = SupplierHost("0")
         Dim imp As Object = host.IMPORTATION()
         imp.TypeImp = "M"
         imp.Benef(IO.Path.Combine(m_strDir, "rej.xml"), IO.Path.Combine(m_strDir, "suc.xml"), 0, 0, 0, 0, File("benef.xml", "<beneficiary_list>" & Benef("SUP1", "FR", "FR1420041010050500013M02606") & "</beneficiary_list>"))
