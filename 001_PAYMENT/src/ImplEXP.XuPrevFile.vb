@@ -65,7 +65,7 @@ Partial Public Class ImplEXP
             End If
 
             ' expstatus goes through m_ToSqlList, so statuses must be numbers or quoted strings.
-            If p_oValues("expstatus") IsNot Nothing Then
+            If p_oValues("expstatus") IsNot Nothing AndAlso Not String.IsNullOrEmpty(p_oValues("expstatus").ToString) Then
                 l_strSqlStateTrt.Append(" AND VIR.STATUS in(")
                 l_strSqlStateTrt.Append(m_ToSqlList(p_oValues("expstatus").ToString))
                 l_strSqlStateTrt.Append(")")
