@@ -142,13 +142,13 @@ Partial Public Class ImplEXP
                 End If
 
             End If
-            ' DATES uses the same offset rules as DATECREA, applied to rows in the status table
-            ' whose STATUS equals the transfer's current status.
+            ' DATES uses the same offset rules as DATECREA, applied to the transfer's rows in the
+            ' status table whose STATUS equals its current status.
             If p_oValues("DATES") IsNot Nothing AndAlso Not String.IsNullOrEmpty(p_oValues("DATES").ToString) Then
                 l_nMode = CInt(p_oValues("DATES"))
                 l_strSqlStateTrt.Append(" AND EXISTS ( ")
                 l_strSqlStateTrt.Append("SELECT STATUS_VIR.IDTRSVIR ")
-                l_strSqlStateTrt.Append("FROM " & Me.m_strStatusTab & " STATUS_VIR WHERE STATUS_VIR.STATUS = VIR.STATUS ")
+                l_strSqlStateTrt.Append("FROM " & Me.m_strStatusTab & " STATUS_VIR WHERE STATUS_VIR.IDTRSVIR = VIR.IDTRSVIR AND STATUS_VIR.STATUS = VIR.STATUS ")
                 If Dsn_FiType = 2 Then
                     If l_nMode < 0 Then
                         l_strSqlStateTrt.Append(" AND trunc(STATUS_VIR.STATUS_DATE) ")
