@@ -246,6 +246,10 @@ Partial Public Class ImplEXP
     ''' </summary>
     Private Sub m_GetSqlElmntForMdteExternFile(ByRef p_strField As StringBuilder, ByVal p_strMdteFormat As String, ByVal p_strMdteType As String, ByRef p_strTab As String, ByRef p_strWhere As String)
 
+        ' The account of the IBAN: for the countries listed the BIC's bank code goes before the
+        ' RIB, as in the export fields of ImplEXP.InitField.
+        Dim l_strIbanRib As String = "CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN " & If(Dsn_FiType = DsnFiType.SqlServer, "len", "length") & "(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END"
+
         ' Failures are reported with prefix [9018]. The stack trace is included only while
         ' WriteStackTrace is still False, and that flag is then set.
         Try
@@ -259,7 +263,7 @@ Partial Public Class ImplEXP
                     ' alone.
                     p_strField.Append(If(Dsn_FiType = DsnFiType.SqlServer, "dbo.", ""))
 
-                    p_strField.Append("CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,BENEF.BENEF_RIB))},BENEF.BENEF_RIB)} AS ")
+                    p_strField.Append("CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY," & l_strIbanRib & "))}," & l_strIbanRib & ")} AS ")
                     ' MDTETYPE is 0 when the outer join found no qualifying history row and 1
                     ' otherwise.
                     p_strField.Append("PAYEUR_IBANACCT,ICS.COUNTRY,ICS.KEYCTRL,ICS.CODE,ICS.IDCREAN,CASE WHEN MDTEHST.IDMANDATHST IS NULL THEN 0 ELSE 1 END AS MDTETYPE,")
@@ -282,7 +286,7 @@ Partial Public Class ImplEXP
                 ElseIf String.Compare(p_strMdteType, "MANDAT") = 0 Then
                     p_strField.Append("MDTE.REFERENCE,MDTE.DATE_SIGN,MDTE.PAYEUR,MDTE.PAYE,MDTE.RECURRENCE,{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,")
                     p_strField.Append(If(Dsn_FiType = DsnFiType.SqlServer, "dbo.", ""))
-                    p_strField.Append("CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,BENEF.BENEF_RIB))},BENEF.BENEF_RIB)} AS ")
+                    p_strField.Append("CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY," & l_strIbanRib & "))}," & l_strIbanRib & ")} AS ")
                     ' IDCREAN is cut at fixed positions: characters 1-2, 3-4, 5-7 and 8-35.
                     ' This yields the same COUNTRY, KEYCTRL, CODE and IDCREAN columns that the
                     ' MTECMANDATS branch reads from ICS.
@@ -304,7 +308,7 @@ Partial Public Class ImplEXP
                 If String.Compare(p_strMdteType, "MTECMANDATS") = 0 Then
                     p_strField.Append("MDTE.REFERENCE,MDTE.CNT_NUM_ID,MDTE.DATE_SIGN,MDTE.DATE_SIGN_WHERE,MDTE.PAYEUR,MDTE.PAYE,MDTE.STATUS,MDTE.RECURRENCE,MDTE.CNT_DESC,{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,")
                     p_strField.Append(If(Dsn_FiType = DsnFiType.SqlServer, "dbo.", ""))
-                    p_strField.Append("CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,BENEF.BENEF_RIB))},BENEF.BENEF_RIB)} AS PAYEUR_IBANACCT,BENEF.DEVISE_ACCT,MDTEHST.REFERENCE AS REFHST")
+                    p_strField.Append("CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY," & l_strIbanRib & "))}," & l_strIbanRib & ")} AS PAYEUR_IBANACCT,BENEF.DEVISE_ACCT,MDTEHST.REFERENCE AS REFHST")
 
                     p_strTab = "BENEF,MDTMASTER MDTE "
                     ' The latest history id is found first and then joined back to
@@ -318,7 +322,7 @@ Partial Public Class ImplEXP
                     ' MTECMANDATS branch.
                     p_strField.Append("MDTE.REFERENCE,'' AS CNT_NUM_ID,MDTE.DATE_SIGN,'' AS DATE_SIGN_WHERE,MDTE.PAYEUR,MDTE.PAYE,MDTE.STATUS,MDTE.RECURRENCE,'' AS CNT_DESC,{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,")
                     p_strField.Append(If(Dsn_FiType = DsnFiType.SqlServer, "dbo.", ""))
-                    p_strField.Append("CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,BENEF.BENEF_RIB))},BENEF.BENEF_RIB)} AS PAYEUR_IBANACCT,BENEF.DEVISE_ACCT,MDTEHST.REFERENCE AS REFHST")
+                    p_strField.Append("CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY," & l_strIbanRib & "))}," & l_strIbanRib & ")} AS PAYEUR_IBANACCT,BENEF.DEVISE_ACCT,MDTEHST.REFERENCE AS REFHST")
 
                     p_strTab = "BENEF,MANDAT MDTE "
                     p_strTab &= "LEFT OUTER JOIN (SELECT MANDATHST.* FROM MANDATHST,(SELECT MAX(MANDATHST.IDMANDATHST) AS IDMANDATHST,IDMANDAT FROM MANDATHST WHERE MANDATHST.IDACTION IN (1,2) AND MANDATHST.STATUS IN (0,3) GROUP BY IDMANDAT) TAB "
