@@ -66,6 +66,16 @@ Public Class OrderPayChangeTests
     End Sub
 
     <Fact>
+    Public Sub PayeeSearchOfTheCentralPayerCountsLoneAndGroupedBeneficiaries()
+        Dim e As String = m_strEntity
+        Sql("INSERT INTO BENEF (VPNAME,BENEF_NAME,BENEF_LABEL,BENEF_RIB,VALIDTIERS,TYPE) VALUES ('" & e & "','LONE','L','R1',1,1),('" & e & "','GRPD','G','R2',1,1)",
+            "INSERT INTO GRP_BENEF (IDGRP,VPNAME) VALUES (1,'" & e & "')", "INSERT INTO GRP_BENEF_LIST (IDGRP,BENEF_NAME,VPNAME) VALUES (1,'GRPD','" & e & "')")
+        Dim central As Object = NewHost(e)
+        central.CPType = 1
+        Assert.Contains("<numelmnt>2</numelmnt>", central.ORDERPAY().GetSelectPage(Values("TYPE", "PAYE", "benef", "NAME")))
+    End Sub
+
+    <Fact>
     Public Sub MdfValDefRuleChangesEveryKeyGiven()
         Dim idDef As String = Sql("INSERT INTO ORDERPAYDEF (CURRENCY) VALUES ('EUR')")
         Assert.True(NewHost(m_strEntity).ORDERPAY().MdfValDefRule(Values("CURRENCY (s)", "USD", "IDCATCORRESP (i)", "2"), CLng(idDef)))
@@ -103,6 +113,17 @@ Public Class OrderPayChangeTests
         Assert.Equal("2", Sql("SELECT COUNT(*) FROM ORDERPAYSTATUS WHERE IDTRSVIR=" & id & " AND STATUS=1"))
     End Sub
 
+    <Fact>
+    Public Sub PaymentOrderIsCreatedAndModifiedWithTheKeyFieldListedLast()
+        Dim pk As String = "<f v=""0"" rpt=""0"" pk=""1""><db input=""IDTRS"" type=""INTEGER"" rpt="""">IDTRSVIR</db></f>", page As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(page, IO.File.ReadAllText(PageFile()).Replace(pk, "").Replace("</fields>", pk & "</fields>"))
+        Dim op As Object = NewHost(m_strEntity).ORDERPAY(), idCat As String = NewCat("OPCAT", 7)
+        Dim rpt As String = op.CreateOrderPay(Values("OBX_ACCOUNT", "ACC1", "AMOUNT", "7", "CURRENCY", "EUR", "OP_DATE", "03/03/2027", "CATEGTRANS", idCat, "REFERENCE", "OP-1", "NBFACTURE", ""), page)
+        Dim id As String = rpt.Substring(rpt.IndexOf("IDTRS""><![CDATA[") + 16).Split("]"c)(0)
+        op.MdfOrderPay(Values("IDTRS", id, "CATEGTRANS", idCat, "OBX_ACCOUNT", "ACC1", "AMOUNT", "8", "CURRENCY", "EUR", "OP_DATE", "03/03/2027", "REFERENCE", "OP-2", "NBFACTURE", ""), page)
+        Assert.Equal("OP-2 8.00000", Sql("SELECT CONCAT_WS(' ',REFERENCE,AMOUNT) FROM ORDERPAYDATA WHERE IDTRSVIR=" & id))
+    End Sub
+
     Private Function NewOrder(ByVal p_oOrderPay As Object, ByVal p_strCur As String, ByVal p_strCat As String, Optional ByVal p_strBatch As String = "", Optional ByVal p_strApplicant As String = "") As String
         Dim rpt As String = p_oOrderPay.CreateOrderPay(Values("OBX_ACCOUNT", "A" & m_strEntity, "AMOUNT", "10", "CURRENCY", p_strCur, "OP_DATE", "03/03/2027", "CATEGTRANS", p_strCat, "IDBATCH", p_strBatch, "DONORDRE", p_strApplicant, "REFERENCE", "OP", "NBFACTURE", ""), PageFile())
         Return rpt.Substring(rpt.IndexOf("IDTRS""><![CDATA[") + 16).Split("]"c)(0)
@@ -133,8 +154,10 @@ Public Class OrderPayChangeTests
 
         ' The central payer's own orders are put in a batch of its automatic process.
         Sql("INSERT INTO AP (IDAP,VPNAME,APLEVEL,STATUS,APTYPE,CP,DATATYPE,LABEL) VALUES (" & idBatch & ",'" & cp & "',0,1,0,1,7,'cp')")
-        Dim idOwn As String = NewOrder(central.ORDERPAY(), "EUR", idCatOp)
+        Dim idOwn As String = NewOrder(central.ORDERPAY(), "EUR", idCatOp), idSub As String = NewOrder(subsidiary, "EUR", idCatOp)
         central.ORDERPAY().AvailOpManuCp(cp, "cpuser")
+        ' An order of the subsidiary in the same category stays out of the batch.
+        Assert.Equal("", Sql("SELECT IDBATCH FROM ORDERPAYDATA WHERE IDTRSVIR=" & idSub))
         Dim idBatchOwn As String = Sql("SELECT IDBATCH FROM ORDERPAYDATA WHERE IDTRSVIR=" & idOwn)
         Assert.Equal("$AVAILOPMANUCP$ cpuser", Sql("SELECT CONCAT_WS(' ',FILENAME,VUNAME) FROM PAYBATCH WHERE IDBATCH=" & idBatchOwn))
         Assert.Equal(idBatch, Sql("SELECT IDAP FROM AP_EXEC WHERE IDBATCH=" & idBatchOwn))
