@@ -395,6 +395,12 @@ Public Class ApRpExpTests
         Dim doc As New Xml.XmlDocument
         doc.Load(file)
         Assert.Equal(id, doc.SelectSingleNode("//row/col[@i='2']")?.InnerText)
+
+        ' On today's status date and an empty status list, only the transfer whose own status is dated today is listed.
+        Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,IDCAT,PAYEUR,ACCT_FROM,PAYE) VALUES ('E',2,4," & m_iId & ",'E','" & acct & "','SUP1')", "INSERT INTO STATUS_VIR (IDTRSVIR,STATUS,STATUS_DATE) VALUES (" & id & ",4,NOW())")
+        exp.GenIntermediateFile(file, Values("TYPETRANS", "2", "model", Sql("SELECT PID FROM PATTERNEXP WHERE VPNAME = 'E'"), "DATES", "0", "expstatus", ""))
+        doc.Load(file)
+        Assert.Equal({id}, doc.SelectNodes("//row/col[@i='2']").Cast(Of Xml.XmlNode).Select(Function(n) n.InnerText).ToArray())
     End Sub
 
     <Fact>
@@ -413,6 +419,12 @@ Public Class ApRpExpTests
 
             IO.File.WriteAllText(transco, "<transcodage><table name=""CATTRNFLUX""><code in=""" & m_iId & """ out=""FLUXA""/></table></transcodage>")
             NewHost(m_strEntity).EXPORTATION().GenXuPrevFile(xu, Values("TYPETRANS", "VTS"))
+            Assert.Equal({acct.PadRight(30) & "FLUXA     " & "12,50000".PadRight(15) & "EUR06052030" & id.PadRight(35) & "MANUAL    "}, IO.File.ReadAllLines(xu))
+
+            ' On today's creation and status dates, only the transfer whose own status is dated today is listed.
+            Sql("UPDATE VIR SET REC_DATE = NOW() WHERE IDTRSVIR = " & id, "INSERT INTO STATUS_VIR (IDTRSVIR,STATUS,STATUS_DATE) VALUES (" & id & ",4,NOW())",
+                "INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,ACCT_FROM,IDCAT,AMOUNT,CURRENCY_AMOUNT,OP_DATE,REFERENCE,REC_DATE) VALUES ('E',1,4,'" & acct & "'," & m_iId & ",12.5,'EUR','2030-05-06','OTHER',NOW())")
+            NewHost(m_strEntity).EXPORTATION().GenXuPrevFile(xu, Values("TYPETRANS", "VTS", "DATECREA", "0", "DATES", "0", "expstatus", ""))
             Assert.Equal({acct.PadRight(30) & "FLUXA     " & "12,50000".PadRight(15) & "EUR06052030" & id.PadRight(35) & "MANUAL    "}, IO.File.ReadAllLines(xu))
         Finally
             Environment.SetEnvironmentVariable("TRANSCODAGE_FILE", Nothing)
