@@ -440,6 +440,10 @@ Public Class ApRpExpTests
         exp.GenMdteExternFile(file, Values("FORMAT", "4", "TYPE", "MANDAT"))
         Assert.Equal({"1" & Space(9) & "CRED    " & "RUM-X".PadRight(35) & "FR12ZZZ" & "123456".PadRight(28) & "DEB1      " & "FR7630001007941234567890185".PadRight(35) & "1" & "01032026" & Space(35) &
                       "RUM-X".PadRight(35) & "123456".PadRight(35) & id.PadRight(35)}, IO.File.ReadAllLines(file))
+        ' A debtor's bank in a country such as GB puts the bank code of its BIC in the IBAN.
+        Sql("UPDATE BENEF SET BENEF_BANK_COUNTRY = 'GB', BENEF_BIC_CODE = 'NWBKGB2L', BENEF_RIB = '60161331926819' WHERE VPNAME = 'E' AND BENEF_NAME = 'DEB1'")
+        exp.GenMdteExternFile(file, Values("FORMAT", "4", "TYPE", "MANDAT"))
+        Assert.Contains("DEB1      GB29NWBK60161331926819 ", IO.File.ReadAllText(file))
         Assert.ThrowsAny(Of Exception)(Sub() exp.GenMdteExternFile(file, Values("FORMAT", "9", "TYPE", "MANDAT")))
     End Sub
 
