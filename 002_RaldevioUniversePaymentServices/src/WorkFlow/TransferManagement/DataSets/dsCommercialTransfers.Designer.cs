@@ -419,7 +419,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.DataSet
                 // rows with the same code cannot both be in the table.
                 this.Constraints.Add(new global::System.Data.UniqueConstraint("Constraint2", new global::System.Data.DataColumn[] {
                                 this.columnPAYMENT_CODE}, false));
-                // With the default seed 0 and step 1, new rows receive PAYMENT_ID values 0, 1, 2
+                // With seed -1 and step -1, new rows receive PAYMENT_ID values -1, -2, -3
                 // and so on inside this table. These values exist only in memory until the store
                 // supplies its own.
                 this.columnPAYMENT_ID.AutoIncrement = true;
