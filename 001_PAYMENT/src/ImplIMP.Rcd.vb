@@ -200,7 +200,7 @@ Partial Public Class ImplIMP
 
 					If recResult.EOF = False Then
 
-						strBenefName.Append(recResult.Fields(CType("BENEF_NAME", Object)).Value.ToString())
+						strBenefName.Append(recResult.Fields("BENEF_NAME").Value.ToString())
 						recResult.Close()
 						recResult = Nothing
 
@@ -227,31 +227,31 @@ Partial Public Class ImplIMP
 
 					While recResult.EOF = False
 
-						p_strBenefName = recResult.Fields(CType("BENEF_NAME", Object)).Value.ToString()
+						p_strBenefName = recResult.Fields("BENEF_NAME").Value.ToString()
 
 						If iResCount = 0 Then
 
 							For iCol = 0 To recResult.Fields.Count - 1
-								If p_oHashBenefValue.ContainsKey(CType(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), Object)) = False Then
-									p_oHashBenefValue.Add(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "")
-								ElseIf (String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "SOURCE") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "LOCAL_OR_CENTRAL") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "BENEF_NAME") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "BENEF_LABEL") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "VPNAME") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "BENEF_BIC_CODE") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "BENEF_RIB_TYPE") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "IBAN_KEY") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "BENEF_RIB") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "BENEF_BANK_COUNTRY") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "VALIDTIERS") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "STATUS_VUNAME") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "STATUS_FULLVUNAME") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "STATUS_ACTION") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "BENEFICIARY_GROUP") <> 0) AndAlso
-								(String.Compare(recResult.Fields(CType(iCol, Object)).Name.ToUpper(), "AVAILABLE_FOR") <> 0) Then
+								If p_oHashBenefValue.ContainsKey(recResult.Fields(iCol).Name.ToUpper()) = False Then
+									p_oHashBenefValue.Add(recResult.Fields(iCol).Name.ToUpper(), "")
+								ElseIf (String.Compare(recResult.Fields(iCol).Name.ToUpper(), "SOURCE") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "LOCAL_OR_CENTRAL") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "BENEF_NAME") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "BENEF_LABEL") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "VPNAME") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "BENEF_BIC_CODE") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "BENEF_RIB_TYPE") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "IBAN_KEY") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "BENEF_RIB") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "BENEF_BANK_COUNTRY") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "VALIDTIERS") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "STATUS_VUNAME") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "STATUS_FULLVUNAME") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "STATUS_ACTION") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "BENEFICIARY_GROUP") <> 0) AndAlso
+								(String.Compare(recResult.Fields(iCol).Name.ToUpper(), "AVAILABLE_FOR") <> 0) Then
 
-									p_oHashBenefValue(recResult.Fields(CType(iCol, Object)).Name.ToUpper()) = ""
+									p_oHashBenefValue(recResult.Fields(iCol).Name.ToUpper()) = ""
 								End If
 							Next
 
@@ -468,7 +468,7 @@ Partial Public Class ImplIMP
 
 			recMand = p_oCmd.Execute()
 			If (recMand.EOF = False) Then
-				strMandId = recMand.Fields(CType("IDMANDAT", Object)).Value.ToString()
+				strMandId = recMand.Fields("IDMANDAT").Value.ToString()
 			Else
 				'Valeur par defaut
 				strMandId = "0"
@@ -563,7 +563,7 @@ Partial Public Class ImplIMP
 
 		If Not recCat.EOF Then
 
-			p_strValue = CType(recCat.Fields(CType("IDCAT", Object)).Value, String)
+			p_strValue = CType(recCat.Fields("IDCAT").Value, String)
 			If p_strValue Is Nothing = False Then
 				bFounded = True
 
