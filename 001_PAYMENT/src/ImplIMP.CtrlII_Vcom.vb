@@ -197,8 +197,8 @@ Partial Public Class ImplIMP
                 p_blnSuccess = False
                 Exit Sub
             End If
-            strProfilName = CType(oRs.Fields("PROFORMNAME").Value, Object).ToString
-            p_hashVal("IDPROFIL") = CType(oRs.Fields("IDPROFIL").Value, Object).ToString
+            strProfilName = oRs.Fields("PROFORMNAME").Value.ToString
+            p_hashVal("IDPROFIL") = oRs.Fields("IDPROFIL").Value.ToString
             oRs.Close()
             oRs = Nothing
             lngSize2 = GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vctype", 0)
@@ -223,17 +223,17 @@ Partial Public Class ImplIMP
             Dim lngCodeBenefOnly As Integer
             If Not (oRs.EOF) Then
                 lngBenefNonResident = CInt(oRs.Fields("MAJAUTBENEF").Value)
-                If String.IsNullOrEmpty(CType(oRs.Fields("CONVRIBTIERS").Value, Object).ToString) Then
+                If String.IsNullOrEmpty(oRs.Fields("CONVRIBTIERS").Value.ToString) Then
                     lngConvRIBTiers = 0
                 Else
                     lngConvRIBTiers = CInt(oRs.Fields("CONVRIBTIERS").Value)
                 End If
-                If String.IsNullOrEmpty(CType(oRs.Fields("DEDUCTCODEBIC").Value, Object).ToString) Then
+                If String.IsNullOrEmpty(oRs.Fields("DEDUCTCODEBIC").Value.ToString) Then
                     lngDeductCodeBICTiers = 0
                 Else
                     lngDeductCodeBICTiers = CInt(oRs.Fields("DEDUCTCODEBIC").Value)
                 End If
-                If String.IsNullOrEmpty(CType(oRs.Fields("CODEBENEFONLY").Value, Object).ToString) Then
+                If String.IsNullOrEmpty(oRs.Fields("CODEBENEFONLY").Value.ToString) Then
                     lngCodeBenefOnly = 0
                 Else
                     lngCodeBenefOnly = CInt(oRs.Fields("CODEBENEFONLY").Value)
@@ -276,9 +276,9 @@ Partial Public Class ImplIMP
                     p_blnSuccess = False
                     Exit Sub
                 End If
-                strBenefNonResident = CType(oRs.Fields("BENEF_NON_RESIDENT").Value, Object).ToString
+                strBenefNonResident = oRs.Fields("BENEF_NON_RESIDENT").Value.ToString
                 If String.IsNullOrEmpty(strBenefNonResident) Then strBenefNonResident = "0"
-                strBenefBankCountry = CType(oRs.Fields("BENEF_BANK_COUNTRY").Value, Object).ToString
+                strBenefBankCountry = oRs.Fields("BENEF_BANK_COUNTRY").Value.ToString
                 oRs.Close()
                 oRs = Nothing
 
@@ -300,9 +300,9 @@ Partial Public Class ImplIMP
                     If oRs.EOF Then
                         strMsg = ""
                     Else
-                        strMsg = CType(oRs.Fields("BENEF_RIB").Value, Object).ToString
+                        strMsg = oRs.Fields("BENEF_RIB").Value.ToString
                         If String.Compare(GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "VcPAYMULmode", ""), "SEPA") = 0 Then
-                            If Not (IsCountryInSEPAZone(CType(oRs.Fields("BENEF_BANK_COUNTRY").Value, Object).ToString)) Then
+                            If Not (IsCountryInSEPAZone(oRs.Fields("BENEF_BANK_COUNTRY").Value.ToString)) Then
                                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CPTCR_ZONE_SEPA", "", p_hwdRjFile, "vcom")
                                 p_blnSuccess = False
                                 Exit Sub
@@ -312,20 +312,20 @@ Partial Public Class ImplIMP
                                 p_blnSuccess = False
                                 Exit Sub
                             End If
-                            If CType(oRs.Fields("BENEF_BIC_CODE").Value, Object) Is DBNull.Value Then
+                            If oRs.Fields("BENEF_BIC_CODE").Value Is DBNull.Value Then
                                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CODEBIC_BK_TIERS", "", p_hwdRjFile, "vcom")
                                 p_blnSuccess = False
                                 Exit Sub
                             Else
-                                If CType(oRs.Fields("BENEF_BIC_CODE").Value, Object).ToString.Length <> 8 _
-                                            AndAlso CType(oRs.Fields("BENEF_BIC_CODE").Value, Object).ToString.Length <> 11 Then
+                                If oRs.Fields("BENEF_BIC_CODE").Value.ToString.Length <> 8 _
+                                            AndAlso oRs.Fields("BENEF_BIC_CODE").Value.ToString.Length <> 11 Then
                                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CODEBIC_BK_TIERS", "", p_hwdRjFile, "vcom")
                                     p_blnSuccess = False
                                     Exit Sub
                                 End If
                             End If
                         End If
-                        If (Not (CType(oRs.Fields("BENEF_LABEL").Value, Object) Is DBNull.Value)) AndAlso CType(oRs.Fields("BENEF_LABEL").Value, Object).ToString.Length > lngBenefNameMaxLen Then
+                        If (Not (oRs.Fields("BENEF_LABEL").Value Is DBNull.Value)) AndAlso oRs.Fields("BENEF_LABEL").Value.ToString.Length > lngBenefNameMaxLen Then
                             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_BENEF_LABEL_LEN", lngBenefNameMaxLen.ToString, p_hwdRjFile, "vcom")
                             p_blnSuccess = False
                             Exit Sub
@@ -383,9 +383,9 @@ Partial Public Class ImplIMP
                     If oRs.EOF Then
                         strMsg = ""
                     Else
-                        strMsg = CType(oRs.Fields("BENEF_RIB").Value, Object).ToString
+                        strMsg = oRs.Fields("BENEF_RIB").Value.ToString
                         If String.Compare(GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "VcPAYMULmode", ""), "SEPA") = 0 Then
-                            If Not (IsCountryInSEPAZone(CType(oRs.Fields("BENEF_BANK_COUNTRY").Value, Object).ToString)) Then
+                            If Not (IsCountryInSEPAZone(oRs.Fields("BENEF_BANK_COUNTRY").Value.ToString)) Then
                                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CPTCR_ZONE_SEPA", "", p_hwdRjFile, "vcom")
                                 p_blnSuccess = False
                                 Exit Sub
@@ -395,13 +395,13 @@ Partial Public Class ImplIMP
                                 p_blnSuccess = False
                                 Exit Sub
                             End If
-                            If CType(oRs.Fields("BENEF_BIC_CODE").Value, Object) Is DBNull.Value Then
+                            If oRs.Fields("BENEF_BIC_CODE").Value Is DBNull.Value Then
                                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CODEBIC_BK_TIERS", "", p_hwdRjFile, "vcom")
                                 p_blnSuccess = False
                                 Exit Sub
                             Else
-                                If CType(oRs.Fields("BENEF_BIC_CODE").Value, Object).ToString.Length <> 8 _
-                                            AndAlso CType(oRs.Fields("BENEF_BIC_CODE").Value, Object).ToString.Length <> 11 Then
+                                If oRs.Fields("BENEF_BIC_CODE").Value.ToString.Length <> 8 _
+                                            AndAlso oRs.Fields("BENEF_BIC_CODE").Value.ToString.Length <> 11 Then
                                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CODEBIC_BK_TIERS", "", p_hwdRjFile, "vcom")
                                     p_blnSuccess = False
                                     Exit Sub
@@ -409,7 +409,7 @@ Partial Public Class ImplIMP
                             End If
                         End If
 
-                        If (Not (CType(oRs.Fields("BENEF_LABEL").Value, Object) Is DBNull.Value)) AndAlso CType(oRs.Fields("BENEF_LABEL").Value, Object).ToString.Length > lngBenefNameMaxLen Then
+                        If (Not (oRs.Fields("BENEF_LABEL").Value Is DBNull.Value)) AndAlso oRs.Fields("BENEF_LABEL").Value.ToString.Length > lngBenefNameMaxLen Then
                             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_BENEF_LABEL_LEN", lngBenefNameMaxLen.ToString, p_hwdRjFile, "vcom")
                             p_blnSuccess = False
                             Exit Sub
@@ -451,7 +451,7 @@ Partial Public Class ImplIMP
                     End Try
 
                     If Not (oRs.EOF) Then
-                        If Not (IsCountryInSEPAZone(CType(oRs.Fields("BENEF_BANK_COUNTRY").Value, Object).ToString)) Then
+                        If Not (IsCountryInSEPAZone(oRs.Fields("BENEF_BANK_COUNTRY").Value.ToString)) Then
                             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CPTCR_ZONE_SEPA", "", p_hwdRjFile, "vcom")
                             p_blnSuccess = False
                             Exit Sub
@@ -461,13 +461,13 @@ Partial Public Class ImplIMP
                             p_blnSuccess = False
                             Exit Sub
                         End If
-                        If CType(oRs.Fields("BENEF_BIC_CODE").Value, Object) Is DBNull.Value Then
+                        If oRs.Fields("BENEF_BIC_CODE").Value Is DBNull.Value Then
                             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CODEBIC_BK_TIERS", "", p_hwdRjFile, "vcom")
                             p_blnSuccess = False
                             Exit Sub
                         Else
-                            If CType(oRs.Fields("BENEF_BIC_CODE").Value, Object).ToString.Length <> 8 _
-                                        AndAlso CType(oRs.Fields("BENEF_BIC_CODE").Value, Object).ToString.Length <> 11 Then
+                            If oRs.Fields("BENEF_BIC_CODE").Value.ToString.Length <> 8 _
+                                        AndAlso oRs.Fields("BENEF_BIC_CODE").Value.ToString.Length <> 11 Then
                                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CODEBIC_BK_TIERS", "", p_hwdRjFile, "vcom")
                                 p_blnSuccess = False
                                 Exit Sub
@@ -507,7 +507,7 @@ Partial Public Class ImplIMP
 
                 'Insert the Beneficiary into the group
                 sbRequest.Append("insert into GRP_BENEF_LIST (IDGRP,VPNAME,BENEF_NAME) values (")
-                sbRequest.Append(CType(oRs.Fields("IDGRP").Value, Object).ToString)
+                sbRequest.Append(oRs.Fields("IDGRP").Value.ToString)
                 sbRequest.Append(", '")
                 sbRequest.Append(Me.Entity_Name)
                 sbRequest.Append("',N'")
@@ -585,14 +585,14 @@ Partial Public Class ImplIMP
                 p_blnSuccess = False
                 Exit Sub
             End If
-            p_hashVal("ACCT_FROM") = CType(oRs.Fields("COMPTE").Value, Object).ToString.Trim
+            p_hashVal("ACCT_FROM") = oRs.Fields("COMPTE").Value.ToString.Trim
             If CInt((oRs.Fields("TYPE_TRANSACTION").Value)) <> 2 And CInt((oRs.Fields("TYPE_TRANSACTION").Value)) <> 3 Then
                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CPTDB_TYPE", "", p_hwdRjFile, "vcom")
                 p_blnSuccess = False
                 Exit Sub
             End If
-            strLibBank = CType(oRs.Fields("LIBBANK").Value, Object).ToString.Trim
-            strCodeBankCountry = CType(oRs.Fields("CODEPAYS").Value, Object).ToString.Trim
+            strLibBank = oRs.Fields("LIBBANK").Value.ToString.Trim
+            strCodeBankCountry = oRs.Fields("CODEPAYS").Value.ToString.Trim
             If String.Compare(GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "VcPAYMULmode", ""), "SEPA") = 0 Then
                 If Not (IsCountryInSEPAZone(strCodeBankCountry)) Then
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CPTDB_ZONE_SEPA", "", p_hwdRjFile, "vcom")
@@ -604,12 +604,12 @@ Partial Public Class ImplIMP
                     p_blnSuccess = False
                     Exit Sub
                 End If
-                If CType(oRs.Fields("IDBIC").Value, Object) Is DBNull.Value Then
+                If oRs.Fields("IDBIC").Value Is DBNull.Value Then
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CODEBIC_AG_CPTE_DEB", "", p_hwdRjFile, "vcom")
                     p_blnSuccess = False
                     Exit Sub
                 Else
-                    If CType(oRs.Fields("IDBIC").Value, Object).ToString.Trim.Length <> 8 AndAlso CType(oRs.Fields("IDBIC").Value, Object).ToString.Trim.Length <> 11 Then
+                    If oRs.Fields("IDBIC").Value.ToString.Trim.Length <> 8 AndAlso oRs.Fields("IDBIC").Value.ToString.Trim.Length <> 11 Then
                         m_GenXmlRptRejet(p_i, p_hashVal, "IDS_CODEBIC_AG_CPTE_DEB", "", p_hwdRjFile, "vcom")
                         p_blnSuccess = False
                         Exit Sub
@@ -668,7 +668,7 @@ Partial Public Class ImplIMP
                     p_blnSuccess = False
                     Exit Sub
                 End If
-                If (CType(oRs.Fields("BENEF_LABEL").Value, Object).ToString.Length > lngBenefNameMaxLen) Then
+                If (oRs.Fields("BENEF_LABEL").Value.ToString.Length > lngBenefNameMaxLen) Then
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_BENEF_LABEL_LEN", lngBenefNameMaxLen.ToString, p_hwdRjFile, "vcom")
                     p_blnSuccess = False
                     Exit Sub
@@ -1165,9 +1165,9 @@ Partial Public Class ImplIMP
                                         GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicetype", "NO"), _
                                         GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicesign", "NO"), _
                                         GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicexmltype", "NO"), _
-                                        CType(oRs.Fields("TYPE").Value, Object).ToString, _
-                                        CType(oRs.Fields("SIGNE").Value, Object).ToString, _
-                                        CType(oRs.Fields("TYPE_XML").Value, Object).ToString)
+                                        oRs.Fields("TYPE").Value.ToString, _
+                                        oRs.Fields("SIGNE").Value.ToString, _
+                                        oRs.Fields("TYPE_XML").Value.ToString)
                 '1 : Check Invoice type
                 If GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicetype", "NO") = "YES" Then
                     If String.IsNullOrEmpty(strTypeFactTmp) Then
@@ -1184,7 +1184,7 @@ Partial Public Class ImplIMP
                 End If
 
                 '2 : Check Invoice xml type
-                strMsg = (CType(oRs.Fields("TYPE_XML").Value, Object).ToString)
+                strMsg = (oRs.Fields("TYPE_XML").Value.ToString)
                 If GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicexmltype", "NO") = "YES" Then
                     If String.IsNullOrEmpty(strMsg) Then
                         m_GenXmlRptRejet(p_i, p_hashVal, "IDS_XMLTYPE", "", p_hwdRjFile, "vcom")
@@ -1203,7 +1203,7 @@ Partial Public Class ImplIMP
 
                 '3 : Check INVOICE Add info
                 lngSize = GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoiceaddinfo", 0)
-                strMsg = CType(oRs.Fields("ADD_INFO").Value, Object).ToString
+                strMsg = oRs.Fields("ADD_INFO").Value.ToString
                 If Not (String.IsNullOrEmpty(strMsg)) AndAlso strMsg.Length > lngSize Then
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_LONGUEUR_ADDINFO", lngSize.ToString, p_hwdRjFile, "vcom")
                     p_blnSuccess = False
@@ -1212,7 +1212,7 @@ Partial Public Class ImplIMP
 
                 '4 : Check INVOICE Library
                 lngSize = GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicelabel", 15)
-                strMsg = CType(oRs.Fields("LIBELLE").Value, Object).ToString
+                strMsg = oRs.Fields("LIBELLE").Value.ToString
                 If Not (String.IsNullOrEmpty(strMsg)) AndAlso strMsg.Length > lngSize Then
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_LONGUEUR_LI", lngSize.ToString, p_hwdRjFile, "vcom")
                     p_blnSuccess = False
@@ -1221,7 +1221,7 @@ Partial Public Class ImplIMP
 
                 '5 : Check INVOICE Number
                 lngSize = GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicenumber", 0)
-                strMsg = CType(oRs.Fields("NUMDOC").Value, Object).ToString
+                strMsg = oRs.Fields("NUMDOC").Value.ToString
                 If Not (String.IsNullOrEmpty(strMsg)) Then
                     If strMsg.Length > lngSize Then
                         m_GenXmlRptRejet(p_i, p_hashVal, "IDS_VCOM_IMP_ERR1", lngSize.ToString, p_hwdRjFile, "vcom")
@@ -1254,7 +1254,7 @@ Partial Public Class ImplIMP
 
                 '7 : Check INVOICE Internal reference
                 lngSize = GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoiceintref", 15)
-                strMsg = CType(oRs.Fields("REFINTERNE").Value, Object).ToString
+                strMsg = oRs.Fields("REFINTERNE").Value.ToString
                 If Not (String.IsNullOrEmpty(strMsg)) AndAlso strMsg.Length > lngSize Then
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_LONGUEUR_REF", lngSize.ToString, p_hwdRjFile, "vcom")
                     p_blnSuccess = False
@@ -1263,7 +1263,7 @@ Partial Public Class ImplIMP
 
                 '8 : Check INVOICE Beneficiary reference
                 lngSize = GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicebenefref", 15)
-                strMsg = CType(oRs.Fields("REFBENEF").Value, Object).ToString
+                strMsg = oRs.Fields("REFBENEF").Value.ToString
                 If Not (String.IsNullOrEmpty(strMsg)) AndAlso strMsg.Length > lngSize Then
                     m_GenXmlRptRejet(p_i, p_hashVal, "IDS_LONGUEUR_REFE", lngSize.ToString, p_hwdRjFile, "vcom")
                     p_blnSuccess = False
@@ -1273,7 +1273,7 @@ Partial Public Class ImplIMP
                 '9 : Check invoice date
                 Select Case GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicedate", "NO")
                     Case "YES"
-                        If String.IsNullOrEmpty(CType(oRs.Fields("DATESAIS").Value, Object).ToString) Then
+                        If String.IsNullOrEmpty(oRs.Fields("DATESAIS").Value.ToString) Then
                             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_DATE_EMISSI", "", p_hwdRjFile, "vcom")
                             p_blnSuccess = False
                             Exit Sub
@@ -1295,7 +1295,7 @@ Partial Public Class ImplIMP
                 '10 : Check INVOICE due date
                 Select Case GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoiceduedate", "NO")
                     Case "YES"
-                        If String.IsNullOrEmpty(CType(oRs.Fields("DATEECH").Value, Object).ToString) Then
+                        If String.IsNullOrEmpty(oRs.Fields("DATEECH").Value.ToString) Then
                             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_VCOM_IMP_ERR3", "", p_hwdRjFile, "vcom")
                             p_blnSuccess = False
                             Exit Sub
@@ -1316,7 +1316,7 @@ Partial Public Class ImplIMP
                 '11 : Check Invoice amount payed
                 Select Case GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicepaidamount", "NO")
                     Case "YES"
-                        strMsg = (CType(oRs.Fields("MONTANTPAYE").Value, Object).ToString)
+                        strMsg = (oRs.Fields("MONTANTPAYE").Value.ToString)
                         If String.IsNullOrEmpty(strMsg) Then
                             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_PAYE_", "", p_hwdRjFile, "vcom")
                             p_blnSuccess = False
@@ -1344,7 +1344,7 @@ Partial Public Class ImplIMP
                 '12 : Check invoice amount due
                 Select Case GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicedueamount", "NO")
                     Case "YES"
-                        strMsg = (CType(oRs.Fields("MONTANTFACTURE").Value, Object).ToString)
+                        strMsg = (oRs.Fields("MONTANTFACTURE").Value.ToString)
                         If String.IsNullOrEmpty(strMsg) Then
                             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_FACTU", "", p_hwdRjFile, "vcom")
                             p_blnSuccess = False
@@ -1365,7 +1365,7 @@ Partial Public Class ImplIMP
                 '13 : Check invoice amount gap
                 Select Case GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoiceamountgap", "NO")
                     Case "YES"
-                        strMsg = (CType(oRs.Fields("AMOUNTGAP").Value, Object).ToString)
+                        strMsg = (oRs.Fields("AMOUNTGAP").Value.ToString)
                         If String.IsNullOrEmpty(strMsg) Then
                             m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_ECA", "", p_hwdRjFile, "vcom")
                             p_blnSuccess = False
@@ -1386,7 +1386,7 @@ Partial Public Class ImplIMP
                 Select Case GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcinvoicegapreason", "NO")
                     Case "YES"
                         If AmountToDbl(strAmountGapFactTmp) = 0 Then
-                            If Not String.IsNullOrEmpty((CType(oRs.Fields("JUSTIFICATION").Value, Object).ToString)) Then
+                            If Not String.IsNullOrEmpty((oRs.Fields("JUSTIFICATION").Value.ToString)) Then
                                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_MONTANT_ECAR_2", "", p_hwdRjFile, "vcom")
                                 p_blnSuccess = False
                                 Exit Sub
@@ -1394,7 +1394,7 @@ Partial Public Class ImplIMP
                                 strJustifsFactTmp = "0"
                             End If
                         Else
-                            strJustifsFactTmp = (CType(oRs.Fields("JUSTIFICATION").Value, Object).ToString)
+                            strJustifsFactTmp = (oRs.Fields("JUSTIFICATION").Value.ToString)
                             If String.IsNullOrEmpty(strJustifsFactTmp) Then
                                 m_GenXmlRptRejet(p_i, p_hashVal, "IDS_JUSTIFICATIO", "", p_hwdRjFile, "vcom")
                                 p_blnSuccess = False
@@ -1417,7 +1417,7 @@ Partial Public Class ImplIMP
 
                 '15 : Check the presence of a currency amount
                 If lngSize2 = 1 Then
-                    strMsg = (CType(oRs.Fields("CURRENCY_AMOUNT").Value, Object).ToString)
+                    strMsg = (oRs.Fields("CURRENCY_AMOUNT").Value.ToString)
                     If String.IsNullOrEmpty(strMsg) Then
                         m_GenXmlRptRejet(p_i, p_hashVal, "IDS_DEVISE_NON_", "", p_hwdRjFile, "vcom")
                         p_blnSuccess = False
@@ -1441,10 +1441,10 @@ Partial Public Class ImplIMP
 
                 'Check Url---------------------------------------------------
                 If GetValueProfilEx(Me.Service_Name, Me.Dsn_App, strProfilName, "vcurldoc", 0) = 2 Then
-                    If CType(oRs.Fields("URL").Value, Object) Is DBNull.Value Then
+                    If oRs.Fields("URL").Value Is DBNull.Value Then
                         strUrlDoc = "null"
                     Else
-                        strUrlDoc = "'" + CType(oRs.Fields("URL").Value, Object).ToString.Replace("'", "''") + "'"
+                        strUrlDoc = "'" + oRs.Fields("URL").Value.ToString.Replace("'", "''") + "'"
                     End If
                 Else
                     strUrlDoc = "null"
@@ -1453,11 +1453,11 @@ Partial Public Class ImplIMP
 
                 ReDim Preserve astrRequestFact(lngCountFact)
                 sbRequest.Append("INSERT INTO FACT_VIRCOM (VUNAME,VPNAME,SIGNE,NUMLIGFACT,IDTRSVIR,TYPE,LIBELLE,REFINTERNE,DATESAIS,MONTANTPAYE,REFBENEF,MONTANTFACTURE,JUSTIFICATION,TYPE_XML,ADD_INFO,NUMDOC,DATEECH,CURRENCY_AMOUNT,URL) VALUES ('")
-                sbRequest.Append(CType(oRs.Fields("VUNAME").Value, Object).ToString.Replace("'", "''"))
+                sbRequest.Append(oRs.Fields("VUNAME").Value.ToString.Replace("'", "''"))
                 sbRequest.Append("','")
-                sbRequest.Append(CType(oRs.Fields("VPNAME").Value, Object).ToString.Replace("'", "''"))
+                sbRequest.Append(oRs.Fields("VPNAME").Value.ToString.Replace("'", "''"))
                 sbRequest.Append("',")
-                sbRequest.Append(Long.Parse(CType(oRs.Fields("SIGNE").Value, Object).ToString, NumberStyles.Integer, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture))
+                sbRequest.Append(Long.Parse(oRs.Fields("SIGNE").Value.ToString, NumberStyles.Integer, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture))
                 sbRequest.Append(",")
                 sbRequest.Append(CStr(lngCountFact + 1))
                 sbRequest.Append(",")
@@ -1465,25 +1465,25 @@ Partial Public Class ImplIMP
                 sbRequest.Append(",")
                 sbRequest.Append(strTypeFactTmp)
                 sbRequest.Append(",N'")
-                sbRequest.Append(CType(oRs.Fields("LIBELLE").Value, Object).ToString.Replace("'", "''"))
+                sbRequest.Append(oRs.Fields("LIBELLE").Value.ToString.Replace("'", "''"))
                 sbRequest.Append("',N'")
-                sbRequest.Append(CType(oRs.Fields("REFINTERNE").Value, Object).ToString.Replace("'", "''"))
+                sbRequest.Append(oRs.Fields("REFINTERNE").Value.ToString.Replace("'", "''"))
                 sbRequest.Append("',")
                 sbRequest.Append(strDateSaisFactTmp)
                 sbRequest.Append(",")
                 sbRequest.Append(strMtPayeFactTmp)
                 sbRequest.Append(",N'")
-                sbRequest.Append(CType(oRs.Fields("REFBENEF").Value, Object).ToString.Replace("'", "''"))
+                sbRequest.Append(oRs.Fields("REFBENEF").Value.ToString.Replace("'", "''"))
                 sbRequest.Append("',")
                 sbRequest.Append(strMtFactFactTmp)
                 sbRequest.Append(",")
                 sbRequest.Append(strJustifsFactTmp)
                 sbRequest.Append(",N'")
-                sbRequest.Append(CType(oRs.Fields("TYPE_XML").Value, Object).ToString.Replace("'", "''"))
+                sbRequest.Append(oRs.Fields("TYPE_XML").Value.ToString.Replace("'", "''"))
                 sbRequest.Append("',N'")
-                sbRequest.Append(CType(oRs.Fields("ADD_INFO").Value, Object).ToString.Replace("'", "''"))
+                sbRequest.Append(oRs.Fields("ADD_INFO").Value.ToString.Replace("'", "''"))
                 sbRequest.Append("',N'")
-                sbRequest.Append(CType(oRs.Fields("NUMDOC").Value, Object).ToString.Replace("'", "''"))
+                sbRequest.Append(oRs.Fields("NUMDOC").Value.ToString.Replace("'", "''"))
                 sbRequest.Append("',")
                 sbRequest.Append(strDateEchFactTmp)
                 sbRequest.Append(",")
