@@ -174,7 +174,7 @@ Partial Public Class ImplAPRUN
                             oCmd.Parameters.Append(oCmd.CreateParameter("@p_iIdTask", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 0, CInt(oArr.GetValue(11, iForm)).ToString))
                             oCmd.Parameters.Append(oCmd.CreateParameter("@p_iRes", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamOutput))
                             oCmd.Execute(, , CommandExecuteOptionEnum.adExecuteNoRecords)
-                            iError = CInt(CType(oCmd.Parameters("@p_iRes"), ADODB.Parameter).Value)
+                            iError = CInt(oCmd.Parameters("@p_iRes").Value)
                             oCmd.CommandType = CommandTypeEnum.adCmdUnknown
 
                             ' The command is reused for plain text queries, so its parameters must

@@ -73,7 +73,7 @@ Partial Public Class ImplEXP
 
                 p_oCmd.CommandText = SQLQuery.ToString
 
-                rs = CType(p_oCmd.Execute(), ADODB.Recordset)
+                rs = p_oCmd.Execute()
 
                 If Not rs.EOF = True Then
 
@@ -309,7 +309,7 @@ Partial Public Class ImplEXP
 
             cmd.CommandText = SQLSelect.ToString
 
-            rs = CType(cmd.Execute(), ADODB.Recordset)
+            rs = cmd.Execute()
 
             ' The file is created only after the query succeeds, so a failing query leaves any
             ' existing file untouched. CreateText overwrites an existing file and writes UTF-8.

@@ -30,7 +30,7 @@ Partial Public Class ImplIMP
                 p_sbSqlQuery.Append(Replace(Me.Entity_Name, "'", "''"))
                 p_sbSqlQuery.Append("'")
                 p_oCmd.CommandText = p_sbSqlQuery.ToString()
-                rsTmp = CType(p_oCmd.Execute, Recordset)
+                rsTmp = p_oCmd.Execute
                 If Not rsTmp.EOF Then
                     m_IsAskedBenefModeGest = CType(rsTmp.Fields("VALIDTIERS").Value, Integer)
                     iBenefMode = CType(rsTmp.Fields("VALIDTIERS").Value, Integer)
@@ -83,7 +83,7 @@ Partial Public Class ImplIMP
                 p_sbSqlQuery.Append(Replace(Me.Entity_Name, "'", "''"))
                 p_sbSqlQuery.Append("'")
                 p_oCmd.CommandText = p_sbSqlQuery.ToString()
-                rsTmp = CType(p_oCmd.Execute, Recordset)
+                rsTmp = p_oCmd.Execute
                 If Not rsTmp.EOF Then
                     m_IsAskedBenefModeStrict = CType(rsTmp.Fields("MODSTRICT").Value, Integer)
                     If CType(rsTmp.Fields("MODSTRICT").Value, Integer) = 1 Then
