@@ -65,7 +65,7 @@ Partial Public Class ImplIMP
             ' declaration and always closes it with </root>, so a missing PAYBATCH row leaves that
             ' file without an opening root.
             If (Not (adoRstRef.EOF)) AndAlso Gen_Rpt Then
-                p_hwdXmlRejectFile.WriteLine("<root origin_application=""" & DirectCast(adoRstRef.Fields("APP_ORI").Value, [Object]).ToString & """ description=""" & DirectCast(adoRstRef.Fields("APP_DESC").Value, [Object]).ToString & """>")
+                p_hwdXmlRejectFile.WriteLine("<root origin_application=""" & adoRstRef.Fields("APP_ORI").Value.ToString & """ description=""" & adoRstRef.Fields("APP_DESC").Value.ToString & """>")
             End If
 
             adoRstRef.Close()
