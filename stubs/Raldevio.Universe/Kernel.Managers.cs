@@ -190,8 +190,7 @@ namespace Raldevio.Universe.Kernel.Entities
         protected virtual TEntity DoNewInstance()
         {
             EnsureCreated();
-            var e = new TEntity { IsNew = true };
-            return e;
+            return new TEntity { IsNew = true };
         }
 
         public void SaveInstanceChangesToDataSet(TEntity instance) { using (RWLock.WaitToWrite()) DoSaveInstanceChangesToDataSet(instance); }
