@@ -148,7 +148,7 @@ namespace COMMONPAY
             int size = PageSize(p_strPageSize);
             long offset = (long)(PageNumber(p_strCurrentPage) - 1) * size;
             string sql = p_strSql + " ORDER BY " + p_strOrderBy;
-            if (p_iDsnFiType == 1 || p_iDsnFiType == 2)
+            if (p_iDsnFiType == (short)DsnFiType.SqlServer || p_iDsnFiType == (short)DsnFiType.Oracle)
                 return sql + " OFFSET " + offset + " ROWS FETCH NEXT " + size + " ROWS ONLY";
             return sql + " LIMIT " + size + " OFFSET " + offset;
         }
