@@ -15,7 +15,7 @@ namespace ADODB
 
     public enum ExecuteOptionEnum { adExecuteUnknown = -1, adExecuteNoRecords = 128 }
 
-    /// <summary>The name the code gives to ExecuteOptionEnum at ImplAPRUN.RunApSeries.vb:176 and 491.</summary>
+    /// <summary>The name the code gives to ExecuteOptionEnum in ImplAPRUN.RunApSeries.vb.</summary>
     public enum CommandExecuteOptionEnum { adExecuteNoRecords = ExecuteOptionEnum.adExecuteNoRecords }
 
     public enum CommandTypeEnum { adCmdUnspecified = -1, adCmdText = 1, adCmdStoredProc = 4, adCmdUnknown = 8 }
@@ -176,7 +176,7 @@ namespace ADODB
         /// <summary>Adds a column to a closed recordset that is then opened with no source.</summary>
         public void Append(string Name, DataTypeEnum Type, int DefinedSize = 0, FieldAttributeEnum Attrib = FieldAttributeEnum.adFldUnspecified)
         {
-            if (rs.State == 1) throw new COMException("Operation is not allowed when the object is open.", Ado.E_FAIL);
+            if (rs.State == (int)ObjectStateEnum.adStateOpen) throw new COMException("Operation is not allowed when the object is open.", Ado.E_FAIL);
             List.Add(new Field(rs, List.Count, Name, Type));
         }
     }
