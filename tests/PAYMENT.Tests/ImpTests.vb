@@ -1,6 +1,8 @@
 ' Import jobs (IMP) reached through PAYMENT.PAYMENT as the host does, with the files they read
 ' written here. Rows that other parts create (entity, bank, account, category, profile) are written
 ' with plain SQL.
+' Makes remittances, so it is not run beside MandatHistoryTests (see there).
+<Collection("Remittances")>
 Public Class ImpTests
 
     Private ReadOnly m_strEntity As String = "I" & (DateTime.Now.Ticks Mod 10000000).ToString("0000000")

@@ -1,6 +1,9 @@
 ' Jobs of MANDATS, RECURRENCE, HISTORY, RULES and PROCEDURE reached through PAYMENT.PAYMENT as the host
 ' does. Rows that other parts create (profiles, entities, beneficiaries, transfers, remittances, batches,
 ' files, recurrences) are written here with plain SQL.
+' The bank status returns lock REMISE and VIR with LOCK TABLES, which can deadlock with a constitution
+' running at the same time; the classes that make remittances share this collection.
+<Collection("Remittances")>
 Public Class MandatHistoryTests
 
     Private ReadOnly m_lngId As Long = DateTime.Now.Ticks Mod 10000000

@@ -1,6 +1,8 @@
 ' Jobs of THIRDPARTY (BENEFICIARY), ORDERPAY, CHANGE and CRM (CONSTITUTE) reached through PAYMENT.PAYMENT
 ' as the host does. Rows that other parts create (beneficiaries, users, categories, transfers) are
 ' written here with plain SQL.
+' Makes remittances, so it is not run beside MandatHistoryTests (see there).
+<Collection("Remittances")>
 Public Class OrderPayChangeTests
 
     Private ReadOnly m_strEntity As String = "K" & (DateTime.Now.Ticks Mod 10000000).ToString("0000000")
