@@ -175,7 +175,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 
 		public bool PayerPayeeCountriesDifferentValidation()
 		{
-			if (string.CompareOrdinal(((IPaymentBaseEntity)Transfer).PayerCountryCode, ((IPaymentBaseEntity)Transfer).CmpPayeeCountryCode) != 0)
+			if (string.CompareOrdinal(Transfer.PayerCountryCode, Transfer.CmpPayeeCountryCode) != 0)
 			{
 				((IEntityValidation)Transfer).AddWarning("Payer and Payee countries are different");
 				return false;
@@ -191,7 +191,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			{
 				return true;
 			}
-			return ConditionValidation(!IsIn(((IDomesticBaseEntity)Transfer).MethodOfPayment, MethodsOfPayment), "Payment mode");
+			return ConditionValidation(!IsIn(Transfer.MethodOfPayment, MethodsOfPayment), "Payment mode");
 		}
 
 		protected bool DisbursementFlagValidation()
@@ -210,7 +210,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			{
 				return true;
 			}
-			return ConditionValidation(!IsIn(((IDomesticBaseEntity)Transfer).PayeeReminderMode, ReminderModes), "Payee reminder mode");
+			return ConditionValidation(!IsIn(Transfer.PayeeReminderMode, ReminderModes), "Payee reminder mode");
 		}
 
 		protected bool PayeeBankReminderModeValidation()
@@ -221,12 +221,12 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			}
 			// The bank reminder mode is checked against BankReminderModes but reported under the
 			// same label as the payee reminder mode.
-			return ConditionValidation(!IsIn(((IDomesticBaseEntity)Transfer).PayeeBankReminderMode, BankReminderModes), "Payee reminder mode");
+			return ConditionValidation(!IsIn(Transfer.PayeeBankReminderMode, BankReminderModes), "Payee reminder mode");
 		}
 
 		protected bool DomesticCountryCodeEconomicTypeValidation()
 		{
-			return PaymantBaseRules.CountryCodeEconomicTypeValidation(UseNonResidentFlagsForCountryCodeEconomicType, ((IPaymentBaseEntity)Transfer).CmpPayeeIsNonResident);
+			return PaymantBaseRules.CountryCodeEconomicTypeValidation(UseNonResidentFlagsForCountryCodeEconomicType, Transfer.CmpPayeeIsNonResident);
 		}
 
 		protected bool Reason1Validation()
@@ -242,7 +242,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		{
 			// IsStringTooLong(0) is true for any non-empty FreeText3, so the warning is added when
 			// FreeText3 has text or when the base check fails.
-			if (!base.FreeTextValidation() || ((IDomesticBaseEntity)Transfer).FreeText3.IsStringTooLong(0))
+			if (!base.FreeTextValidation() || Transfer.FreeText3.IsStringTooLong(0))
 			{
 				((IEntityValidation)Transfer).AddWarning("The Free text should be empty");
 				return false;
