@@ -31,7 +31,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		{
 			if (string.IsNullOrEmpty (newValue))
 			{
-				AddValidationErrorInfo ("Description", 1);
+				AddValidationErrorInfo ("Description", (int)OccasionalThirdPartyArchErrorCode.EmptyMandatoryField);
 				return EntityValidationStatus.Error;
 			}
 			return EntityValidationStatus.OK;
@@ -63,7 +63,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		{
 			if (AdditionalIDType.IsTypeInList(newValue) == false)
 			{
-				AddValidationErrorInfo ("AdditionalIdentifierType", 2);
+				AddValidationErrorInfo ("AdditionalIdentifierType", (int)OccasionalThirdPartyArchErrorCode.NotFoundCode);
 				return EntityValidationStatus.Error;
 			}
 			return EntityValidationStatus.OK;
@@ -142,7 +142,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		{
 			if (AdditionalIDType.IsTypeInList(newValue) == false)
 			{
-				AddValidationErrorInfo ("BankAdditionalIdentifierType", 2);
+				AddValidationErrorInfo ("BankAdditionalIdentifierType", (int)OccasionalThirdPartyArchErrorCode.NotFoundCode);
 				return EntityValidationStatus.Error;
 			}
 			return EntityValidationStatus.OK;
@@ -179,7 +179,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		{
 			if (string.IsNullOrEmpty (newValue))
 			{
-				AddValidationErrorInfo ("BankDescription", 1);
+				AddValidationErrorInfo ("BankDescription", (int)OccasionalThirdPartyArchErrorCode.EmptyMandatoryField);
 				return EntityValidationStatus.Error;
 			}
 			return EntityValidationStatus.OK;
@@ -209,12 +209,12 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		{
 			if (string.IsNullOrEmpty (newValue))
 			{
-				AddValidationErrorInfo ("BankCurrencyCode", 1);
+				AddValidationErrorInfo ("BankCurrencyCode", (int)OccasionalThirdPartyArchErrorCode.EmptyMandatoryField);
 				return EntityValidationStatus.Error;
 			}			
 			if (CurrencyManager.Instance.IsExist(newValue) == false)
 			{
-				AddValidationErrorInfo ("BankCurrencyCode", 2);
+				AddValidationErrorInfo ("BankCurrencyCode", (int)OccasionalThirdPartyArchErrorCode.NotFoundCode);
 				return EntityValidationStatus.Error;
 			}			
 			
@@ -305,23 +305,23 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 			
 			if (string.IsNullOrEmpty (Address.CountryCode))
 			{
-				AddValidationErrorInfo ("AddressCountryCode", 1);
+				AddValidationErrorInfo ("AddressCountryCode", (int)OccasionalThirdPartyArchErrorCode.EmptyMandatoryField);
 				status = EntityValidationStatus.Error;
 			}
 			else if(CountryManager.Instance.IsExist (Address.CountryCode) == false)
 			{
-				AddValidationErrorInfo ("AddressCountryCode", 2);
+				AddValidationErrorInfo ("AddressCountryCode", (int)OccasionalThirdPartyArchErrorCode.NotFoundCode);
 				status = EntityValidationStatus.Error;
 			}
 			
 			if (string.IsNullOrEmpty (BankAddress.CountryCode))
 			{
-				AddValidationErrorInfo ("BankAddressCountryCode", 1);
+				AddValidationErrorInfo ("BankAddressCountryCode", (int)OccasionalThirdPartyArchErrorCode.EmptyMandatoryField);
 				status = EntityValidationStatus.Error;
 			}
 			else if (CountryManager.Instance.IsExist (BankAddress.CountryCode) == false)
 			{
-				AddValidationErrorInfo ("BankAddressCountryCode", 2);
+				AddValidationErrorInfo ("BankAddressCountryCode", (int)OccasionalThirdPartyArchErrorCode.NotFoundCode);
 				status = EntityValidationStatus.Error;
 			}
 
