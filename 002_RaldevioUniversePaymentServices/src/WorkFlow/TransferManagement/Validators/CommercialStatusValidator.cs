@@ -7,6 +7,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 	using Raldevio.Universe.Payment.Core.Services.EntityValidationManagement;
 	using Raldevio.Universe.Payment.Core.Services.TransferManagement;
 	using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
+	using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;
 	using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 
 	/// <summary>
@@ -130,7 +131,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		protected bool AllocationOfChargesValidation()
 		{
 			// Only regime type 122 forbids a disbursement account; other regimes pass this rule.
-			if (this.Transfer.SetupProfileInfo.RegimeType == 122)
+			if (this.Transfer.SetupProfileInfo.RegimeType == (int)VB6RegimsEnum.PAI_RGM_COM_PAYEXT912CL)
 			{
 				// Either a disbursement account code or its ID is enough to fail.
 				if (!string.IsNullOrEmpty(this.Transfer.DisbursementAccount) || this.Transfer.DisbursementAccountID.HasValue)

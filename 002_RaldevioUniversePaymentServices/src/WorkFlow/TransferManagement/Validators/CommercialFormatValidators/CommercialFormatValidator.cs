@@ -5,6 +5,7 @@ using Raldevio.Universe.Payment.Core.Services.Extentions;
 using Raldevio.Universe.Payment.Core.Services.TransferManagement.ValidationManagement;
 using Raldevio.Universe.Payment.Services.CommonElements;
 using Raldevio.Universe.Payment.Services.CommonElements.Formats;
+using Raldevio.Universe.Payment.Services.WorkFlow.ProfileManagement;
 using Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Interfaces;
 using Raldevio.Universe.Payment.WorkFlow.TransferManagement;
 using Raldevio.Universe.Setup.Services.AccountsID;
@@ -140,7 +141,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
         {
             // Under regime 122, charges must be allocated OUR. Any other regime accepts any
             // allocation here.
-            if (Transfer.SetupProfileInfo.RegimeType == 122 && Transfer.DisbursementFlag != InternationalAllocationOfCharges.IntChgMode_Issuer)
+            if (Transfer.SetupProfileInfo.RegimeType == (int)VB6RegimsEnum.PAI_RGM_COM_PAYEXT912CL && Transfer.DisbursementFlag != InternationalAllocationOfCharges.IntChgMode_Issuer)
             {
                 Transfer.AddWarning(ValidationMessages.AllocationOfChargesIsNotCorrect);
                 return false;
@@ -197,7 +198,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
         {
             // Outside regime 122 this passes at once. Inside it, because && binds tighter than ||,
             // the reasons check and the OUR allocation check must both pass.
-            return (Transfer.SetupProfileInfo.RegimeType != 122) ||
+            return (Transfer.SetupProfileInfo.RegimeType != (int)VB6RegimsEnum.PAI_RGM_COM_PAYEXT912CL) ||
                 EmptyStringRequiredValidation(Transfer.Reasons.Line1 + Transfer.Reasons.Line2 + Transfer.Reasons.Line3 + Transfer.Reasons.Line4, ValidationMessages.Reason)
                 && RequiredDisbursementFlagValidation();
 
