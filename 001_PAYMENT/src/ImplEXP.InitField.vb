@@ -104,9 +104,9 @@ Partial Public Class ImplEXP
                         ' under T-SQL, so there it has to live in that schema, and elsewhere it is
                         ' called unqualified. For the listed countries the BIC's bank code goes
                         ' before the RIB, as for key 221.
-                        p_objField.Add("816", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,dbo.CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN len(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END))},CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN len(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END)} AS PAYOR_IBANACCT")
+                        p_objField.Add("816", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,dbo.CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY," & m_IbanRib() & "))}," & m_IbanRib() & ")} AS PAYOR_IBANACCT")
                     Else
-                        p_objField.Add("816", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN length(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END))},CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN length(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END)} AS PAYOR_IBANACCT")
+                        p_objField.Add("816", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY," & m_IbanRib() & "))}," & m_IbanRib() & ")} AS PAYOR_IBANACCT")
                     End If
 
                     p_objField.Add("817", "MDTMASTER.RECURRENCE")
@@ -394,9 +394,9 @@ Partial Public Class ImplEXP
                 p_objField.Add("714", "BENEF.BENEF_BANK_COUNTRY AS PAYOR_BANKCOUNTRYCODE")
                 p_objField.Add("715", "BENEF.BENEF_BIC_CODE AS PAYOR_BANKCODEBIC")
                 If Dsn_FiType = 1 Then
-                    p_objField.Add("716", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,dbo.CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN len(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END))},CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN len(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END)} AS PAYOR_IBANACCT")
+                    p_objField.Add("716", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,dbo.CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY," & m_IbanRib() & "))}," & m_IbanRib() & ")} AS PAYOR_IBANACCT")
                 Else
-                    p_objField.Add("716", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY,CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN length(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END))},CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN length(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END)} AS PAYOR_IBANACCT")
+                    p_objField.Add("716", "{fn concat ({fn concat (BENEF.BENEF_BANK_COUNTRY,CALCULCLEIBAN(BENEF.BENEF_BANK_COUNTRY," & m_IbanRib() & "))}," & m_IbanRib() & ")} AS PAYOR_IBANACCT")
                 End If
 
                 p_objField.Add("717", "MANDAT.RECURRENCE")

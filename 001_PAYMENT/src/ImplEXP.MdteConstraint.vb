@@ -239,6 +239,14 @@ Partial Public Class ImplEXP
 
 #Region "'Getting Sql columns'"
     ''' <summary>
+    ''' The account part of a beneficiary's IBAN: for the countries listed the BIC's bank code goes
+    ''' before the RIB.
+    ''' </summary>
+    Private Function m_IbanRib() As String
+        Return "CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN " & If(Dsn_FiType = DsnFiType.SqlServer, "len", "length") & "(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END"
+    End Function
+
+    ''' <summary>
     ''' Fields are appended to p_strField, which is never cleared here, while p_strTab and
     ''' p_strWhere are replaced. Format "4" and format "5" (XML) each accept type MTECMANDATS
     ''' (MDTMASTER tables) or MANDAT (MANDAT tables). Any other format or type raises a COM
@@ -246,9 +254,7 @@ Partial Public Class ImplEXP
     ''' </summary>
     Private Sub m_GetSqlElmntForMdteExternFile(ByRef p_strField As StringBuilder, ByVal p_strMdteFormat As String, ByVal p_strMdteType As String, ByRef p_strTab As String, ByRef p_strWhere As String)
 
-        ' The account of the IBAN: for the countries listed the BIC's bank code goes before the
-        ' RIB, as in the export fields of ImplEXP.InitField.
-        Dim l_strIbanRib As String = "CASE WHEN BENEF.BENEF_BANK_COUNTRY in ('BG','GI','IE','NL','RO','GB','MT','LV') THEN CASE WHEN " & If(Dsn_FiType = DsnFiType.SqlServer, "len", "length") & "(BENEF.BENEF_BIC_CODE1) >= 4 THEN {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE1,4)},BENEF.BENEF_RIB)} ELSE {fn concat({fn LEFT(BENEF.BENEF_BIC_CODE,4)},BENEF.BENEF_RIB)} END ELSE BENEF.BENEF_RIB END"
+        Dim l_strIbanRib As String = m_IbanRib()
 
         ' Failures are reported with prefix [9018]. The stack trace is included only while
         ' WriteStackTrace is still False, and that flag is then set.
