@@ -16,6 +16,7 @@ Public Class ImplAPPURGE
         Dim l_strSQL As StringBuilder = New StringBuilder("", 1024)
         Dim l_oCnx As ADODB.Connection = New ADODB.Connection
         Dim l_oCmd As ADODB.Command = New ADODB.Command
+        Dim l_iTrans As Integer = 0
         Dim l_arrVal() As String
         Dim i As Integer
 
@@ -28,7 +29,7 @@ Public Class ImplAPPURGE
             l_oCnx.Open(Dsn_Fi)
             InitConnection(l_oCnx)
             l_oCmd.ActiveConnection = l_oCnx
-            l_oCnx.BeginTrans()
+            l_iTrans = l_oCnx.BeginTrans()
 
             '-------------  UPDATE AP -----------------------------------
             l_strSQL.Append("UPDATE AP SET ")
@@ -117,10 +118,7 @@ Public Class ImplAPPURGE
         Catch ex As Exception
             l_strSQL = Nothing
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then
-                m_ReleaseCnx(l_oCnx, True)
-                l_oCnx = Nothing
-            End If
+            FreeDbContext(Nothing, Nothing, l_oCnx, l_iTrans)
             RaiseComException("[10007]" & ex.Message)
         End Try
 
@@ -140,6 +138,7 @@ Public Class ImplAPPURGE
         Dim objTool As COMMONPAY.TOOLS = New COMMONPAY.TOOLS
         Dim l_oCnx As ADODB.Connection = New ADODB.Connection
         Dim l_oCmd As ADODB.Command = New ADODB.Command
+        Dim l_iTrans As Integer = 0
         Dim intBcl As Integer
         Dim intLenght As Integer
 
@@ -172,7 +171,7 @@ Public Class ImplAPPURGE
 
             objTool.goAsyncMode(oRefAll, oRefRq, oRefRmv, oRef, strResultVect, arrResult, l_oCmd, "AP", "AP.IDAP", "", False)
 
-            l_oCnx.BeginTrans()
+            l_iTrans = l_oCnx.BeginTrans()
 
             If String.Compare(oRefAll, "ALL") = 0 Then
 
@@ -240,10 +239,7 @@ Public Class ImplAPPURGE
             strResultVect = Nothing
             objTool = Nothing
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then
-                m_ReleaseCnx(l_oCnx, True)
-                l_oCnx = Nothing
-            End If
+            FreeDbContext(Nothing, Nothing, l_oCnx, l_iTrans)
             RaiseComException("[10006]" & ex.Message)
         End Try
 
@@ -263,6 +259,7 @@ Public Class ImplAPPURGE
         Dim objTool As COMMONPAY.TOOLS = New COMMONPAY.TOOLS
         Dim l_oCnx As ADODB.Connection = New ADODB.Connection
         Dim l_oCmd As ADODB.Command = New ADODB.Command
+        Dim l_iTrans As Integer = 0
         Dim intBcl As Integer
         Dim intLenght As Integer
 
@@ -295,7 +292,7 @@ Public Class ImplAPPURGE
 
             objTool.goAsyncMode(oRefAll, oRefRq, oRefRmv, oRef, strResultVect, arrResult, l_oCmd, "AP", "AP.IDAP", "", False)
 
-            l_oCnx.BeginTrans()
+            l_iTrans = l_oCnx.BeginTrans()
 
             If String.Compare(oRefAll, "ALL") = 0 Then
 
@@ -363,10 +360,7 @@ Public Class ImplAPPURGE
             strResultVect = Nothing
             objTool = Nothing
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then
-                m_ReleaseCnx(l_oCnx, True)
-                l_oCnx = Nothing
-            End If
+            FreeDbContext(Nothing, Nothing, l_oCnx, l_iTrans)
             RaiseComException("[10005]" & ex.Message)
         End Try
 
@@ -382,20 +376,6 @@ Public Class ImplAPPURGE
         l_strSQL.Append("'")
         Return l_strSQL.ToString()
     End Function
-
-    '******************************************************************************************
-    '* Purpose: Roll back a pending transaction if requested and close the connection
-    '******************************************************************************************
-    Private Sub m_ReleaseCnx(ByVal p_oCnx As ADODB.Connection, ByVal p_blnRollback As Boolean)
-        Try
-            If p_blnRollback AndAlso p_oCnx.State <> ObjectStateEnum.adStateClosed Then p_oCnx.RollbackTrans()
-        Catch
-        End Try
-        Try
-            If p_oCnx.State <> ObjectStateEnum.adStateClosed Then p_oCnx.Close()
-        Catch
-        End Try
-    End Sub
 
     '******************************************************************************************
     '* Purpose: Return list auto purge
@@ -552,15 +532,8 @@ Public Class ImplAPPURGE
             ImplLstPurge = l_xmlDom.ToString()
 
         Catch ex As Exception
-            If IsNothing(l_oRs) = False Then
-                If l_oRs.State <> ObjectStateEnum.adStateClosed Then l_oRs.Close()
-                l_oRs = Nothing
-            End If
+            FreeDbContext(l_oRs, Nothing, l_oCnx, 0)
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then
-                m_ReleaseCnx(l_oCnx, False)
-                l_oCnx = Nothing
-            End If
             l_strSQLCount = Nothing
             l_strSQL = Nothing
             objTool = Nothing
@@ -767,10 +740,7 @@ Public Class ImplAPPURGE
         Catch ex As Exception
             objTool = Nothing
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then
-                m_ReleaseCnx(l_oCnx, False)
-                l_oCnx = Nothing
-            End If
+            FreeDbContext(Nothing, Nothing, l_oCnx, 0)
             RaiseComException("[10001]" & ex.Message)
         End Try
 
@@ -783,6 +753,7 @@ Public Class ImplAPPURGE
 
         Dim l_oCnx As ADODB.Connection = New ADODB.Connection
         Dim l_oCmd As ADODB.Command = New ADODB.Command
+        Dim l_iTrans As Integer = 0
         Dim l_strSQL As StringBuilder = New StringBuilder("", 4096)
         Dim l_dtCurrentDate As Date = New Date
         Dim l_strCurrentDate As String
@@ -802,7 +773,7 @@ Public Class ImplAPPURGE
             l_oCnx.CursorLocation = CursorLocationEnum.adUseClient
             l_oCnx.Open(Dsn_Fi)
             InitConnection(l_oCnx)
-            l_oCnx.BeginTrans()
+            l_iTrans = l_oCnx.BeginTrans()
             l_oCmd.ActiveConnection = l_oCnx
 
             '-------------  INSERT AP -----------------------------------
@@ -897,10 +868,7 @@ Public Class ImplAPPURGE
             l_dtCurrentDate = Nothing
             l_oRandom = Nothing
             If IsNothing(l_oCmd) = False Then l_oCmd = Nothing
-            If IsNothing(l_oCnx) = False Then
-                m_ReleaseCnx(l_oCnx, True)
-                l_oCnx = Nothing
-            End If
+            FreeDbContext(Nothing, Nothing, l_oCnx, l_iTrans)
             RaiseComException("[10004]" & ex.Message)
         End Try
 

@@ -144,10 +144,7 @@ Partial Public Class ImplAPRUN
 			End If
 
 		Finally
-			If l_rs IsNot Nothing AndAlso (l_rs.State And CInt(ADODB.ObjectStateEnum.adStateOpen)) <> 0 Then
-				l_rs.Close()
-			End If
-			l_rs = Nothing
+			FreeDbContext(l_rs, Nothing, Nothing, 0)
 			l_strSQL = Nothing
 		End Try
 

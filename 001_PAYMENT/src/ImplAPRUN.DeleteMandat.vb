@@ -78,7 +78,6 @@ Partial Public Class ImplAPRUN
                         oSql.Append(CStr(oSrcArr.GetValue(0, oIdx)))
                         oCmd.CommandText = oSql.ToString
                         oRs.Close()
-                        oRs = Nothing
                         oRs = oCmd.Execute
                         oSql.Remove(0, oSql.Length)
 

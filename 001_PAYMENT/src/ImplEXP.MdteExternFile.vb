@@ -178,13 +178,7 @@ Partial Public Class ImplEXP
 
         Finally
 
-            If rs IsNot Nothing AndAlso (rs.State And CInt(ObjectStateEnum.adStateOpen)) <> 0 Then
-
-                rs.Close()
-
-            End If
-
-            rs = Nothing
+            FreeDbContext(rs, Nothing, Nothing, 0)
 
             SQLQuery = Nothing
             l_strVtsamedebitedaccount = Nothing

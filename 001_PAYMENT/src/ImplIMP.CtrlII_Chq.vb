@@ -890,10 +890,7 @@ Partial Public Class ImplIMP
                 RaiseComException("[3014]" & ex.Message)
             End If
         Finally
-            If Not l_rstTmp Is Nothing AndAlso (l_rstTmp.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
-                l_rstTmp.Close()
-            End If
-            l_rstTmp = Nothing
+            FreeDbContext(l_rstTmp, Nothing, Nothing, 0)
             l_hashTraverse = Nothing
             l_strSQLFields = Nothing
             l_strSQLValues = Nothing

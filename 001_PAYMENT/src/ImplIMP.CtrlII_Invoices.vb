@@ -448,7 +448,6 @@ Partial Public Class ImplIMP
             ' The stack trace is appended only while WriteStackTrace is still False, and setting
             ' it keeps later errors to the message alone.
             FreeDbContext(l_oRs, Nothing, Nothing, 0)
-            l_oRs = Nothing
             If Not WriteStackTrace Then
                 WriteStackTrace = True
                 RaiseComException("[3016]" & ex.Message & "<!--" & ex.StackTrace & "-->")
@@ -458,12 +457,7 @@ Partial Public Class ImplIMP
             Exit Sub
         Finally
 
-            If Not l_oRs Is Nothing Then
-                If (l_oRs.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
-                    l_oRs.Close()
-                End If
-                l_oRs = Nothing
-            End If
+            FreeDbContext(l_oRs, Nothing, Nothing, 0)
             l_stQuery = Nothing
             l_strTypeFactTran = vbNullString
             l_strDateSais = vbNullString

@@ -1721,8 +1721,7 @@ Partial Public Class ImplIMP
             'Page fichier rejet exception
             Exit Sub
         Finally
-            If l_rs IsNot Nothing AndAlso l_rs.State = ObjectStateEnum.adStateOpen Then l_rs.Close()
-            l_rs = Nothing
+            FreeDbContext(l_rs, Nothing, Nothing, 0)
             l_hashIndex = Nothing
             l_strLev = Nothing
             l_strVal = Nothing

@@ -1548,8 +1548,7 @@ Partial Public Class ImplIMP
                 RaiseComException("[3017]" + ex.Message)
             End If
         Finally
-            If oRs IsNot Nothing AndAlso oRs.State = ADODB.ObjectStateEnum.adStateOpen Then oRs.Close()
-            oRs = Nothing
+            FreeDbContext(oRs, Nothing, Nothing, 0)
             enuHash = Nothing
             sbInsCol = Nothing
             sbInsVal = Nothing

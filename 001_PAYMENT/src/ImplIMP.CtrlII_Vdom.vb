@@ -2359,12 +2359,7 @@ Partial Public Class ImplIMP : Inherits BASE
         Finally
             ' Finally also runs on every Exit Sub, so these resets happen for rejected lines as
             ' well.
-            If m_oRs IsNot Nothing Then
-                If m_oRs.State = ObjectStateEnum.adStateOpen Then
-                    m_oRs.Close()
-                End If
-                m_oRs = Nothing
-            End If
+            FreeDbContext(m_oRs, Nothing, Nothing, 0)
             m_enumerator = Nothing
             m_SbFields = Nothing
             m_SbValues = Nothing

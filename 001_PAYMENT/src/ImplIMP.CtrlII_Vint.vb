@@ -2414,7 +2414,6 @@ Partial Public Class ImplIMP
 
         Catch ex As Exception
             FreeDbContext(m_rsTmp, Nothing, Nothing, 0)
-            m_rsTmp = Nothing
             If Not WriteStackTrace Then
                 WriteStackTrace = True
                 RaiseComException("[3010]" & ex.Message & "<!--" & ex.StackTrace & "-->")
@@ -2423,8 +2422,7 @@ Partial Public Class ImplIMP
             End If
             Exit Sub
         Finally
-            If m_rsTmp IsNot Nothing AndAlso m_rsTmp.State = ADODB.ObjectStateEnum.adStateOpen Then m_rsTmp.Close()
-            m_rsTmp = Nothing
+            FreeDbContext(m_rsTmp, Nothing, Nothing, 0)
             m_hashEnum = Nothing
             m_sbColumns = Nothing
             m_sbValues = Nothing

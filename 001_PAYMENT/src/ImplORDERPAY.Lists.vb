@@ -354,12 +354,7 @@ Partial Public Class ImplORDERPAY
                 End If
             End If
 
-            If Not l_oConnection Is Nothing Then
-                If l_oConnection.State = ADODB.ObjectStateEnum.adStateOpen Then
-                    l_oConnection.Close()
-                End If
-                l_oConnection = Nothing
-            End If
+            FreeDbContext(Nothing, Nothing, l_oConnection, 0)
 
             If WriteStackTrace = False Then
                 WriteStackTrace = True

@@ -161,12 +161,7 @@ Public Class ImplRPSchema
             If Not l_Command Is Nothing Then
                 l_Command = Nothing
             End If
-            If Not l_Connection Is Nothing Then
-                If l_Connection.State = ObjectStateEnum.adStateOpen Then
-                    l_Connection.Close()
-                End If
-                l_Connection = Nothing
-            End If
+            FreeDbContext(Nothing, Nothing, l_Connection, 0)
             RaiseComException(" [ 21001 ] " & e.Message)
             GoTo ExitLine
         End Try
@@ -287,12 +282,7 @@ ExitLine:
             If Not l_Recordset Is Nothing Then
                 l_Recordset = Nothing
             End If
-            If Not l_Connection Is Nothing Then
-                If l_Connection.State = ObjectStateEnum.adStateOpen Then
-                    l_Connection.Close()
-                End If
-                l_Connection = Nothing
-            End If
+            FreeDbContext(Nothing, Nothing, l_Connection, 0)
             RaiseComException(" [ 21002 ] " & e.Message)
             GoTo ExitLine
         End Try
