@@ -42,7 +42,7 @@ Partial Public Class ImplIMP
             Else
                 p_hwdRptRejectFile.WriteLine("<b_bank_country><![CDATA[{0}]]></b_bank_country>", objNode.Value)
             End If
-            objNode = p_objXmlDoc.SelectSingleNode("//beneficiary_list/beneficiary/beneficiary_bank/country_code")
+            objNode = p_objXmlDoc.SelectSingleNode("//beneficiary_list/beneficiary/beneficiary_account/local_account_identifier")
             If objNode Is Nothing Then
                 p_hwdRptRejectFile.WriteLine("<b_rib><![CDATA[?]]></b_rib>")
             Else

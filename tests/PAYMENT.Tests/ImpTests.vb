@@ -26,8 +26,11 @@ Public Class ImpTests
         Dim l_iCrea, l_iMod, l_iRej As Integer
         Dim imp As Object = NewHost(m_strEntity, "u" & m_strEntity).IMPORTATION()
         imp.Benef(IO.Path.Combine(m_strDir, "rej.xml"), IO.Path.Combine(m_strDir, "suc.xml"), 0, l_iCrea, l_iMod, l_iRej,
-                  File("benef.xml", "<beneficiary_list>" & Benef("SUP1", "FR", "FR1420041010050500013M02606") & Benef("SUP2", "DE", "DE89370400440532013000") & "</beneficiary_list>"))
-        Assert.Equal({2, 0, 0}, {l_iCrea, l_iMod, l_iRej})
+                  File("benef.xml", "<beneficiary_list>" & Benef("SUP1", "FR", "FR1420041010050500013M02606") & Benef("SUP2", "DE", "DE89370400440532013000") &
+                  Benef("SUP3", "FR", "FR1420041010050500013M02607") & "</beneficiary_list>"))
+        Assert.Equal({2, 0, 1}, {l_iCrea, l_iMod, l_iRej})
+        ' The mistyped IBAN fails its conversion; the reject shows the account as given.
+        Assert.Contains("<b_rib><![CDATA[FR1420041010050500013M02607]]></b_rib>", IO.File.ReadAllText(IO.Path.Combine(m_strDir, "rej.xml")))
         Dim l_strSuccess As String = IO.File.ReadAllText(IO.Path.Combine(m_strDir, "suc.xml"))
         Assert.Contains("<b_rib><![CDATA[20041010050500013M02606]]></b_rib>", l_strSuccess)
         Assert.Contains("<b_rib><![CDATA[370400440532013000]]></b_rib>", l_strSuccess)
