@@ -2182,6 +2182,8 @@ Public Class ImplAPTASK
 				End If
 				If p_arrValues.Item("NB_REF_RQ") IsNot Nothing Then
 					l_strOtherCondRq = p_arrValues.Item("NB_REF_RQ").ToString
+					'La requete de selection est reconstruite cote serveur pour la cible
+					If Not String.IsNullOrEmpty(l_strOtherCondRq) Then l_strOtherCondRq = "SELECT AP_TASK.IDTASK FROM AP_TASK WHERE AP_TASK.IDAP = " & m_SqlNum(p_arrValues.Item("IDAP").ToString)
 				End If
 				goAsyncMode(l_strOtherCond, l_strOtherCondRq, l_strNbRefb, l_strNbRefa, l_strListKey, larrKey, l_cmdWork, "AP_TASK", "AP_TASK.IDTASK", "", False)
 				l_transID = l_cnWork.BeginTrans()
