@@ -35,17 +35,17 @@ Partial Public Class ImplEXP
 		End If
 
 		m_strSql.Append(" AND CPTE_PAYEUR.COMPTE_ACTIF = 1 AND CPTE_PAYEUR.COMPTE IN ( select COMPTE as UCMPT from USCPT where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' Union select COMPTE as UCMPT from AMITIE where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' )")
 		m_strSql.Append(" AND CPTE_PAYE.COMPTE_ACTIF = 1 AND CPTE_PAYE.COMPTE IN ( select COMPTE as UCMPT from USCPT where VUNAME='")
-		m_strSql.Append(User_Name)
-		m_strSql.Append("' Union select COMPTE as UCMPT from AMITIE where VUNAME='" & User_Name & "' )")
+		m_strSql.Append(Replace(User_Name, "'", "''"))
+		m_strSql.Append("' Union select COMPTE as UCMPT from AMITIE where VUNAME='" & Replace(User_Name, "'", "''") & "' )")
 		m_strSql.Append(" and VIR.IDCAT not in (select IDCAT from AUTOACCTRANS where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("') and VIR.IDCAT=CAT_TRANS_PAY.IDCAT and CAT_TRANS_PAY.TYPETRANS=1 and CAT_TRANS_PAY.VPNAME='")
-		m_StrSql.Append(Entity_Name)
+		m_StrSql.Append(Replace(Entity_Name, "'", "''"))
 		m_strSql.Append("'")
 
 		m_strSql.Append(p_strConstraint)
@@ -79,7 +79,7 @@ Partial Public Class ImplEXP
 			m_strSql.Append(",")
 		End If
 		m_strSql.Append(GetBenefTable())
-		m_strSql.Append(" WHERE CPTE_PAYEUR.CODEAGENCE = AG_PAYEUR.CODEAGENCE AND CPTE_PAYEUR.COMPTE = VIR.ACCT_FROM AND ENT_PAYEUR.VPNAME = VIR.PAYEUR AND (CPTE_PAYEUR.VPNAME = ENT_PAYEUR.VPNAME OR {fn rtrim(CPTE_PAYEUR.VPNAME)} = {fn rtrim(VIR.DONORDRE)}) AND VIR.IS_PAYE_TIERS_OCC = BENEF.IS_TIERS_OCC AND VIR.PAYE = BENEF.BENEF_NAME AND CAT_TRANS_PAY.IDCAT = VIR.IDCAT AND VIR.VIR_TYPE = 2 AND BENEF.VPNAME = '" & Entity_Name & "'")
+		m_strSql.Append(" WHERE CPTE_PAYEUR.CODEAGENCE = AG_PAYEUR.CODEAGENCE AND CPTE_PAYEUR.COMPTE = VIR.ACCT_FROM AND ENT_PAYEUR.VPNAME = VIR.PAYEUR AND (CPTE_PAYEUR.VPNAME = ENT_PAYEUR.VPNAME OR {fn rtrim(CPTE_PAYEUR.VPNAME)} = {fn rtrim(VIR.DONORDRE)}) AND VIR.IS_PAYE_TIERS_OCC = BENEF.IS_TIERS_OCC AND VIR.PAYE = BENEF.BENEF_NAME AND CAT_TRANS_PAY.IDCAT = VIR.IDCAT AND VIR.VIR_TYPE = 2 AND BENEF.VPNAME = '" & Replace(Entity_Name, "'", "''") & "'")
 
 		m_strSql.Append(p_strRemiseWhere)
 		If p_intFact <> 1 Then
@@ -87,21 +87,21 @@ Partial Public Class ImplEXP
 		End If
 
 		m_strSql.Append(" AND CPTE_PAYEUR.COMPTE_ACTIF = 1 AND CPTE_PAYEUR.COMPTE IN ( select COMPTE as UCMPT from USCPT where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' Union select COMPTE as UCMPT from AMITIE where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' )")
 		m_strSql.Append(" and VIR.IDCAT not in (select IDCAT from AUTOACCTRANS where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("') and VIR.IDCAT=CAT_TRANS_PAY.IDCAT and CAT_TRANS_PAY.TYPETRANS=2 and CAT_TRANS_PAY.VPNAME='")
-		m_StrSql.Append(Entity_Name)
+		m_StrSql.Append(Replace(Entity_Name, "'", "''"))
 		m_strSql.Append("'")
 
 
-		m_strSql.Append(" and ( (VIR.BENEF_NAME is null or VIR.BENEF_NAME='' or VIR.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Entity_Name & "' where BENEF.VPNAME='" & Entity_Name & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(" and ( (VIR.BENEF_NAME is null or VIR.BENEF_NAME='' or VIR.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Replace(Entity_Name, "'", "''") & "' where BENEF.VPNAME='" & Replace(Entity_Name, "'", "''") & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("') AND GRP_BENEF_LIST.VPNAME='")
-		m_strSql.Append(Entity_Name)
+		m_strSql.Append(Replace(Entity_Name, "'", "''"))
 		m_strSql.Append("')) OR VIR.IS_PAYE_TIERS_OCC = 1 )")
 		m_strSql.Append(p_strConstraint)
 		m_strSql.Append(" ORDER BY ")
@@ -135,9 +135,9 @@ Partial Public Class ImplEXP
 		m_strSql.Append(" WHERE CPTE_PAYEUR.CODEAGENCE = AG_PAYEUR.CODEAGENCE AND CPTE_PAYEUR.COMPTE = VIR.ACCT_FROM AND ENT_PAYEUR.VPNAME = VIR.PAYEUR AND (CPTE_PAYEUR.VPNAME = ENT_PAYEUR.VPNAME OR {fn rtrim(CPTE_PAYEUR.VPNAME)} = {fn rtrim(VIR.DONORDRE)}) AND BENEF.BENEF_NAME = VIR.PAYE AND CAT_TRANS_PAY.IDCAT = VIR.IDCAT AND VIR.VIR_TYPE = 7 ")
 
 		If CP_Type = 1 Then
-			m_strSql.Append(" AND BENEF.VPNAME = '" & Entity_Name & "'")
+			m_strSql.Append(" AND BENEF.VPNAME = '" & Replace(Entity_Name, "'", "''") & "'")
 		Else
-			m_strSql.Append(" AND BENEF.VPNAME = '" & CP_Name & "'")
+			m_strSql.Append(" AND BENEF.VPNAME = '" & Replace(CP_Name, "'", "''") & "'")
 		End If
 
 
@@ -147,25 +147,25 @@ Partial Public Class ImplEXP
 		End If
 
 		m_strSql.Append(" AND CPTE_PAYEUR.COMPTE_ACTIF = 1 AND CPTE_PAYEUR.COMPTE IN ( select COMPTE as UCMPT from USCPT where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' Union select COMPTE as UCMPT from AMITIE where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' )")
 		m_strSql.Append(" and VIR.IDCAT not in (select IDCAT from AUTOACCTRANS where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("')")
 		m_strSql.Append(" and CAT_TRANS_PAY.TYPETRANS=7 and ")
 		m_strSql.Append(MyBase.GetCatTransPayClauseForOp("7", "CAT_TRANS_PAY", CP_Type, oImplOP.ImplCPEntityName(Entity_Name, p_oCmd), Entity_Name))
 
 		If CP_Type = 1 Then
-			m_strSql.Append(" and (VIR.BENEF_NAME is null or VIR.BENEF_NAME='' or VIR.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Entity_Name & "' where BENEF.VPNAME='" & Entity_Name & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
-			m_strSql.Append(User_Name)
+			m_strSql.Append(" and (VIR.BENEF_NAME is null or VIR.BENEF_NAME='' or VIR.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Replace(Entity_Name, "'", "''") & "' where BENEF.VPNAME='" & Replace(Entity_Name, "'", "''") & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
+			m_strSql.Append(Replace(User_Name, "'", "''"))
 			m_strSql.Append("') AND GRP_BENEF_LIST.VPNAME='")
-			m_strSql.Append(Entity_Name)
+			m_strSql.Append(Replace(Entity_Name, "'", "''"))
 			m_strSql.Append("'))")
 		Else
 			m_strSql.Append(" AND BENEF.BENEF_NAME IN (SELECT BENEF_NAME FROM BENEFFIACCESS WHERE VPNAME = '")
-			m_strSql.Append(Entity_Name)
+			m_strSql.Append(Replace(Entity_Name, "'", "''"))
 			m_strSql.Append("')")
 		End If
 
@@ -198,7 +198,7 @@ Partial Public Class ImplEXP
 			m_strSql.Append(",")
 		End If
 		m_strSql.Append(GetBenefTable())
-		m_strSql.Append(" WHERE CPTE_PAYEUR.CODEAGENCE = AG_PAYEUR.CODEAGENCE AND CPTE_PAYEUR.COMPTE = VIR.ACCT_FROM AND ENT_PAYEUR.VPNAME = VIR.PAYEUR AND (CPTE_PAYEUR.VPNAME = ENT_PAYEUR.VPNAME OR {fn rtrim(CPTE_PAYEUR.VPNAME)} = {fn rtrim(VIR.DONORDRE)}) AND VIR.IS_PAYE_TIERS_OCC = BENEF.IS_TIERS_OCC AND VIR.PAYE = BENEF.BENEF_NAME AND CAT_TRANS_PAY.IDCAT = VIR.IDCAT AND VIR.VIR_TYPE = 3 AND BENEF.VPNAME = '" & Entity_Name & "'")
+		m_strSql.Append(" WHERE CPTE_PAYEUR.CODEAGENCE = AG_PAYEUR.CODEAGENCE AND CPTE_PAYEUR.COMPTE = VIR.ACCT_FROM AND ENT_PAYEUR.VPNAME = VIR.PAYEUR AND (CPTE_PAYEUR.VPNAME = ENT_PAYEUR.VPNAME OR {fn rtrim(CPTE_PAYEUR.VPNAME)} = {fn rtrim(VIR.DONORDRE)}) AND VIR.IS_PAYE_TIERS_OCC = BENEF.IS_TIERS_OCC AND VIR.PAYE = BENEF.BENEF_NAME AND CAT_TRANS_PAY.IDCAT = VIR.IDCAT AND VIR.VIR_TYPE = 3 AND BENEF.VPNAME = '" & Replace(Entity_Name, "'", "''") & "'")
 
 		m_strSql.Append(p_strRemiseWhere)
 		If p_intFact <> 1 Then
@@ -206,20 +206,20 @@ Partial Public Class ImplEXP
 		End If
 
 		m_strSql.Append(" AND CPTE_PAYEUR.COMPTE_ACTIF = 1 AND CPTE_PAYEUR.COMPTE IN ( select COMPTE as UCMPT from USCPT where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' Union select COMPTE as UCMPT from AMITIE where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' )")
 		m_strSql.Append(" and VIR.IDCAT not in (select IDCAT from AUTOACCTRANS where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("') and VIR.IDCAT=CAT_TRANS_PAY.IDCAT and CAT_TRANS_PAY.TYPETRANS=3 and CAT_TRANS_PAY.VPNAME='")
-		m_StrSql.Append(Entity_Name)
+		m_StrSql.Append(Replace(Entity_Name, "'", "''"))
 		m_strSql.Append("'")
 
-		m_strSql.Append(" and ( (VIR.BENEF_NAME is null or VIR.BENEF_NAME='' or VIR.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Entity_Name & "' where BENEF.VPNAME='" & Entity_Name & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(" and ( (VIR.BENEF_NAME is null or VIR.BENEF_NAME='' or VIR.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Replace(Entity_Name, "'", "''") & "' where BENEF.VPNAME='" & Replace(Entity_Name, "'", "''") & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("') AND GRP_BENEF_LIST.VPNAME='")
-		m_strSql.Append(Entity_Name)
+		m_strSql.Append(Replace(Entity_Name, "'", "''"))
 		m_strSql.Append("')) OR VIR.IS_PAYE_TIERS_OCC = 1 )")
 		m_strSql.Append(p_strConstraint)
 		m_strSql.Append(" ORDER BY ")
@@ -246,7 +246,7 @@ Partial Public Class ImplEXP
 		m_strSql.Append(p_strRemiseTab)
 		m_strSql.Append(",")
 		m_strSql.Append(GetBenefTable())
-		m_strSql.Append(" WHERE CPTE_PAYEUR.CODEAGENCE = AG_PAYEUR.CODEAGENCE AND CPTE_PAYEUR.COMPTE = VIR.ACCT_FROM AND ENT_PAYEUR.VPNAME = VIR.PAYEUR AND (CPTE_PAYEUR.VPNAME = ENT_PAYEUR.VPNAME OR {fn rtrim(CPTE_PAYEUR.VPNAME)} = {fn rtrim(VIR.DONORDRE)}) AND VIR.IS_BENEF_NAME_TIERS_OCC = BENEF.IS_TIERS_OCC AND VIR.BENEF_NAME = BENEF.BENEF_NAME AND CAT_TRANS_PAY.IDCAT = VIR.IDCAT AND VIR.VIR_TYPE = 5 AND BENEF.VPNAME = '" & Entity_Name & "'")
+		m_strSql.Append(" WHERE CPTE_PAYEUR.CODEAGENCE = AG_PAYEUR.CODEAGENCE AND CPTE_PAYEUR.COMPTE = VIR.ACCT_FROM AND ENT_PAYEUR.VPNAME = VIR.PAYEUR AND (CPTE_PAYEUR.VPNAME = ENT_PAYEUR.VPNAME OR {fn rtrim(CPTE_PAYEUR.VPNAME)} = {fn rtrim(VIR.DONORDRE)}) AND VIR.IS_BENEF_NAME_TIERS_OCC = BENEF.IS_TIERS_OCC AND VIR.BENEF_NAME = BENEF.BENEF_NAME AND CAT_TRANS_PAY.IDCAT = VIR.IDCAT AND VIR.VIR_TYPE = 5 AND BENEF.VPNAME = '" & Replace(Entity_Name, "'", "''") & "'")
 
 		m_strSql.Append(p_strRemiseWhere)
 		If p_intFact <> 1 Then
@@ -254,20 +254,20 @@ Partial Public Class ImplEXP
 		End If
 
 		m_strSql.Append(" AND CPTE_PAYEUR.COMPTE_ACTIF = 1 AND CPTE_PAYEUR.COMPTE IN ( select COMPTE as UCMPT from USCPT where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' Union select COMPTE as UCMPT from AMITIE where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' )")
 		m_strSql.Append(" and VIR.IDCAT not in (select IDCAT from AUTOACCTRANS where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("') and VIR.IDCAT=CAT_TRANS_PAY.IDCAT and CAT_TRANS_PAY.TYPETRANS=5 and CAT_TRANS_PAY.VPNAME='")
-		m_StrSql.Append(Entity_Name)
+		m_StrSql.Append(Replace(Entity_Name, "'", "''"))
 		m_strSql.Append("'")
 
-		m_strSql.Append(" and ( (VIR.BENEF_NAME is null or VIR.BENEF_NAME='' or VIR.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Entity_Name & "' where BENEF.VPNAME='" & Entity_Name & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(" and ( (VIR.BENEF_NAME is null or VIR.BENEF_NAME='' or VIR.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Replace(Entity_Name, "'", "''") & "' where BENEF.VPNAME='" & Replace(Entity_Name, "'", "''") & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("') AND GRP_BENEF_LIST.VPNAME='")
-		m_strSql.Append(Entity_Name)
+		m_strSql.Append(Replace(Entity_Name, "'", "''"))
 		m_strSql.Append("')) OR VIR.IS_BENEF_NAME_TIERS_OCC = 1 )")
 		m_strSql.Append(p_strConstraint)
 		m_strSql.Append(" ORDER BY ")
@@ -297,7 +297,7 @@ Partial Public Class ImplEXP
 			m_strSql.Append(",")
 		End If
 		m_strSql.Append(GetBenefTable())
-		m_strSql.Append(" WHERE CPTE_PAYEUR.CODEAGENCE = AG_PAYEUR.CODEAGENCE AND CPTE_PAYEUR.COMPTE = VIR.ACCT_FROM AND ENT_PAYEUR.VPNAME = VIR.PAYEUR AND (CPTE_PAYEUR.VPNAME = ENT_PAYEUR.VPNAME OR {fn rtrim(CPTE_PAYEUR.VPNAME)} = {fn rtrim(VIR.DONORDRE)}) AND VIR.IS_PAYE_TIERS_OCC = BENEF.IS_TIERS_OCC AND VIR.PAYE = BENEF.BENEF_NAME AND CAT_TRANS_PAY.IDCAT = VIR.IDCAT AND VIR.VIR_TYPE = 4 AND BENEF.VPNAME = '" & Entity_Name & "'")
+		m_strSql.Append(" WHERE CPTE_PAYEUR.CODEAGENCE = AG_PAYEUR.CODEAGENCE AND CPTE_PAYEUR.COMPTE = VIR.ACCT_FROM AND ENT_PAYEUR.VPNAME = VIR.PAYEUR AND (CPTE_PAYEUR.VPNAME = ENT_PAYEUR.VPNAME OR {fn rtrim(CPTE_PAYEUR.VPNAME)} = {fn rtrim(VIR.DONORDRE)}) AND VIR.IS_PAYE_TIERS_OCC = BENEF.IS_TIERS_OCC AND VIR.PAYE = BENEF.BENEF_NAME AND CAT_TRANS_PAY.IDCAT = VIR.IDCAT AND VIR.VIR_TYPE = 4 AND BENEF.VPNAME = '" & Replace(Entity_Name, "'", "''") & "'")
 
 		m_strSql.Append(p_strRemiseWhere)
 		If p_intFact <> 1 Then
@@ -305,20 +305,20 @@ Partial Public Class ImplEXP
 		End If
 
 		m_strSql.Append(" AND CPTE_PAYEUR.COMPTE_ACTIF = 1 AND CPTE_PAYEUR.COMPTE IN ( select COMPTE as UCMPT from USCPT where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' Union select COMPTE as UCMPT from AMITIE where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("' )")
 		m_strSql.Append(" and VIR.IDCAT not in (select IDCAT from AUTOACCTRANS where VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("') and VIR.IDCAT=CAT_TRANS_PAY.IDCAT and CAT_TRANS_PAY.TYPETRANS=4 and CAT_TRANS_PAY.VPNAME='")
-		m_StrSql.Append(Entity_Name)
+		m_StrSql.Append(Replace(Entity_Name, "'", "''"))
 		m_strSql.Append("'")
 
-		m_strSql.Append(" and ( (VIR.PAYE is null or VIR.PAYE='' or VIR.PAYE in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Entity_Name & "' where BENEF.VPNAME='" & Entity_Name & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
-		m_strSql.Append(User_Name)
+		m_strSql.Append(" and ( (VIR.PAYE is null or VIR.PAYE='' or VIR.PAYE in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Replace(Entity_Name, "'", "''") & "' where BENEF.VPNAME='" & Replace(Entity_Name, "'", "''") & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
+		m_strSql.Append(Replace(User_Name, "'", "''"))
 		m_strSql.Append("') AND GRP_BENEF_LIST.VPNAME='")
-		m_strSql.Append(Entity_Name)
+		m_strSql.Append(Replace(Entity_Name, "'", "''"))
 		m_strSql.Append("')) OR VIR.IS_PAYE_TIERS_OCC = 1 )")
 		m_strSql.Append(p_strConstraint)
 		m_strSql.Append(" ORDER BY ")

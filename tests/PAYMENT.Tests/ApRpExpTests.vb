@@ -401,6 +401,13 @@ Public Class ApRpExpTests
         exp.GenIntermediateFile(file, Values("TYPETRANS", "2", "model", Sql("SELECT PID FROM PATTERNEXP WHERE VPNAME = 'E'"), "DATES", "0", "expstatus", ""))
         doc.Load(file)
         Assert.Equal({id}, doc.SelectNodes("//row/col[@i='2']").Cast(Of Xml.XmlNode).Select(Function(n) n.InnerText).ToArray())
+
+        ' A user whose name holds an apostrophe gets the domestic transfers of the accounts open to them.
+        Sql("INSERT INTO USCPT (COMPTE,VUNAME) VALUES ('" & acct & "','O''Brien')")
+        exp = NewHost(m_strEntity, "O'Brien").EXPORTATION()
+        exp.GenIntermediateFile(file, Values("TYPETRANS", "2", "model", Sql("SELECT PID FROM PATTERNEXP WHERE VPNAME = 'E'")))
+        doc.Load(file)
+        Assert.Equal(id, doc.SelectSingleNode("//row/col[@i='2']")?.InnerText)
     End Sub
 
     <Fact>
