@@ -51,6 +51,7 @@ Partial Public Class ImplEXP
         Dim l_strWhereClause As String = ""
         Dim l_strSelectRemise As String = ""
         Dim l_strOrderExt As String = ""
+        Dim l_arrValues As New ArrayList
 
         Try
             If Not p_oValues.Item("typetransact") Is Nothing AndAlso _
@@ -102,20 +103,20 @@ Partial Public Class ImplEXP
                 l_strSql.Append(GetBenefTable())
                 l_strSql.Append(" WHERE CPTE_PAYE.CODEAGENCE = AG_PAYE.CODEAGENCE AND CPTE_PAYE.COMPTE = VIR.ACCT_FROM AND {fn rtrim(ENT_PAYE.VPNAME)} = {fn rtrim(VIR.PAYE)} AND VIR.IS_BENEF_NAME_TIERS_OCC = BENEF.IS_TIERS_OCC AND VIR.BENEF_NAME = BENEF.BENEF_NAME AND CAT_TRANS_PAY.IDCAT = VIR.IDCAT AND VIR.VIR_TYPE = 6 AND BENEF.VPNAME = '" & Entity_Name & "'")
                 l_strSql.Append(l_strWhereClause)
-                l_strSql.Append(" AND CPTE_PAYE.COMPTE_ACTIF = 1 AND CPTE_PAYE.COMPTE IN ( select COMPTE as UCMPT from USCPT where VUNAME='")
-                l_strSql.Append(User_Name)
-                l_strSql.Append("' Union select COMPTE as UCMPT from AMITIE where VUNAME='")
-                l_strSql.Append(User_Name)
-                l_strSql.Append("' )")
-                l_strSql.Append(" and VIR.IDCAT not in (select IDCAT from AUTOACCTRANS where VUNAME='")
-                l_strSql.Append(User_Name)
-                l_strSql.Append("') and VIR.IDCAT=CAT_TRANS_PAY.IDCAT and CAT_TRANS_PAY.TYPETRANS=6 and CAT_TRANS_PAY.VPNAME='")
+                l_strSql.Append(" AND CPTE_PAYE.COMPTE_ACTIF = 1 AND CPTE_PAYE.COMPTE IN ( select COMPTE as UCMPT from USCPT where VUNAME=?")
+                l_arrValues.Add(User_Name)
+                l_strSql.Append(" Union select COMPTE as UCMPT from AMITIE where VUNAME=?")
+                l_arrValues.Add(User_Name)
+                l_strSql.Append(" )")
+                l_strSql.Append(" and VIR.IDCAT not in (select IDCAT from AUTOACCTRANS where VUNAME=?")
+                l_arrValues.Add(User_Name)
+                l_strSql.Append(") and VIR.IDCAT=CAT_TRANS_PAY.IDCAT and CAT_TRANS_PAY.TYPETRANS=6 and CAT_TRANS_PAY.VPNAME='")
                 l_strSql.Append(Entity_Name)
                 l_strSql.Append("'")
                 l_strSql.Append(" and ( " & _
-                                "(VIR.BENEF_NAME is null or VIR.BENEF_NAME='' or VIR.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Entity_Name & "' where BENEF.VPNAME='" & Entity_Name & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
-                l_strSql.Append(User_Name)
-                l_strSql.Append("') AND GRP_BENEF_LIST.VPNAME='")
+                                "(VIR.BENEF_NAME is null or VIR.BENEF_NAME='' or VIR.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Entity_Name & "' where BENEF.VPNAME='" & Entity_Name & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME=?")
+                l_arrValues.Add(User_Name)
+                l_strSql.Append(") AND GRP_BENEF_LIST.VPNAME='")
                 l_strSql.Append(Entity_Name)
                 l_strSql.Append("')) OR VIR.IS_BENEF_NAME_TIERS_OCC = 1 )")
                 l_strSql.Append(p_strConstraint)
@@ -130,9 +131,9 @@ Partial Public Class ImplEXP
                 l_strSql.Append(" FROM BENEF WHERE BENEF.VPNAME = '")
                 l_strSql.Append(Entity_Name)
                 l_strSql.Append("'")
-                l_strSql.Append(" and (BENEF.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Entity_Name & "' where BENEF.VPNAME='" & Entity_Name & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME='")
-                l_strSql.Append(User_Name)
-                l_strSql.Append("') AND GRP_BENEF_LIST.VPNAME='")
+                l_strSql.Append(" and (BENEF.BENEF_NAME in (select distinct BENEF.BENEF_NAME AS BENEF from BENEF LEFT OUTER JOIN GRP_BENEF_LIST ON BENEF.BENEF_NAME = GRP_BENEF_LIST.BENEF_NAME AND GRP_BENEF_LIST.VPNAME='" & Entity_Name & "' where BENEF.VPNAME='" & Entity_Name & "' AND GRP_BENEF_LIST.IDGRP is null UNION ALL select distinct GRP_BENEF_LIST.BENEF_NAME AS BENEF FROM GRP_BENEF_LIST WHERE GRP_BENEF_LIST.IDGRP not in (select  IDGRP from  AUTOACCBENE where AUTOACCBENE.VUNAME=?")
+                l_arrValues.Add(User_Name)
+                l_strSql.Append(") AND GRP_BENEF_LIST.VPNAME='")
                 l_strSql.Append(Entity_Name)
                 l_strSql.Append("'))")
                 l_strSql.Append(p_strConstraint)
@@ -254,9 +255,7 @@ Partial Public Class ImplEXP
             Else
                 Exit Sub
             End If
-            p_oCmd.CommandText = l_strSql.ToString()
-
-            l_oRs_Imp = p_oCmd.Execute
+            l_oRs_Imp = m_NewCmd(p_oCmd.ActiveConnection, l_strSql.ToString(), l_arrValues.ToArray()).Execute
             If Not l_oRs_Imp.EOF Then
                 p_hwdXmlFile.Write("<rows>")
                 p_hwdXmlFile.Write("<row id=" & ControlChars.Quote & "1" & ControlChars.Quote & ">")

@@ -402,12 +402,17 @@ Public Class ApRpExpTests
         doc.Load(file)
         Assert.Equal({id}, doc.SelectNodes("//row/col[@i='2']").Cast(Of Xml.XmlNode).Select(Function(n) n.InnerText).ToArray())
 
-        ' A user whose name holds an apostrophe gets the domestic transfers of the accounts open to them.
-        Sql("INSERT INTO USCPT (COMPTE,VUNAME) VALUES ('" & acct & "','O''Brien')")
+        ' A user whose name holds an apostrophe gets the domestic transfers and the transfers (type 6) of the accounts open to them.
+        Dim idPr As String = Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,IDCAT,ACCT_FROM,PAYE,BENEF_NAME,IS_BENEF_NAME_TIERS_OCC) VALUES ('E',6,4," & m_iId + 1 & ",'" & acct & "','E','SUP1',0)")
+        Sql("INSERT INTO USCPT (COMPTE,VUNAME) VALUES ('" & acct & "','O''Brien')", "INSERT INTO CAT_TRANS_PAY (IDCAT,TYPETRANS,VPNAME,LIBELLE) VALUES (" & m_iId + 1 & ",6,'E','cat')")
         exp = NewHost(m_strEntity, "O'Brien").EXPORTATION()
         exp.GenIntermediateFile(file, Values("TYPETRANS", "2", "model", Sql("SELECT PID FROM PATTERNEXP WHERE VPNAME = 'E'")))
         doc.Load(file)
         Assert.Equal(id, doc.SelectSingleNode("//row/col[@i='2']")?.InnerText)
+        exp.CreateModel("pr", "1", "6", "2")
+        exp.GenIntermediateFile(file, Values("TYPETRANS", "6", "model", Sql("SELECT PID FROM PATTERNEXP WHERE TYPETRANS = 6 AND VPNAME = 'E'")))
+        doc.Load(file)
+        Assert.Equal(idPr, doc.SelectSingleNode("//row/col[@i='2']")?.InnerText)
     End Sub
 
     <Fact>
