@@ -379,6 +379,15 @@ Public Class ApRpExpTests
         Dim doc As New Xml.XmlDocument
         doc.Load(file)
         Assert.Equal({"RUM-1", "CRED", "Test User"}, {doc.SelectSingleNode("//row/col[@i='701']").InnerText, doc.SelectSingleNode("//row/col[@i='723']").InnerText, doc.SelectSingleNode("//text[@i='6']").InnerText})
+
+        ' An entity and a user whose names hold an apostrophe get the entity's beneficiaries.
+        Dim entity As String = "O'" & m_strEntity.Substring(2)
+        exp = NewHost(entity, "O'Brien").EXPORTATION()
+        exp.CreateModel("ti", "1", "0", "187")
+        TestDb.Sql("INSERT INTO BENEF (VPNAME,BENEF_NAME) VALUES ('" & entity.Replace("'", "''") & "','SUP1')")
+        exp.GenIntermediateFile(file, Values("TYPETRANS", "0", "model", TestDb.Sql("SELECT PID FROM PATTERNEXP WHERE VPNAME = '" & entity.Replace("'", "''") & "'")))
+        doc.Load(file)
+        Assert.Equal("SUP1", doc.SelectSingleNode("//row/col[@i='187']")?.InnerText)
     End Sub
 
     <Fact>
