@@ -388,6 +388,16 @@ Public Class ApRpExpTests
         exp.GenIntermediateFile(file, Values("TYPETRANS", "0", "model", TestDb.Sql("SELECT PID FROM PATTERNEXP WHERE VPNAME = '" & entity.Replace("'", "''") & "'")))
         doc.Load(file)
         Assert.Equal("SUP1", doc.SelectSingleNode("//row/col[@i='187']")?.InnerText)
+
+        ' Without a model the export configuration names the fields; an element without its type's flag (use for 3002) is left out.
+        Dim conf As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(conf, "<exp><Util><ref id=""1001""><![CDATA[r]]></ref><seq id=""1005"" use=""true""><![CDATA[s]]></seq></Util></exp>")
+        Sql("INSERT INTO MDTEUTILSDD (VPNAME,REFERENCE,SEQ,DATEUTIL) VALUES ('E','MU-1','FRST',NOW())")
+        exp = NewHost(m_strEntity).EXPORTATION()
+        exp.ExpModExpField = conf
+        exp.GenIntermediateFile(file, Values("TYPETRANS", "3002"))
+        doc.Load(file)
+        Assert.Equal({"FRST", Nothing}, {doc.SelectSingleNode("//row/col[@i='1005']")?.InnerText, doc.SelectSingleNode("//row/col[@i='1001']")?.InnerText})
     End Sub
 
     <Fact>
@@ -447,6 +457,18 @@ Public Class ApRpExpTests
                 "INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,ACCT_FROM,IDCAT,AMOUNT,CURRENCY_AMOUNT,OP_DATE,REFERENCE,REC_DATE) VALUES ('E',1,4,'" & acct & "'," & m_iId & ",12.5,'EUR','2030-05-06','OTHER',NOW())")
             NewHost(m_strEntity).EXPORTATION().GenXuPrevFile(xu, Values("TYPETRANS", "VTS", "DATECREA", "0", "DATES", "0", "expstatus", ""))
             Assert.Equal({acct.PadRight(30) & "FLUXA     " & "12,50000".PadRight(15) & "EUR06052030" & id.PadRight(35) & "MANUAL    "}, IO.File.ReadAllLines(xu))
+
+            ' A remittance is listed when its profile groups its own type: here transfers (Vt) but not domestic transfers (Vd).
+            Dim idRm As String = Sql("INSERT INTO REMISE (LIB_REMISE) VALUES ('RM')")
+            Sql("INSERT INTO PROFIL_PAY (IDPROFIL,VPNAME,PROFORMNAME) VALUES (" & m_iId & ",'E','P" & m_iId & "')", "INSERT INTO CAT_TRANS_PAY (IDCAT,TYPETRANS,VPNAME,LIBELLE) VALUES (" & m_iId + 1 & ",2,'E','dom')",
+                "INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,ACCT_FROM,IDCAT,AMOUNT,CURRENCY_AMOUNT,OP_DATE,IDREMISE,IDPROFIL) VALUES ('E',1,4,'" & acct & "'," & m_iId & ",1,'EUR','2030-05-06'," & idRm & "," & m_iId & "),('E',2,4,'" & acct & "'," & m_iId + 1 & ",1,'EUR','2030-05-06'," & idRm & "," & m_iId & ")")
+            SqlOn("payapp", "INSERT INTO PROFILE_VALUE (SERVICE_NAME,PROFILE_NAME,KEY_NAME,KEY_VALUE) VALUES ('','P" & m_iId & "','Vtsamedebitedaccount','YES'),('','P" & m_iId & "','Vtsameexecutiondate','YES'),('','P" & m_iId & "','Vtsamecurrency','YES')")
+            IO.File.WriteAllText(transco, "<transcodage><table name=""CATTRNFLUX""><code in=""" & m_iId & """ out=""FLUXA""/><code in=""" & m_iId + 1 & """ out=""FLUXD""/></table></transcodage>")
+            Dim exp As Object = NewHost(m_strEntity).EXPORTATION()
+            exp.GenXuPrevFile(xu, Values("TYPETRANS", "RVTS"))
+            Assert.Equal({acct.PadRight(30) & "FLUXA     " & "1,00000".PadRight(15) & "EUR06052030" & idRm.PadRight(35) & "RM        "}, IO.File.ReadAllLines(xu))
+            exp.GenXuPrevFile(xu, Values("TYPETRANS", "RVDOM"))
+            Assert.Empty(IO.File.ReadAllLines(xu))
         Finally
             Environment.SetEnvironmentVariable("TRANSCODAGE_FILE", Nothing)
         End Try
