@@ -1902,7 +1902,7 @@ Public Class ImplRPObjectif
     ''' Incremental quota calculation. The latest job before today is the base: its counts are
     ''' copied unchanged and its amounts converted. Each horizon then adds transfers from the later
     ''' of the horizon start and the base job date. p_objDateTimeDebut is ByRef and receives the
-    ''' base job date.
+    ''' base job date. A horizon whose period began after the base job starts again from 0.
     ''' </summary>
     Public Function CalculateQuotaIntermedaire(ByRef p_objConn As ADODB.Connection, ByRef p_iIDOBJ As Integer, ByRef p_objDateTimeDebut As DateTime, ByRef p_objDateTimeFin As DateTime, ByVal p_bDelete As Boolean) As Boolean
 
@@ -2161,6 +2161,12 @@ Public Class ImplRPObjectif
                 ' counts and amounts start at midnight of that day.
                 If DateTime.Compare(l_objDateMIn, p_objDateTimeDebut) < 0 Then
                     l_objDateMIn = p_objDateTimeDebut
+                ElseIf l_iJobIdAnt <> 0 And DateTime.Compare(l_objDateMIn, p_objDateTimeDebut) > 0 Then
+                    ' The base job lies before this horizon's period: its values belong to an
+                    ' earlier period, so the rows of this horizon start again from 0.
+                    l_sSQLQuery = "update RP_OBJECTIF_JOB_QUOTA set QUOTA=0, QUOTA_PREV=0 where IDJOB=" & l_iJobId & " and IDCPTEQUOTA in (select IDCPTEQUOTA from RP_OBJECTIF_QUOTA where IDOBJ=" & p_iIDOBJ & " and HORIZON=" & iImode & ")"
+                    l_objComm.CommandText = l_sSQLQuery
+                    l_objComm.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
                 End If
 
                 If DateTime.Compare(l_objDateMax, p_objDateTimeFin) > 0 Then

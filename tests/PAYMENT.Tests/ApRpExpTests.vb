@@ -290,6 +290,15 @@ Public Class ApRpExpTests
         Assert.Equal("25 240|75 160", Sql(lastPool))
         Assert.True(rp.RunAllQuotas())
         Assert.Equal("1|100", Sql(lastQuota))
+        ' Yesterday's job is the base of the next run: its daily count is not carried into today.
+        Dim carried As Integer = m_iId + 3
+        Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,IDCAT,PAYEUR,BANKEMET,ACCT_FROM,AMOUNT,CURRENCY_AMOUNT,REC_DATE,STATUS) VALUES ('E',1,1,'P1','B1','C3',50,'EUR',NOW(),4)",
+            "INSERT INTO RP_OBJECTIF (IDOBJ,OBJ_TYPE,VIR_TYPE,DATE_INIT,VPNAME,MANUAL_INIT) VALUES (" & carried & ",2,1,'2020-01-01','E',0)",
+            "INSERT INTO RP_OBJECTIF_QUOTA (IDOBJ,IDCPTEQUOTA,PAYEUR,BANQUE,CPTE,EXPRESSION,HORIZON,QUOTA) VALUES (" & carried & "," & carried & "1,'P1','B1','C3',0,5,5)",
+            "INSERT INTO RP_OBJECTIF_JOB (IDOBJ,DATE_JOB,FLAG) VALUES (" & carried & ",CURDATE() - INTERVAL 12 HOUR,0)",
+            "INSERT INTO RP_OBJECTIF_JOB_QUOTA (IDJOB,IDCPTEQUOTA,QUOTA,QUOTA_PREV,DEVISE) VALUES (LAST_INSERT_ID()," & carried & "1,1,1,'EUR')")
+        Assert.True(rp.RunQuota(carried))
+        Assert.Equal("1", Sql(lastQuota.Replace("IDOBJ = " & quota, "IDOBJ = " & carried)))
     End Sub
 
     <Fact>
