@@ -1984,8 +1984,8 @@ Public Class ImplRPObjectif
                 ' against this base job date, not DATE_INIT.
                 p_objDateTimeDebut = CDate(l_objRS.Fields("DATE_JOB").Value)
                 ' The base job's exact time is kept here for the currency check and as the upper
-                ' limit of the subtraction below. The horizon windows use l_sDateMin2, which keeps
-                ' only the day.
+                ' limit of the subtraction below. The subtraction's window starts on the day of
+                ' l_sDateMin2; the added transfers start at its exact time.
                 l_sDateMin = p_objDateTimeDebut.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", DateTimeFormatInfo.InvariantInfo)
             Else
                 l_sDateMin = p_objDateTimeDebut.ToString("{\t\s \'yyyy-MM-dd 00:00:00\'}", DateTimeFormatInfo.InvariantInfo)
@@ -2157,8 +2157,8 @@ Public Class ImplRPObjectif
                 End If
 
                 ' After this clamp the start is the base job date or DATE_INIT when either is
-                ' later than the horizon start. Formatting below keeps only the day, so the added
-                ' counts and amounts start at midnight of that day.
+                ' later than the horizon start. Formatting below keeps only the day; with a base
+                ' job, the added counts and amounts then start at its exact time.
                 If DateTime.Compare(l_objDateMIn, p_objDateTimeDebut) < 0 Then
                     l_objDateMIn = p_objDateTimeDebut
                 ElseIf l_iJobIdAnt <> 0 And DateTime.Compare(l_objDateMIn, p_objDateTimeDebut) > 0 Then
@@ -2207,6 +2207,9 @@ Public Class ImplRPObjectif
                                         " ) where RP_OBJECTIF_JOB_QUOTA.IDJOB=" & l_iJobId & " and RP_OBJECTIF_JOB_QUOTA.IDCPTEQUOTA in (select IDCPTEQUOTA from RP_OBJECTIF_QUOTA where EXPRESSION=1 and IDOBJ=" & p_iIDOBJ & " and HORIZON=" & iImode & ")"
                     l_objComm.CommandText = l_sSQLQuery
                     l_objComm.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
+                    ' The additions below start at the exact time of the start, the base job's when
+                    ' it clamps the period, so the transfers it already counted are not added again.
+                    l_sDateMin2 = l_objDateMIn.ToString("{\t\s \'yyyy-MM-dd HH:mm:ss\'}", DateTimeFormatInfo.InvariantInfo)
                 End If
 
                 ' Adds final-status counts to the carried QUOTA of EXPRESSION 0 rows, from the

@@ -290,15 +290,17 @@ Public Class ApRpExpTests
         Assert.Equal("25 240|75 160", Sql(lastPool))
         Assert.True(rp.RunAllQuotas())
         Assert.Equal("1|100", Sql(lastQuota))
-        ' Yesterday's job is the base of the next run: its daily count is not carried into today.
+        ' Yesterday's job at noon is the base of the next run: its daily count is not carried into today,
+        ' and its yearly count, which has yesterday morning's transfer, takes only the transfers after it
+        ' (on the first day of a year, yesterday's job is of the year before: only today's).
         Dim carried As Integer = m_iId + 3
-        Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,IDCAT,PAYEUR,BANKEMET,ACCT_FROM,AMOUNT,CURRENCY_AMOUNT,REC_DATE,STATUS) VALUES ('E',1,1,'P1','B1','C3',50,'EUR',NOW(),4)",
+        Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,IDCAT,PAYEUR,BANKEMET,ACCT_FROM,AMOUNT,CURRENCY_AMOUNT,REC_DATE,STATUS) VALUES ('E',1,1,'P1','B1','C3',50,'EUR',NOW(),4),('E',1,1,'P1','B1','C3',50,'EUR',CURDATE() - INTERVAL 18 HOUR,4)",
             "INSERT INTO RP_OBJECTIF (IDOBJ,OBJ_TYPE,VIR_TYPE,DATE_INIT,VPNAME,MANUAL_INIT) VALUES (" & carried & ",2,1,'2020-01-01','E',0)",
-            "INSERT INTO RP_OBJECTIF_QUOTA (IDOBJ,IDCPTEQUOTA,PAYEUR,BANQUE,CPTE,EXPRESSION,HORIZON,QUOTA) VALUES (" & carried & "," & carried & "1,'P1','B1','C3',0,5,5)",
+            "INSERT INTO RP_OBJECTIF_QUOTA (IDOBJ,IDCPTEQUOTA,PAYEUR,BANQUE,CPTE,EXPRESSION,HORIZON,QUOTA) VALUES (" & carried & "," & carried & "1,'P1','B1','C3',0,5,5),(" & carried & "," & carried & "2,'P1','B1','C3',0,1,5)",
             "INSERT INTO RP_OBJECTIF_JOB (IDOBJ,DATE_JOB,FLAG) VALUES (" & carried & ",CURDATE() - INTERVAL 12 HOUR,0)",
-            "INSERT INTO RP_OBJECTIF_JOB_QUOTA (IDJOB,IDCPTEQUOTA,QUOTA,QUOTA_PREV,DEVISE) VALUES (LAST_INSERT_ID()," & carried & "1,1,1,'EUR')")
+            "INSERT INTO RP_OBJECTIF_JOB_QUOTA (IDJOB,IDCPTEQUOTA,QUOTA,QUOTA_PREV,DEVISE) VALUES (LAST_INSERT_ID()," & carried & "1,1,1,'EUR'),(LAST_INSERT_ID()," & carried & "2,1,1,'EUR')")
         Assert.True(rp.RunQuota(carried))
-        Assert.Equal("1", Sql(lastQuota.Replace("IDOBJ = " & quota, "IDOBJ = " & carried)))
+        Assert.Equal(If(DateTime.Today.DayOfYear = 1, "1|1", "1|2"), Sql(lastQuota.Replace("IDOBJ = " & quota, "IDOBJ = " & carried)))
     End Sub
 
     <Fact>
