@@ -324,7 +324,7 @@ Public Class ImplCutOffTime
 
             GestDate.Load(pConnection, Entity_Name)
 
-            If GestDate.m_iControleValDateVir = 0 Then
+            If GestDate.m_iControleCalendriersVir = 0 And GestDate.m_iControleCutOffTimeVir = 0 Then
                 Return True
             End If
 

@@ -75,6 +75,11 @@ Public Class CoverageTests
         d = "02/02/2030"
         Assert.True(cot.CalculCutOffTime(2, 0, d, "B" & e, "EUR"))
         Assert.Equal(New Date(2030, 2, 4), d)
+        ' Without the value date control, the calendar control still moves a pending transfer of Saturday 2 March.
+        Dim idTmp As String = Sql("UPDATE GESTION_DATE SET CTRL_DATE_VAL_VIR = 0 WHERE VPNAME = '" & e & "'",
+                                  "INSERT INTO VIR_TMP (VPNAME,VIR_TYPE,IDCAT,AMOUNT,CURRENCY_AMOUNT,BANKEMET,OP_DATE) VALUES ('" & e & "',2," & m_lngId & ",10,'EUR','B" & e & "','2030-03-02')")
+        Assert.True(cot.CalculDateExecutionVirTmpByWhere("VIR_TMP.IDTRSVIR = " & idTmp))
+        Assert.Equal("2030-03-04", Sql("SELECT CAST(DATE(OP_DATE) AS CHAR) FROM VIR_TMP WHERE IDTRSVIR = " & idTmp))
     End Sub
 
     <Fact>
