@@ -1070,6 +1070,7 @@ Public Class ImplCutOffTime
         Dim l_DEVISE As String
         Dim l_BANK_CAL As String
         Dim l_DEVISE_CAL As String
+        Dim l_bForceValue As Boolean
 
         Try
 
@@ -1098,6 +1099,7 @@ Public Class ImplCutOffTime
                 l_OLD_OP_DATE = l_OP_DATE
 
                 l_VAL_DATE = l_OP_DATE
+                l_bForceValue = p_bForceValue
                 l_VIR_TYPE = MyRS.Fields("VIR_TYPE").Value
                 l_BANK = MyRS.Fields("BANKEMET").Value
                 l_DEVISE = MyRS.Fields("CURRENCY_AMOUNT").Value
@@ -1122,10 +1124,10 @@ Public Class ImplCutOffTime
                     _InsertStatusVirOpDateChange(pConnection, l_IDTRSVIR, l_OP_DATE, l_OLD_OP_DATE)
 
                     l_VAL_DATE = l_OP_DATE
-                    p_bForceValue = True
+                    l_bForceValue = True
                 End If
 
-                If p_bForceValue = True Then
+                If l_bForceValue = True Then
 
                     LoadCalendrier(pConnection, l_BANK_CAL, BankCal)
 
