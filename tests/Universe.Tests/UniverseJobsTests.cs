@@ -333,6 +333,15 @@ namespace Universe.Tests
             dollars.CurrencyCode = "USD";
             dollars.IsValid();
             Assert.Contains("Invalid currency", dollars.Warnings);
+            // an AEB34_12 transfer takes issuer-paid and beneficiary-paid charges, not None
+            foreach (var flag in new[] { DomesticAllocationOfCharges.Issuer, DomesticAllocationOfCharges.Beneficiary, DomesticAllocationOfCharges.None })
+            {
+                var aeb = sepaTo("P16");
+                aeb.ProfileInfo.FormatType = (int)DomTransFormat.AEB34_12;
+                aeb.DisbursementFlag = flag;
+                aeb.IsValid();
+                Assert.Equal(flag == DomesticAllocationOfCharges.None, aeb.Warnings.Contains("Allocation of charges"));
+            }
             Save(m, valid);
             m.DeleteInstance(valid.PaymentID);
             Save(m, sepa);

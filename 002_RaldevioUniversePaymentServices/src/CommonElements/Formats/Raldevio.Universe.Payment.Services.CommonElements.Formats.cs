@@ -26,11 +26,7 @@ namespace Raldevio.Universe.Payment.Services.CommonElements.Formats
     /// </summary>
     public enum AllocationOfCharges_Dom_AEB34 : short { Issuer = 10, Beneficiary = 20 }
     public enum AllocationOfCharges_Dom_AEB34_1 : short { Issuer = 10, Beneficiary = 20 }
-    /// <summary>
-    /// Here the names do not match the shared codes: Issuer is 0 and Beneficiary is 30. Casting by
-    /// value gives None and IssuerAndBeneficiary, not Issuer and Beneficiary.
-    /// </summary>
-    public enum AllocationOfCharges_Dom_AEB34_12 : short { Issuer = 0, Beneficiary = 30 }
+    public enum AllocationOfCharges_Dom_AEB34_12 : short { Issuer = 10, Beneficiary = 20 }
     public enum AllocationOfCharges_Dom_AFB160 : short { None = 0 }
     public enum AllocationOfCharges_Dom_AFB320VF : short { None = 0 }
     public enum AllocationOfCharges_Dom_CBI_PC : short { None = 0 }
