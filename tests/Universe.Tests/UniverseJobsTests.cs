@@ -386,6 +386,13 @@ namespace Universe.Tests
 
             var archive = OccasionalThirdPartyArchManager.Instance;
             archive.Load();
+            // a row of another category for the same transaction and site is not the one found
+            var other = archive.GetNewInstance();
+            other.TransactionNumber = "ARCH" + Run;
+            other.SiteNumber = 1;
+            other.TransactionType = TransactionCategories.International;
+            other.Description = "Other payee";
+            archive.SaveInstanceChangesToDataSet(other);
             var thp = archive.GetNewInstance();
             thp.TransactionNumber = "ARCH" + Run;
             thp.SiteNumber = 1;
@@ -394,6 +401,7 @@ namespace Universe.Tests
             archive.SaveInstanceChangesToDataSet(thp);
             archive.SaveAllChangesToDB();
             Assert.Equal("One-off payee", archive.SearchByTrnNumber("ARCH" + Run, TransactionCategories.Domestic, 1).Description);
+            Assert.Equal("Other payee", archive.SearchByTrnNumber("ARCH" + Run, TransactionCategories.International, 1).Description);
             Assert.Null(archive.SearchByTrnNumber("NONE" + Run, TransactionCategories.Domestic, 1));
         }
 

@@ -29,13 +29,14 @@ namespace Raldevio.Universe.Payment.Services.CommonElements
 		}
 		
 		/// <summary>
-		/// Only the transaction number and site are filtered on; trnType is accepted but not added
-		/// to the filter. Returns null when nothing matches, otherwise the accessor's current row.
+		/// Filters on the transaction number, type and site. Returns null when nothing matches,
+		/// otherwise the accessor's current row.
 		/// </summary>
 		public OccasionalThirdPartyArch SearchByTrnNumber(string trnNumber, TransactionCategories trnType, short siteNumber)
 		{
 			OccasionalThirdPartyArchFilter filter = new OccasionalThirdPartyArchFilter ();
 			filter.AddExpression(filter.TransactionNumber_Filter == trnNumber);
+			filter.AddExpression(filter.TransactionType_Filter == trnType);
 			filter.AddExpression(filter.SiteNumber_Filter == siteNumber);
 			this.Load(filter);
 
