@@ -333,6 +333,11 @@ namespace Universe.Tests
             dollars.CurrencyCode = "USD";
             dollars.IsValid();
             Assert.Contains("Invalid currency", dollars.Warnings);
+            // invoice lines 6 and 7 both filled pass when line 6 has at most five characters
+            var shortLine6 = sepaTo("P16");
+            shortLine6.Invoices.Line6 = "12345";
+            shortLine6.Invoices.Line7 = "Line 7";
+            Assert.Equal(EntityValidationStatus.OK, shortLine6.IsValid());
             // an AEB34_12 transfer takes issuer-paid and beneficiary-paid charges, not None
             foreach (var flag in new[] { DomesticAllocationOfCharges.Issuer, DomesticAllocationOfCharges.Beneficiary, DomesticAllocationOfCharges.None })
             {

@@ -64,16 +64,15 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 		protected bool InvoicesSEPAValidation()
 		{
 			var Invoices = Transfer.Invoices;
-			// Returns false whenever lines 6 and 7 are both filled. The warning is added only when
-			// line 6 is also longer than 5 characters, so shorter line 6 values fail without a
-			// message.
+			// Fails, with a warning, when lines 6 and 7 are both filled and line 6 is longer than 5
+			// characters.
 			if (!string.IsNullOrEmpty(Invoices.Line6) && !string.IsNullOrEmpty(Invoices.Line7))
 			{
 				if (Invoices.Line6.Length > 5 && Invoices.Line7.Length > 0)
 				{
 					((IEntityValidation)Transfer).AddWarning("Invalid length of Invoices");
+					return false;
 				}
-				return false;
 			}
 			return true;
 		}
