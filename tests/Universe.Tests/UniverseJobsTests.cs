@@ -48,7 +48,7 @@ namespace Universe.Tests
             Ensure(CountryManager.Instance, "FR", c => { c.Code = "FR"; c.CurrencyCode = "EUR"; c.IsSEPA = true; });
             Ensure(CompanyManager.Instance, "C16", c => { c.Code = "C16"; c.Description = "Company 16"; });
             Ensure(BranchManager.Instance, "B16", b => { b.Code = "B16"; b.BicCode = "BANKFRPP"; });
-            Ensure(ThirdPartyManager.Instance, "T16", t => { t.Code = "T16"; t.Description = "Supplier 16"; });
+            Ensure(ThirdPartyManager.Instance, "T16", t => { t.Code = "T16"; t.Description = "Supplier 16"; t.ResidentFlag = true; });
             foreach (string acc in new[] { "A16", "A16B", "S16" })
                 Ensure(BankAccountManager.Instance, acc, a => { a.Code = acc; a.CompanyCode = "C16"; a.BranchCode = "B16"; a.CurrencyCode = "EUR"; a.CountryCode = "FR"; a.BICCode = "BANKFRPP"; });
             foreach (var (acc, country, bic) in new[] { ("P16", "FR", "BANKFRPQ"), ("P16D", "DE", "BANKDEFF") })
@@ -298,6 +298,7 @@ namespace Universe.Tests
             }
             Assert.Equal(EntityValidationStatus.OK, valid.IsValid());
             Assert.True(valid.IsFormatValid());
+            Assert.False(valid.PayeeIsNonResident);
             Assert.NotEqual(EntityValidationStatus.OK, tooLong.IsValid());
             Assert.False(tooLong.IsFormatValid());
             Assert.Contains("Reference", tooLong.Warnings);

@@ -240,8 +240,7 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
         }
 
         /// <summary>
-        /// In both branches this returns ResidentFlag unchanged, not its negation. Without a payee
-        /// entity it returns false.
+        /// The negation of the payee's ResidentFlag. Without a payee entity it returns false.
         /// </summary>
         public bool  PayeeIsNonResident
         {
@@ -250,12 +249,12 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement
                 if(THPOccasionalFlag)
                 {
                     if (OccasionalEntity != null)
-                        return OccasionalEntity.ResidentFlag;
+                        return !OccasionalEntity.ResidentFlag;
                 }
                 else
                 {
                     if (THPPayeeCodeEntity != null)
-                        return THPPayeeCodeEntity.ResidentFlag;
+                        return !THPPayeeCodeEntity.ResidentFlag;
                 }
                 return false;
             }
