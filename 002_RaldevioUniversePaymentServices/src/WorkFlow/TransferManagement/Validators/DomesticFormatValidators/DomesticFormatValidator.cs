@@ -341,8 +341,8 @@ namespace Raldevio.Universe.Payment.Services.WorkFlow.TransferManagement.Validat
 			AddCheckRule(10, DebitAccountIDIssuingBranchValidation);
 
 			AddCheckRule(20, CurrencyCodeValidation);
-			// Method groups on DomesticRules are bound to the instance that exists at
-			// registration. Reading the property here creates that instance.
+			// The rules on DomesticRules read the property when they run, so they use the rules
+			// object of the current check.
 			AddCheckRule(20, () => DomesticRules.Reason3ACHValidation());
 
 			AddCheckRule(40, () => DomesticRules.ReminderFlagValidation());
