@@ -348,8 +348,8 @@ Partial Public Class ImplCONSTITUTE
                     objRSEnvVir = Nothing
 
                 Else ' Donneur d'ordre groupé
-                    ' This selection has neither an order by nor a bank filter, because each order
-                    ' is handled on its own.
+                    ' This selection has no order by, because each order is handled on its own. It
+                    ' keeps to the issuing bank of the current row, as the grouped selection does.
                     objSqlDetail.Append("select VIR.IDTRSVIR from VIR,(")
                     objSqlDetail.Append(lTabEnv)
                     objSqlDetail.Append(") TABENV  where VIR.VPNAME='")
@@ -364,7 +364,9 @@ Partial Public Class ImplCONSTITUTE
                     objSqlDetail.Append(" and VIR.IDPROFIL=")
                     objSqlDetail.Append(lProfilNum)
 
-                    objSqlDetail.Append(" AND VIR.IDTRSVIR = TABENV.IDTRSVIR")
+                    objSqlDetail.Append(" and VIR.BANKEMET=N'")
+                    objSqlDetail.Append(lClientBank.Replace("'", "''"))
+                    objSqlDetail.Append("' AND VIR.IDTRSVIR = TABENV.IDTRSVIR")
 
                     p_oCmd.CommandText = objSqlDetail.ToString
                     objSqlDetail.Remove(0, objSqlDetail.Length)

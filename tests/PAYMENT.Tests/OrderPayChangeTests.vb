@@ -327,6 +327,17 @@ Public Class OrderPayChangeTests
         Dim idProfil As String = NewProfil("M" & e)
         AssertRemises(2, "vdom", idProfil, idProfil, 2)
         AssertRemises(3, "vint", idProfil, idProfil, 2)
+        ' Commercial transfers of a unit-remittance profile from two issuing banks: each bank's row
+        ' makes the remittances of its own orders only, so those of one bank follow each other.
+        SqlOn("payapp", "INSERT INTO PROFILE_VALUE VALUES ('','U" & e & "','Vcunitremittance','YES')")
+        Dim idUnit As String = NewProfil("U" & e)
+        For Each l_strBank As String In {"BANK1", "BANK2", "BANK1"}
+            Sql("INSERT INTO VIR (VPNAME,VIR_TYPE,STATUS,AMOUNT,OP_DATE,ACCT_FROM,BANKEMET,CURRENCY_AMOUNT,IDPROFIL) VALUES ('" & e & "',4,4,10,'2027-03-03','A" & e & "','" & l_strBank & "','EUR'," & idUnit & ")")
+        Next
+        Dim nb As Integer = 0
+        Assert.True(NewHost(e).CRM().CreateRemise("vcom", 0L, "", nb))
+        Assert.Equal(3, nb)
+        Assert.Contains(Sql("SELECT GROUP_CONCAT(BANKEMET ORDER BY IDREMISE) FROM VIR WHERE STATUS=6 AND IDPROFIL=" & idUnit), {"BANK1,BANK1,BANK2", "BANK2,BANK1,BANK1"})
     End Sub
 
 End Class
