@@ -275,9 +275,12 @@ Partial Public Class ImplIMP
             l_iIndexStart2 = p_strXmlAttrib.IndexOf("""", p_strXmlAttrib.IndexOf("description")) + 1
             l_iLenAppli2 = p_strXmlAttrib.IndexOf("""", l_iIndexStart2) - l_iIndexStart2
 
-            l_iIndexStart4 = p_strXmlAttrib.IndexOf("""", p_strXmlAttrib.IndexOf("idfile")) + 1
-            l_iLenAppli4 = p_strXmlAttrib.IndexOf("""", l_iIndexStart4) - l_iIndexStart4
-            l_strIdFile = p_strXmlAttrib.Substring(l_iIndexStart4, l_iLenAppli4)
+            ' With no idfile attribute (the word may still stand in another value), IDFILE stays null.
+            If p_strXmlAttrib.IndexOf("idfile=""") >= 0 Then
+                l_iIndexStart4 = p_strXmlAttrib.IndexOf("""", p_strXmlAttrib.IndexOf("idfile=""")) + 1
+                l_iLenAppli4 = p_strXmlAttrib.IndexOf("""", l_iIndexStart4) - l_iIndexStart4
+                l_strIdFile = p_strXmlAttrib.Substring(l_iIndexStart4, l_iLenAppli4)
+            End If
 
             If String.IsNullOrEmpty(l_strIdFile) OrElse Not l_strIdFile.All(AddressOf Char.IsDigit) Then l_strIdFile = "null"
 

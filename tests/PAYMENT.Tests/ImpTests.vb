@@ -128,6 +128,10 @@ Public Class ImpTests
         Assert.Equal(1, l_iNb)
         Assert.True(imp.Check("vdom", idBatch, IO.Path.Combine(m_strDir, "crej.xml"), IO.Path.Combine(m_strDir, "csuc.xml"), "TRN", IO.Path.Combine(m_strDir, "cxrej.xml")))
         Assert.Contains("<idbatch>" & idBatch & "</idbatch><app_ori><![CDATA[ERP]]></app_ori><desc><![CDATA[suppliers]]></desc>", host.BATCH().HstList("1", "10", "2", ""))
+        ' A list with no idfile attribute, whose description names one, makes a batch without IDFILE.
+        IO.File.WriteAllText(IO.Path.Combine(m_strDir, "pay2.xml"), IO.File.ReadAllText(IO.Path.Combine(m_strDir, "pay.xml")).Replace("""suppliers""", """suppliers, idfile to follow"""))
+        idBatch = imp.RecordFromXmlFile("vdom", "TRN", IO.Path.Combine(m_strDir, "pay2.xml"), l_iNb)
+        Assert.Equal("none", Sql("SELECT COALESCE(IDFILE,'none') FROM PAYBATCH WHERE IDBATCH=" & idBatch))
     End Sub
 
     <Fact>
