@@ -2259,7 +2259,6 @@ Public Class ImplAPTASK
 			Catch l_Err As Exception
 				l_strSQL = Nothing
 				l_strListKey = Nothing
-				l_cnWork = Nothing
 				Dim l_rs As ADODB.Recordset = Nothing
 				Call FreeDbContext(l_rs, l_cmdWork, l_cnWork, l_transID)
 				If Not WriteStackTrace Then
