@@ -2251,6 +2251,7 @@ Public Class ImplAPTASK
 				End If
 				l_cnWork.CommitTrans()
 				l_cmdWork = Nothing
+				l_cnWork.Close()
 				l_cnWork = Nothing
 				l_strSQL = Nothing
 				l_strListKey = Nothing

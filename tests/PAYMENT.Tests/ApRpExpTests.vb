@@ -56,11 +56,13 @@ Public Class ApRpExpTests
         Dim lst As String = tasks.LstTasks("1", "10", idAp)
         Assert.Equal({idCtrl, "1", "1"}, {Tag(lst, "id"), Tag(lst, "taskpos"), Tag(lst, "numelmnt")})
 
-        ' With a pool of one connection, a delete that fails (no series given) gives its connection back.
+        ' With a pool of one connection, a delete that fails (no series given) and one that is done
+        ' each give their connection back.
         Dim onePool As Object = NewHost(m_strEntity)
         onePool.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2"
         Dim onePoolTasks As Object = onePool.AP().APTASK()
         Assert.ThrowsAny(Of Exception)(Function() onePoolTasks.DelTask(Values("IDAP", "", "NB_REF", "x&id=" & idExp)))
+        Assert.False(onePoolTasks.DelTask(Values("IDAP", idAp, "NB_REF", "x&id=" & idExp)))
         Assert.False(onePoolTasks.DelTask(Values("IDAP", idAp, "NB_REF", "x&id=" & idExp)))
     End Sub
 
