@@ -2262,6 +2262,7 @@ Public Class ImplAPTASK
 				l_strListKey = Nothing
 				Dim l_rs As ADODB.Recordset = Nothing
 				Call FreeDbContext(l_rs, l_cmdWork, l_cnWork, l_transID)
+				l_cnWork = Nothing
 				If Not WriteStackTrace Then
 					WriteStackTrace = True
 					Call RaiseComException("[8008]" + l_Err.Message + "<!--" + l_Err.StackTrace + "-->")

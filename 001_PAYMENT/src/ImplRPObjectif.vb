@@ -2164,9 +2164,7 @@ Public Class ImplRPObjectif
                 ElseIf l_iJobIdAnt <> 0 And DateTime.Compare(l_objDateMIn, p_objDateTimeDebut) > 0 Then
                     ' The base job lies before this horizon's period: its values belong to an
                     ' earlier period, so the rows of this horizon start again from 0.
-                    l_sSQLQuery = "update RP_OBJECTIF_JOB_QUOTA set QUOTA=0, QUOTA_PREV=0 where IDJOB=" & l_iJobId & " and IDCPTEQUOTA in (select IDCPTEQUOTA from RP_OBJECTIF_QUOTA where IDOBJ=" & p_iIDOBJ & " and HORIZON=" & iImode & ")"
-                    l_objComm.CommandText = l_sSQLQuery
-                    l_objComm.Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
+                    m_NewCmd(p_objConn, "update RP_OBJECTIF_JOB_QUOTA set QUOTA=0, QUOTA_PREV=0 where IDJOB=? and IDCPTEQUOTA in (select IDCPTEQUOTA from RP_OBJECTIF_QUOTA where IDOBJ=? and HORIZON=?)", CLng(l_iJobId), CLng(p_iIDOBJ), CLng(iImode)).Execute(, , ADODB.ExecuteOptionEnum.adExecuteNoRecords)
                 End If
 
                 If DateTime.Compare(l_objDateMax, p_objDateTimeFin) > 0 Then

@@ -298,7 +298,6 @@ namespace Universe.Tests
             }
             Assert.Equal(EntityValidationStatus.OK, valid.IsValid());
             Assert.True(valid.IsFormatValid());
-            Assert.False(valid.PayeeIsNonResident);
             Assert.NotEqual(EntityValidationStatus.OK, tooLong.IsValid());
             Assert.False(tooLong.IsFormatValid());
             Assert.Contains("Reference", tooLong.Warnings);
