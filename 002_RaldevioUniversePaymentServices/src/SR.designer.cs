@@ -1490,6 +1490,24 @@ namespace Raldevio.Universe.Payment.Services {
             }
         }
         
+        public static string PurposeTypeTreasury {
+            get {
+                return Keys_SR.GetString(Keys_SR.PurposeTypeTreasury);
+            }
+        }
+        
+        public static string PurposeTypeSettledViaNetSettlementSystem {
+            get {
+                return Keys_SR.GetString(Keys_SR.PurposeTypeSettledViaNetSettlementSystem);
+            }
+        }
+        
+        public static string PurposeTypePayEquivalentInCurrency {
+            get {
+                return Keys_SR.GetString(Keys_SR.PurposeTypePayEquivalentInCurrency);
+            }
+        }
+        
         public static string Reference {
             get {
                 return Keys_SR.GetString(Keys_SR.Reference);
@@ -2433,6 +2451,12 @@ namespace Raldevio.Universe.Payment.Services {
             public const string PurposeTypeVATPayment = "PurposeTypeVATPayment";
             
             public const string PurposeTypeWithHolding = "PurposeTypeWithHolding";
+            
+            public const string PurposeTypeTreasury = "PurposeTypeTreasury";
+            
+            public const string PurposeTypeSettledViaNetSettlementSystem = "PurposeTypeSettledViaNetSettlementSystem";
+            
+            public const string PurposeTypePayEquivalentInCurrency = "PurposeTypePayEquivalentInCurrency";
             
             public const string Reference = "Reference";
             

@@ -64,6 +64,9 @@ namespace Raldevio.Universe.Payment.WorkFlow.TransferManagement
 			Localization.Add( PurposeType.Trade, Services.SR.PurposeTypeTrade );
 			Localization.Add( PurposeType.ValueAddedTaxPayment, Services.SR.PurposeTypeValueAddedTaxPayment );
 			Localization.Add( PurposeType.WithHolding, Services.SR.PurposeTypeWithHolding );
+			Localization.Add( PurposeType.Treasury, Services.SR.PurposeTypeTreasury );
+			Localization.Add( PurposeType.SettledViaNetSettlementSystem, Services.SR.PurposeTypeSettledViaNetSettlementSystem );
+			Localization.Add( PurposeType.PayEquivalentInCurrency, Services.SR.PurposeTypePayEquivalentInCurrency );
 		} // InitLocalizationList
 	} // PurposeTypeLoc
 }
