@@ -26,6 +26,7 @@ Public Class ImplRPObjectif
         Dim l_objDateTimeStartCalc As DateTime = New DateTime
         Dim l_objDateTimeConfig As DateTime = New DateTime
         Dim l_objConn As New ADODB.Connection
+        Dim l_iTrans As Integer = 0
         Dim l_objComm As New ADODB.Command
         Dim l_objRSLocal As ADODB.Recordset = Nothing
         Dim l_objRSInter As ADODB.Recordset = Nothing
@@ -59,7 +60,7 @@ Public Class ImplRPObjectif
             InitConnection(l_objConn)
             ' Every statement below, including the calculations, runs inside this transaction, so
             ' nothing is committed until CommitTrans.
-            l_objConn.BeginTrans()
+            l_iTrans = l_objConn.BeginTrans()
             l_objComm.ActiveConnection = l_objConn
 
             ' The left outer join keeps objectives that have no job yet; their DATE_JOB is null.
@@ -160,6 +161,7 @@ Public Class ImplRPObjectif
             If Not l_objRSLocal Is Nothing Then
                 l_objRSLocal = Nothing
             End If
+            FreeDbContext(, , l_objConn, l_iTrans)
             If Not l_objConn Is Nothing Then
                 l_objConn = Nothing
             End If
@@ -188,6 +190,7 @@ Public Class ImplRPObjectif
         Dim l_objDateTimeStartCalc As DateTime = New DateTime
         Dim l_objDateTimeConfig As DateTime = New DateTime
         Dim l_objConn As New ADODB.Connection
+        Dim l_iTrans As Integer = 0
         Dim l_objComm As New ADODB.Command
         Dim l_objRS As ADODB.Recordset = Nothing
         Dim l_sSQLQuery As String
@@ -206,7 +209,7 @@ Public Class ImplRPObjectif
             'init connection
             InitConnection(l_objConn)
             l_objComm.ActiveConnection = l_objConn
-            l_objConn.BeginTrans()
+            l_iTrans = l_objConn.BeginTrans()
 
             ' Captured after BeginTrans, it becomes the end of the calculation window, whose last
             ' day runs to 23:59:59.
@@ -271,6 +274,7 @@ Public Class ImplRPObjectif
             If Not l_objRS Is Nothing Then
                 l_objRS = Nothing
             End If
+            FreeDbContext(, , l_objConn, l_iTrans)
             If Not l_objConn Is Nothing Then
                 l_objConn = Nothing
             End If
@@ -292,6 +296,7 @@ Public Class ImplRPObjectif
         Dim l_objDateTimeStartCalc As DateTime = New DateTime
         Dim l_objDateTimeConfig As DateTime = New DateTime
         Dim l_objConn As New ADODB.Connection
+        Dim l_iTrans As Integer = 0
         Dim l_objComm As New ADODB.Command
         Dim l_objRS As ADODB.Recordset = Nothing
         Dim l_sSQLQuery As String
@@ -309,7 +314,7 @@ Public Class ImplRPObjectif
             'init connection
             InitConnection(l_objConn)
             l_objComm.ActiveConnection = l_objConn
-            l_objConn.BeginTrans()
+            l_iTrans = l_objConn.BeginTrans()
 
             l_objDateTimeStartCalc = DateTime.Now
 
@@ -361,6 +366,7 @@ Public Class ImplRPObjectif
             If Not l_objRS Is Nothing Then
                 l_objRS = Nothing
             End If
+            FreeDbContext(, , l_objConn, l_iTrans)
             If Not l_objConn Is Nothing Then
                 l_objConn = Nothing
             End If
@@ -383,6 +389,7 @@ Public Class ImplRPObjectif
         Dim l_objDateTimeStartCalc As DateTime = New DateTime
         Dim l_objDateTimeConfig As DateTime = New DateTime
         Dim l_objConn As New ADODB.Connection
+        Dim l_iTrans As Integer = 0
         Dim l_objComm As New ADODB.Command
         Dim l_objRS As ADODB.Recordset = Nothing
         Dim l_iIDOBJ As Integer
@@ -403,7 +410,7 @@ Public Class ImplRPObjectif
             l_objConn.Open(Dsn_Fi)
             'init connection
             InitConnection(l_objConn)
-            l_objConn.BeginTrans()
+            l_iTrans = l_objConn.BeginTrans()
             l_objComm.ActiveConnection = l_objConn
 
             l_sSQLQuery = "select IDOBJ,DATE_INIT from RP_OBJECTIF where OBJ_TYPE=1"
@@ -459,6 +466,7 @@ Public Class ImplRPObjectif
             If Not l_objRS Is Nothing Then
                 l_objRS = Nothing
             End If
+            FreeDbContext(, , l_objConn, l_iTrans)
             If Not l_objConn Is Nothing Then
                 l_objConn = Nothing
             End If
@@ -1250,6 +1258,7 @@ Public Class ImplRPObjectif
         Dim l_objDateTimeStartCalc As DateTime = New DateTime
         Dim l_objDateTimeConfig As DateTime = New DateTime
         Dim l_objConn As New ADODB.Connection
+        Dim l_iTrans As Integer = 0
         Dim l_objComm As New ADODB.Command
         Dim l_objRS As ADODB.Recordset = Nothing
         Dim l_sSQLQuery As String
@@ -1268,7 +1277,7 @@ Public Class ImplRPObjectif
             'init connection
             InitConnection(l_objConn)
             l_objComm.ActiveConnection = l_objConn
-            l_objConn.BeginTrans()
+            l_iTrans = l_objConn.BeginTrans()
 
             l_objDateTimeStartCalc = DateTime.Now
 
@@ -1327,6 +1336,7 @@ Public Class ImplRPObjectif
             If Not l_objRS Is Nothing Then
                 l_objRS = Nothing
             End If
+            FreeDbContext(, , l_objConn, l_iTrans)
             If Not l_objConn Is Nothing Then
                 l_objConn = Nothing
             End If
@@ -1349,6 +1359,7 @@ Public Class ImplRPObjectif
         Dim l_objDateTimeStartCalc As DateTime = New DateTime
         Dim l_objDateTimeConfig As DateTime = New DateTime
         Dim l_objConn As New ADODB.Connection
+        Dim l_iTrans As Integer = 0
         Dim l_objComm As New ADODB.Command
         Dim l_objRS As ADODB.Recordset = Nothing
         Dim l_sSQLQuery As String
@@ -1368,7 +1379,7 @@ Public Class ImplRPObjectif
             InitConnection(l_objConn)
 
             l_objComm.ActiveConnection = l_objConn
-            l_objConn.BeginTrans()
+            l_iTrans = l_objConn.BeginTrans()
 
             l_objDateTimeStartCalc = DateTime.Now
 
@@ -1419,6 +1430,7 @@ Public Class ImplRPObjectif
             If Not l_objRS Is Nothing Then
                 l_objRS = Nothing
             End If
+            FreeDbContext(, , l_objConn, l_iTrans)
             If Not l_objConn Is Nothing Then
                 l_objConn = Nothing
             End If
@@ -1442,6 +1454,7 @@ Public Class ImplRPObjectif
         Dim l_objDateTimeStartCalc As DateTime = New DateTime
         Dim l_objDateTimeConfig As DateTime = New DateTime
         Dim l_objConn As New ADODB.Connection
+        Dim l_iTrans As Integer = 0
         Dim l_objComm As New ADODB.Command
         Dim l_objRS As ADODB.Recordset = Nothing
         Dim l_iIDOBJ As Integer
@@ -1463,7 +1476,7 @@ Public Class ImplRPObjectif
             l_objConn.Open(Dsn_Fi)
             'init connection
             InitConnection(l_objConn)
-            l_objConn.BeginTrans()
+            l_iTrans = l_objConn.BeginTrans()
             l_objComm.ActiveConnection = l_objConn
 
             l_sSQLQuery = "select IDOBJ,DATE_INIT from RP_OBJECTIF where OBJ_TYPE=2"
@@ -1519,6 +1532,7 @@ Public Class ImplRPObjectif
             If Not l_objRS Is Nothing Then
                 l_objRS = Nothing
             End If
+            FreeDbContext(, , l_objConn, l_iTrans)
             If Not l_objConn Is Nothing Then
                 l_objConn = Nothing
             End If

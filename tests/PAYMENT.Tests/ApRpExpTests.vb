@@ -319,13 +319,14 @@ Public Class ApRpExpTests
             "INSERT INTO VIR (VPNAME,VIR_TYPE,IDCAT,PAYEUR,BANKEMET,ACCT_FROM,AMOUNT,CURRENCY_AMOUNT,REC_DATE,STATUS) VALUES ('E',1,1,'P1','B1','C1',100,'USD',NOW(),4)",
             "INSERT INTO RP_OBJECTIF (IDOBJ,OBJ_TYPE,VIR_TYPE,DATE_INIT,VPNAME,MANUAL_INIT) VALUES (" & quota & ",2,1,'2020-01-01','E',0)",
             "INSERT INTO RP_OBJECTIF_QUOTA (IDOBJ,IDCPTEQUOTA,PAYEUR,BANQUE,CPTE,EXPRESSION,HORIZON,QUOTA) VALUES (" & quota & "," & quota & "1,'P1','B1','C1',1,1,1000)")
-        Dim ex As Exception = Record.Exception(Sub() NewHost(m_strEntity).RP().RPObjectif().RunQuota(quota))
-        ' RunQuota drops its connection with the transaction still open, to be given back when it is
-        ' collected: it is collected here, and the objective goes, so that the other tests' table locks
-        ' and runs over every objective do not meet them.
-        GC.Collect() : GC.WaitForPendingFinalizers() : MySqlConnector.MySqlConnection.ClearAllPools()
+        ' With a pool of one connection, the refused run rolls back and gives its connection back: the next is refused the same way.
+        Dim host As Object = NewHost(m_strEntity)
+        host.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2"
+        Dim ex As Exception = Record.Exception(Sub() host.RP().RPObjectif().RunQuota(quota))
+        Dim again As Exception = Record.Exception(Sub() host.RP().RPObjectif().RunQuota(quota))
         Sql("DELETE FROM RP_OBJECTIF WHERE IDOBJ = " & quota)
         Assert.Contains("Missing devise conversion for USD", ex?.GetBaseException().Message)
+        Assert.Contains("Missing devise conversion for USD", again?.GetBaseException().Message)
     End Sub
 
     <Fact>
