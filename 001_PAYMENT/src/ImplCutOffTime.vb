@@ -667,6 +667,7 @@ Public Class ImplCutOffTime
                 ImpCalculCutOffTimeFull = True
             End If
 
+            MyConnection.Close()
             If (Not MyConnection Is Nothing) Then
                 MyConnection = Nothing
             End If

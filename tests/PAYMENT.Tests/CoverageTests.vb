@@ -64,9 +64,15 @@ Public Class CoverageTests
         Assert.Equal("2030-02-25", Sql("SELECT CAST(DATE(OP_DATE) AS CHAR) FROM VIR_TMP WHERE IDBATCH = " & m_lngId))
         Assert.Equal("2030-02-11", Sql("SELECT CAST(DATE(OP_DATE) AS CHAR) FROM STATUS_VIR WHERE IDCAUSE = 1 AND IDTRSVIR = " & ids(1)))
 
-        Dim d As Object = New Date(2030, 2, 2)
-        Assert.True(cot.CalculCutOffTimeFull(2, 0, d, "B" & e, "C" & e, "EUR", ""))
-        Assert.Equal(New Date(2030, 2, 4), d)
+        ' With a pool of one connection, each full calculation gives its connection back.
+        Dim onePool As Object = NewHost(e)
+        onePool.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2"
+        Dim d As Object
+        For Each l_oCot As Object In {onePool.CUTOFFTIME(), onePool.CUTOFFTIME()}
+            d = New Date(2030, 2, 2)
+            Assert.True(l_oCot.CalculCutOffTimeFull(2, 0, d, "B" & e, "C" & e, "EUR", ""))
+            Assert.Equal(New Date(2030, 2, 4), d)
+        Next
         ' From Saturday: back to Friday, then one working day: Thursday.
         d = New Date(2030, 2, 2)
         Assert.True(cot.CalculDateValeur(d, m_lngId, "B" & e))
