@@ -1569,6 +1569,10 @@ Public Class ImplCHANGE
                     If Dsn_FiType = 2 Then
                         strDateCpteMod.Append(" OP_DATE = OP_DATE + ")
                         strDateCpteMod.Append(strNewDate2)
+                    ElseIf Dsn_FiType = 3 Then
+                        strDateCpteMod.Append(" OP_DATE = TIMESTAMPADD(day, ")
+                        strDateCpteMod.Append(strNewDate2)
+                        strDateCpteMod.Append(", OP_DATE)")
                     Else
                         strDateCpteMod.Append(" OP_DATE = DATEADD(day, ")
                         strDateCpteMod.Append(strNewDate2)

@@ -203,6 +203,9 @@ Public Class OrderPayChangeTests
         Dim id4 As String = NewTransfer(6, idBatch)
         change.MdfMasseRm(Values("olddaterm", "0", "newdaterm", "1", "nd1rm", "05/05/2027", "activemotifrm", "0", "newmotifrm", "rm motif"), CLng(idBatch), nb)
         Assert.Equal("6 ACC1 2027-05-05 rm motif", Transfer(id4))
+        ' Moved on by a day: Thursday the 6th.
+        change.MdfMasseRm(Values("olddaterm", "0", "newdaterm", "2", "nd2rm", "1", "activemotifrm", "0", "newmotifrm", ""), CLng(idBatch), nb)
+        Assert.Equal("6 ACC1 2027-05-06 rm motif", Transfer(id4))
 
         ' Cancelling the whole batch cancels the transfers not yet in a remittance and marks the batch.
         Dim id5 As String = NewTransfer(1, idBatch)
