@@ -107,6 +107,7 @@ Public Class ImplCHANGE
         Dim strTable As String
         Dim oConn As New ADODB.Connection
         Dim oCmd As New ADODB.Command
+        Dim iTrans As Integer = 0
 
         ImplAnnulTrn = ""
 
@@ -144,7 +145,7 @@ Public Class ImplCHANGE
             If Not p_blnGoAsyncMode Then
 
                 p_lngNbTrnAnnu = 0
-                oConn.BeginTrans()
+                iTrans = oConn.BeginTrans()
 
                 If String.Compare(strStatus, "OK") = 0 Then
                     strCompReq.Append("UPDATE ")
@@ -359,6 +360,7 @@ Public Class ImplCHANGE
             strCompReq = Nothing
             strSql = Nothing
             strReturnXml = Nothing
+            FreeDbContext(, oCmd, oConn, iTrans)
             If Not oCmd Is Nothing Then
                 oCmd = Nothing
             End If
@@ -2305,6 +2307,7 @@ Public Class ImplCHANGE
         Dim strIdBatch As String, strBatchSql As String, strTable As String
         Dim oConn As New ADODB.Connection
         Dim oCmd As New ADODB.Command
+        Dim iTrans As Integer = 0
         Dim oRs As ADODB.Recordset = Nothing
 
         ImplValTrn = ""
@@ -2353,7 +2356,7 @@ Public Class ImplCHANGE
             If Not (p_blnGoAsyncMode) Then
                 p_lngNbTrn = 0
 
-                oConn.BeginTrans()
+                iTrans = oConn.BeginTrans()
 
                 If String.Compare(strIdBatch, "0") = 0 Then
                     strBatchSql = " AND VIR.IDBATCH is null "
@@ -2614,6 +2617,7 @@ Public Class ImplCHANGE
         Catch ex As Exception
             strCompReq = Nothing
             strSql = Nothing
+            FreeDbContext(oRs, oCmd, oConn, iTrans)
             If Not oRs Is Nothing Then
                 oRs = Nothing
             End If
@@ -2866,6 +2870,7 @@ Public Class ImplCHANGE
         Dim strIdBatch As String, strBatchSql As String, strTable As String
         Dim oConn As New ADODB.Connection
         Dim oCmd As New ADODB.Command
+        Dim iTrans As Integer = 0
         Dim oRs As ADODB.Recordset = Nothing
 
         ImplAutTrn = ""
@@ -2914,7 +2919,7 @@ Public Class ImplCHANGE
             If Not (p_blnGoAsyncMode) Then
                 p_lngNbTrn = 0
 
-                oConn.BeginTrans()
+                iTrans = oConn.BeginTrans()
 
                 If String.Compare(strIdBatch, "0") = 0 Then
                     strBatchSql = " AND VIR.IDBATCH is null "
@@ -3179,6 +3184,7 @@ Public Class ImplCHANGE
         Catch ex As Exception
             strCompReq = Nothing
             strSql = Nothing
+            FreeDbContext(oRs, oCmd, oConn, iTrans)
             If Not oRs Is Nothing Then
                 oRs = Nothing
             End If
