@@ -104,7 +104,7 @@ Public Class ImplRPSchema
 
             ' The batch total, then the rows at STATUS 12, are reported once before any schema
             ' runs.
-            l_sSql = "select count(IDTRSVIR) as cnt from " & VT_TEMP() & ""
+            l_sSql = "select count(IDTRSVIR) as cnt from " & VT_TEMP() & " where IDBATCH=" & p_IDBATCH
             l_Command.CommandText = l_sSql
             l_Recordset = l_Command.Execute
             If Not l_Recordset.EOF Then
@@ -112,7 +112,7 @@ Public Class ImplRPSchema
             End If
             l_Recordset.Close()
             l_Recordset = Nothing
-            l_sSql = "select count(IDTRSVIR) as cnt from " & VT_TEMP() & " where STATUS=12"
+            l_sSql = "select count(IDTRSVIR) as cnt from " & VT_TEMP() & " where STATUS=12 and IDBATCH=" & p_IDBATCH
             l_Command.CommandText = l_sSql
             l_Recordset = l_Command.Execute
             If Not l_Recordset.EOF Then
@@ -140,7 +140,7 @@ Public Class ImplRPSchema
             p_sXMLReturn = p_sXMLReturn & "<date_endjob>" & System.DateTime.Now.ToString & "</date_endjob>"
             p_sXMLReturn = p_sXMLReturn & "</simulations>"
 
-            _DeleteTempTables(l_Connection)
+            _DeleteTempTables(l_Connection, p_IDBATCH)
             If Not l_Command Is Nothing Then
                 l_Command = Nothing
             End If
@@ -154,7 +154,7 @@ Public Class ImplRPSchema
         Catch e As Exception
             p_sXMLReturn = p_sXMLReturn & "<error>[ 21001 ] " & e.Message & "</error>"
             p_sXMLReturn = p_sXMLReturn & "</simulations>"
-            _DeleteTempTables(l_Connection)
+            _DeleteTempTables(l_Connection, p_IDBATCH)
             If Not l_Recordset Is Nothing Then
                 l_Recordset = Nothing
             End If
@@ -235,7 +235,7 @@ ExitLine:
             'Ensure the access to the tables loaded.
             _CreateTempTables(l_Connection, p_IDBATCH)
 
-            l_sSql = "select count(IDTRSVIR) as cnt from " & VT_TEMP() & ""
+            l_sSql = "select count(IDTRSVIR) as cnt from " & VT_TEMP() & " where IDBATCH=" & p_IDBATCH
             l_Command.CommandText = l_sSql
             l_Recordset = l_Command.Execute
             If Not l_Recordset.EOF Then
@@ -243,7 +243,7 @@ ExitLine:
             End If
             l_Recordset.Close()
             l_Recordset = Nothing
-            l_sSql = "select count(IDTRSVIR) as cnt from " & VT_TEMP() & " where STATUS=12"
+            l_sSql = "select count(IDTRSVIR) as cnt from " & VT_TEMP() & " where STATUS=12 and IDBATCH=" & p_IDBATCH
             l_Command.CommandText = l_sSql
             l_Recordset = l_Command.Execute
             If Not l_Recordset.EOF Then
@@ -261,7 +261,7 @@ ExitLine:
             p_sXMLReturn = p_sXMLReturn & "<date_endjob>" & System.DateTime.Now.ToString & "</date_endjob>"
             p_sXMLReturn = p_sXMLReturn & "</repartition>"
 
-            _DeleteTempTables(l_Connection)
+            _DeleteTempTables(l_Connection, p_IDBATCH)
             If Not l_Command Is Nothing Then
                 l_Command = Nothing
             End If
@@ -275,7 +275,7 @@ ExitLine:
         Catch e As Exception
             p_sXMLReturn = p_sXMLReturn & "<error>[ 21002 ] " & e.Message & "</error>"
             p_sXMLReturn = p_sXMLReturn & "</repartition>"
-            _DeleteTempTables(l_Connection)
+            _DeleteTempTables(l_Connection, p_IDBATCH)
             If Not l_Command Is Nothing Then
                 l_Command = Nothing
             End If
@@ -343,7 +343,7 @@ ExitLine:
                 "from " & VT_TEMP() & " " & _
             "LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & ".VPNAME " & _
             "left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & ".VPNAME " & _
-                "where STATUS=666 " & _
+                "where STATUS=666 and IDBATCH=" & p_IDBATCH & " " & _
                 "group by DEVISE_REF_WEB.DEVISE"
             l_CommandSchema.CommandText = l_sSQL
             l_Recordset = l_CommandSchema.Execute
@@ -374,7 +374,7 @@ ExitLine:
                 "from " & VT_TEMP() & " " & _
             "LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & ".VPNAME " & _
             "left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & ".VPNAME " & _
-                "where STATUS=666 " & _
+                "where STATUS=666 and IDBATCH=" & p_IDBATCH & " " & _
                 "group by DEVISE_REF_WEB.DEVISE,"
             If l_oRPSchema.m_VirType = 6 Then
                 l_sSQL = l_sSQL & "paye,"
@@ -402,11 +402,11 @@ ExitLine:
                 ' Order matters: rows the schema dispatched (666) become 1 first, then every row
                 ' still at 12 becomes 11. If this were reversed, the 11 count in _UpdateTables
                 ' would include rows that were dispatched.
-                l_sSQL = "update " & VT_TEMP() & " set STATUS=1 where STATUS=666"
+                l_sSQL = "update " & VT_TEMP() & " set STATUS=1 where STATUS=666 and IDBATCH=" & p_IDBATCH
                 l_CommandSchema.CommandText = l_sSQL
                 l_CommandSchema.Execute()
 
-                l_sSQL = "update " & VT_TEMP() & " set STATUS=11 where STATUS=12"
+                l_sSQL = "update " & VT_TEMP() & " set STATUS=11 where STATUS=12 and IDBATCH=" & p_IDBATCH
                 l_CommandSchema.CommandText = l_sSQL
                 l_CommandSchema.Execute()
 
@@ -727,7 +727,7 @@ ExitLine:
 
     End Function
 
-    Public Function _DeleteTempTables(ByRef p_Connection As Connection) As Boolean
+    Public Function _DeleteTempTables(ByRef p_Connection As Connection, ByVal p_IDBATCH As Integer) As Boolean
         Dim l_Command As Command
         Dim l_sSql As String
 
@@ -736,8 +736,9 @@ ExitLine:
             l_Command.ActiveConnection = p_Connection
 
             ' Rows are deleted rather than the table dropped. The session temp table disappears
-            ' with the connection, and for other database types the table stays for the next run.
-            l_sSql = "delete from " & VT_TEMP()
+            ' with the connection. For other database types the table stays and other runs may share it,
+            ' so only this batch's rows go.
+            l_sSql = "delete from " & VT_TEMP() & " where IDBATCH=" & p_IDBATCH
             l_Command.CommandText = l_sSql
             l_Command.Execute()
 

@@ -285,9 +285,9 @@ Public Class MyRPRegle
             l_objSet = Nothing
 
             ' CONV is 2 for the reference currency itself, 1 when a rate exists and 0 when neither
-            ' holds. Every currency present in the temporary table is checked, not only the ones a
+            ' holds. Every currency of the batch's rows in the temporary table is checked, not only the ones a
             ' rule names.
-            l_strSQL = "Select " & VT_TEMP() & ".CURRENCY_AMOUNT,(Case WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT = DEVISE_REF_WEB.DEVISE THEN 2 WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT <> DEVISE_REF_WEB.DEVISE THEN 0 ELSE 1 END) as CONV FROM " & VT_TEMP() & "  LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  group by " & VT_TEMP() & ".CURRENCY_AMOUNT,DEVISE_REF_WEB.DEVISE,COURS_DEVISE_WEB.COURS"
+            l_strSQL = "Select " & VT_TEMP() & ".CURRENCY_AMOUNT,(Case WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT = DEVISE_REF_WEB.DEVISE THEN 2 WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT <> DEVISE_REF_WEB.DEVISE THEN 0 ELSE 1 END) as CONV FROM " & VT_TEMP() & "  LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  where IDBATCH=" & p_iIDBATCH & " group by " & VT_TEMP() & ".CURRENCY_AMOUNT,DEVISE_REF_WEB.DEVISE,COURS_DEVISE_WEB.COURS"
             l_objCmd.CommandText = l_strSQL
             l_objSet = l_objCmd.Execute
 
@@ -781,7 +781,7 @@ Public Class MyRPRegle
             l_objSet.Close()
             l_objSet = Nothing
 
-            l_strSQL = "Select " & VT_TEMP() & ".CURRENCY_AMOUNT,(Case WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT = DEVISE_REF_WEB.DEVISE THEN 2 WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT <> DEVISE_REF_WEB.DEVISE THEN 0 ELSE 1 END) as CONV FROM " & VT_TEMP() & "  LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  group by " & VT_TEMP() & ".CURRENCY_AMOUNT,DEVISE_REF_WEB.DEVISE,COURS_DEVISE_WEB.COURS"
+            l_strSQL = "Select " & VT_TEMP() & ".CURRENCY_AMOUNT,(Case WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT = DEVISE_REF_WEB.DEVISE THEN 2 WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT <> DEVISE_REF_WEB.DEVISE THEN 0 ELSE 1 END) as CONV FROM " & VT_TEMP() & "  LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  where IDBATCH=" & p_iIDBATCH & " group by " & VT_TEMP() & ".CURRENCY_AMOUNT,DEVISE_REF_WEB.DEVISE,COURS_DEVISE_WEB.COURS"
             l_objCmd.CommandText = l_strSQL
             l_objSet = l_objCmd.Execute
 
@@ -824,9 +824,9 @@ Public Class MyRPRegle
             l_objSet.Close()
             l_objSet = Nothing
 
-            ' l_dCnt is the converted total of every row in the temporary table, whatever its
+            ' l_dCnt is the converted total of every row of the batch in the temporary table, whatever its
             ' status. It is the base that each pool percentage is applied to.
-            l_strSQL = "Select sum(Case WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & "2.CURRENCY_AMOUNT = DEVISE_REF_WEB.DEVISE THEN " & VT_TEMP() & "2.AMOUNT WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & "2.CURRENCY_AMOUNT <> DEVISE_REF_WEB.DEVISE THEN 0 ELSE " & VT_TEMP() & "2.AMOUNT / COURS_DEVISE_WEB.COURS END) as cnt FROM " & VT_TEMP() & " " & VT_TEMP() & "2 LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME "
+            l_strSQL = "Select sum(Case WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & "2.CURRENCY_AMOUNT = DEVISE_REF_WEB.DEVISE THEN " & VT_TEMP() & "2.AMOUNT WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & "2.CURRENCY_AMOUNT <> DEVISE_REF_WEB.DEVISE THEN 0 ELSE " & VT_TEMP() & "2.AMOUNT / COURS_DEVISE_WEB.COURS END) as cnt FROM " & VT_TEMP() & " " & VT_TEMP() & "2 LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME where " & VT_TEMP() & "2.IDBATCH=" & p_iIDBATCH
             l_objCmd.CommandText = l_strSQL
             l_objSet = l_objCmd.Execute
             If l_objSet.EOF = False Then
@@ -850,7 +850,7 @@ Public Class MyRPRegle
                             "			WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & "2.CURRENCY_AMOUNT <> DEVISE_REF_WEB.DEVISE THEN 0   " &
                             "			ELSE " & VT_TEMP() & "2.AMOUNT / COURS_DEVISE_WEB.COURS  " &
                             "		END) FROM " & VT_TEMP() & " " & VT_TEMP() & "2  LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME  left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME " &
-                            "             where (" & VT_TEMP() & "2.STATUS <> 11 And " & VT_TEMP() & "2.BANKEMET = RP_OBJECTIF_POOL.BANQUE And " & VT_TEMP() & "2.ACCT_FROM = RP_OBJECTIF_POOL.CPTE)  ) as ALREADY_REP " &
+                            "             where (" & VT_TEMP() & "2.STATUS <> 11 And " & VT_TEMP() & "2.BANKEMET = RP_OBJECTIF_POOL.BANQUE And " & VT_TEMP() & "2.ACCT_FROM = RP_OBJECTIF_POOL.CPTE And " & VT_TEMP() & "2.IDBATCH=" & p_iIDBATCH & ")  ) as ALREADY_REP " &
                             "            from RP_OBJECTIF_POOL, RP_OBJECTIF_JOB, RP_OBJECTIF_JOB_POOL where RP_OBJECTIF_JOB.IDOBJ = " & CStr(l_iIDOBJ) & " and RP_OBJECTIF_JOB.IDJOB=RP_OBJECTIF_JOB_POOL.IDJOB " &
                             " and RP_OBJECTIF_POOL.IDCPTEPOOL=RP_OBJECTIF_JOB_POOL.IDCPTEPOOL " &
                             " and RP_OBJECTIF_JOB.DATE_JOB=(select max(J2.DATE_JOB) from RP_OBJECTIF_JOB J2 where J2.IDOBJ=" & CStr(l_iIDOBJ) & ") order by TOTAL_CIBLE_NEW desc"
@@ -1128,7 +1128,7 @@ Public Class MyRPRegle
             l_objSet = Nothing
 
 
-            l_strSQL = "Select " & VT_TEMP() & ".CURRENCY_AMOUNT,(Case WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT = DEVISE_REF_WEB.DEVISE THEN 2 WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT <> DEVISE_REF_WEB.DEVISE THEN 0 ELSE 1 END) as CONV FROM " & VT_TEMP() & "  LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  group by " & VT_TEMP() & ".CURRENCY_AMOUNT,DEVISE_REF_WEB.DEVISE,COURS_DEVISE_WEB.COURS"
+            l_strSQL = "Select " & VT_TEMP() & ".CURRENCY_AMOUNT,(Case WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT = DEVISE_REF_WEB.DEVISE THEN 2 WHEN COURS_DEVISE_WEB.COURS IS NULL AND " & VT_TEMP() & ".CURRENCY_AMOUNT <> DEVISE_REF_WEB.DEVISE THEN 0 ELSE 1 END) as CONV FROM " & VT_TEMP() & "  LEFT OUTER JOIN COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & ".VPNAME  where IDBATCH=" & p_iIDBATCH & " group by " & VT_TEMP() & ".CURRENCY_AMOUNT,DEVISE_REF_WEB.DEVISE,COURS_DEVISE_WEB.COURS"
             l_objCmd.CommandText = l_strSQL
             l_objSet = l_objCmd.Execute
 
@@ -1216,7 +1216,7 @@ Public Class MyRPRegle
                        " FROM " & VT_TEMP() & " " & VT_TEMP() & "2 " &
                        "        left outer join COURS_DEVISE_WEB ON COURS_DEVISE_WEB.DEVISE = CURRENCY_AMOUNT AND COURS_DEVISE_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME " &
                        "         left outer join DEVISE_REF_WEB on DEVISE_REF_WEB.VPNAME = " & VT_TEMP() & "2.VPNAME " &
-                       " where " & VT_TEMP() & "2.STATUS <> 12 order by AMOUNT desc"
+                       " where " & VT_TEMP() & "2.STATUS <> 12 and " & VT_TEMP() & "2.IDBATCH=" & p_iIDBATCH & " order by AMOUNT desc"
 
             l_objCmd.CommandText = l_strSQL
             l_objSet2 = l_objCmd.Execute
