@@ -321,7 +321,7 @@ Public Class ApRpExpTests
             "INSERT INTO RP_OBJECTIF_QUOTA (IDOBJ,IDCPTEQUOTA,PAYEUR,BANQUE,CPTE,EXPRESSION,HORIZON,QUOTA) VALUES (" & quota & "," & quota & "1,'P1','B1','C1',1,1,1000)")
         ' With a pool of one connection, the refused run rolls back and gives its connection back: the next is refused the same way.
         Dim host As Object = NewHost(m_strEntity)
-        host.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2"
+        host.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2;Application Name=RunQuota"
         Dim ex As Exception = Record.Exception(Sub() host.RP().RPObjectif().RunQuota(quota))
         Dim again As Exception = Record.Exception(Sub() host.RP().RPObjectif().RunQuota(quota))
         Sql("DELETE FROM RP_OBJECTIF WHERE IDOBJ = " & quota)

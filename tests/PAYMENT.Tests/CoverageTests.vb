@@ -66,7 +66,7 @@ Public Class CoverageTests
 
         ' With a pool of one connection, each full calculation gives its connection back.
         Dim onePool As Object = NewHost(e)
-        onePool.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2"
+        onePool.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2;Application Name=CalculCutOffTimeFull"
         Dim d As Object
         For Each l_oCot As Object In {onePool.CUTOFFTIME(), onePool.CUTOFFTIME()}
             d = New Date(2030, 2, 2)
