@@ -58,9 +58,7 @@ Public Class ApRpExpTests
 
         ' With a pool of one connection, a delete that fails (no series given) and one that is done
         ' each give their connection back.
-        Dim onePool As Object = NewHost(m_strEntity)
-        onePool.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2"
-        Dim onePoolTasks As Object = onePool.AP().APTASK()
+        Dim onePoolTasks As Object = OnePoolHost(m_strEntity, "DelTask").AP().APTASK()
         Assert.ThrowsAny(Of Exception)(Function() onePoolTasks.DelTask(Values("IDAP", "", "NB_REF", "x&id=" & idExp)))
         Assert.False(onePoolTasks.DelTask(Values("IDAP", idAp, "NB_REF", "x&id=" & idExp)))
         Assert.False(onePoolTasks.DelTask(Values("IDAP", idAp, "NB_REF", "x&id=" & idExp)))
@@ -320,8 +318,7 @@ Public Class ApRpExpTests
             "INSERT INTO RP_OBJECTIF (IDOBJ,OBJ_TYPE,VIR_TYPE,DATE_INIT,VPNAME,MANUAL_INIT) VALUES (" & quota & ",2,1,'2020-01-01','E',0)",
             "INSERT INTO RP_OBJECTIF_QUOTA (IDOBJ,IDCPTEQUOTA,PAYEUR,BANQUE,CPTE,EXPRESSION,HORIZON,QUOTA) VALUES (" & quota & "," & quota & "1,'P1','B1','C1',1,1,1000)")
         ' With a pool of one connection, the refused run rolls back and gives its connection back: the next is refused the same way.
-        Dim host As Object = NewHost(m_strEntity)
-        host.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2;Application Name=RunQuota"
+        Dim host As Object = OnePoolHost(m_strEntity, "RunQuota")
         Dim ex As Exception = Record.Exception(Sub() host.RP().RPObjectif().RunQuota(quota))
         Dim again As Exception = Record.Exception(Sub() host.RP().RPObjectif().RunQuota(quota))
         Sql("DELETE FROM RP_OBJECTIF WHERE IDOBJ = " & quota)

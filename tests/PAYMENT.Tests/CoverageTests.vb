@@ -65,12 +65,11 @@ Public Class CoverageTests
         Assert.Equal("2030-02-11", Sql("SELECT CAST(DATE(OP_DATE) AS CHAR) FROM STATUS_VIR WHERE IDCAUSE = 1 AND IDTRSVIR = " & ids(1)))
 
         ' With a pool of one connection, each full calculation gives its connection back.
-        Dim onePool As Object = NewHost(e)
-        onePool.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2;Application Name=CalculCutOffTimeFull"
+        Dim onePool As Object = OnePoolHost(e, "CalculCutOffTimeFull")
         Dim d As Object
-        For Each l_oCot As Object In {onePool.CUTOFFTIME(), onePool.CUTOFFTIME()}
+        For l_i As Integer = 1 To 2
             d = New Date(2030, 2, 2)
-            Assert.True(l_oCot.CalculCutOffTimeFull(2, 0, d, "B" & e, "C" & e, "EUR", ""))
+            Assert.True(onePool.CUTOFFTIME().CalculCutOffTimeFull(2, 0, d, "B" & e, "C" & e, "EUR", ""))
             Assert.Equal(New Date(2030, 2, 4), d)
         Next
         ' From Saturday: back to Friday, then one working day: Thursday.

@@ -261,8 +261,7 @@ Public Class OrderPayChangeTests
         ' each refused call rolls back and gives its connection back, so the next is refused the same way.
         Dim sel As Object = Values("NB_REF", "x&" & id & "=" & id, "NB_REF_RMV", "", "NB_REF_ALL", "", "NB_REF_RQ", "", "IDBATCH", "0", "ANNUL", "", "ACTION", "VALID")
         For Each l_strJob As String In {"ValTrn", "AutTrn", "AnnulTrn"}
-            Dim onePool As Object = NewHost(m_strEntity)
-            onePool.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2;Application Name=" & l_strJob
+            Dim onePool As Object = OnePoolHost(m_strEntity, l_strJob)
             For l_i As Integer = 1 To 2
                 Dim l_oEx As Exception = Record.Exception(Sub() CallByName(onePool.CHANGE(), l_strJob, CallType.Method, sel, "7", False, 0L, False))
                 Assert.Contains("SQL syntax", l_oEx?.GetBaseException().Message)

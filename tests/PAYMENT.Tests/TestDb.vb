@@ -18,6 +18,13 @@ Friend Module TestDb
         Return host
     End Function
 
+    ''' <summary>A host whose DsnFi allows one pooled connection, in a pool of its own name.</summary>
+    Friend Function OnePoolHost(ByVal p_strEntity As String, ByVal p_strPool As String) As Object
+        Dim host As Object = NewHost(p_strEntity)
+        host.DsnFi = Cs & "payment;Maximum Pool Size=1;Connection Timeout=2;Application Name=" & p_strPool
+        Return host
+    End Function
+
     Friend Function Values(ParamArray p_arrPairs() As String) As Object
         Dim l_oValues As Object = CreateObject("PAYMENT.REQUESTDATA")
         For i As Integer = 0 To p_arrPairs.Length - 1 Step 2
